@@ -1,0 +1,36 @@
+Namespace UI.Windows.Forms
+    Partial Class GradientFormHeader
+        Inherits StrataUserControlBase
+
+        'UserControl overrides dispose to clean up the component list.
+        <System.Diagnostics.DebuggerNonUserCode()>
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            Try
+            Catch ex As Exception
+
+            End Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
+
+        'Required by the Windows Form Designer
+        Private components As System.ComponentModel.IContainer
+
+        'NOTE: The following procedure is required by the Windows Form Designer
+        'It can be modified using the Windows Form Designer.  
+        'Do not modify it using the code editor.
+        <System.Diagnostics.DebuggerStepThrough()>
+        Private Sub InitializeComponent()
+            SuspendLayout()
+            ' 
+            ' GradientFormHeader
+            ' 
+            Name = "GradientFormHeader"
+            Size = New Size(600, 60)
+            ResumeLayout(False)
+        End Sub
+
+    End Class
+End Namespace

@@ -1,0 +1,16 @@
+Namespace UI.Windows.Forms
+
+  Partial Class SoftCollisionListView
+
+    Private Sub InitializeComponent()
+      'SoftCollisionListView
+      Me.SuspendLayout()
+      Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
+      Me.Name = "SoftCollisionListView"
+      Me.ResumeLayout(False)
+
+    End Sub
+
+  End Class
+
+End Namespace
