@@ -1468,7 +1468,7 @@ Namespace UI.Windows.Forms
         ''' <returns></returns>
         ''' <remarks></remarks>
         <Category("StrataFrame: Localization"), Description("The localization key used to retrieve the localization string for the title."), DefaultValue(""), Editor("VelmeNex.StrataFrame.Extensibility.LocalizationTypeEditor, VelmeNex StrataFrame Extensibility, Version=1.8.2026.1, Culture=neutral, PublicKeyToken=99fe9917f71608a7", GetType(System.Drawing.Design.UITypeEditor))>
-        Public Property LocalizationKey() As String
+        Public Property LocalizationKey() As String Implements ILocalizable.LocalizationKey
             Get
                 Return _TitleLocalizationKey
             End Get
