@@ -2,16 +2,21 @@ Imports VelmeNex.StrataFrame.Application
 
 Public Class ApplicationTests
 
-    ''' <summary>A main form that records its arguments and closes as soon as it is shown.</summary>
+    ''' <summary>A main form that records its arguments and closes as soon as it runs.</summary>
     Public Class ClosingForm
         Inherits Form
         Public Shared LastArgument As String
         Public Sub New(ByVal argument As String)
             LastArgument = argument
         End Sub
-        Protected Overrides Sub OnShown(ByVal e As EventArgs)
-            MyBase.OnShown(e)
-            Close()
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            MyBase.OnLoad(e)
+            ' Closes once the message loop of RunApplication runs.
+            Dim Closer As New Timer With {.Interval = 50, .Enabled = True}
+            AddHandler Closer.Tick, Sub()
+                                        Closer.Dispose()
+                                        Close()
+                                    End Sub
         End Sub
     End Class
 

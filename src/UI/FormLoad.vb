@@ -56,6 +56,8 @@ Namespace UI.Windows.Forms
         Sub AddObjectToPreInitOnLoad(ByVal ObjectToPreInit As IPreInitOnFormLoad)
         Sub RemoveObjectFromInitOnFormLoad(ByVal ObjectToRemove As IInitOnFormLoad)
         Sub SetIgnoreObjectInitOrder(ByVal ignoreInitialzationOrders As Boolean)
+        Sub AddBusinessObject(ByVal BusinessObject As Business.BusinessLayerBase)
+        Sub RemoveBusinessObject(ByVal BusinessObject As Business.BusinessLayerBase)
     End Interface
 
 End Namespace

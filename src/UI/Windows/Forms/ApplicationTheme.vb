@@ -183,6 +183,119 @@ Namespace UI.Windows.Forms
         RefractedOverlay = 2
     End Enum
 
+    ''' <summary>
+    ''' Paints tool strips, menus and status strips in the colours of the application theme,
+    ''' read at paint time so that a theme change shows at the next repaint.
+    ''' </summary>
+    Public Class ApplicationThemeToolstripRender
+        Inherits ToolStripProfessionalRenderer
+
+        Public Sub New()
+            MyBase.New(New ThemeColorTable)
+        End Sub
+
+        Private Class ThemeColorTable
+            Inherits ProfessionalColorTable
+
+            Private ReadOnly Property Theme As ApplicationThemeProperties
+                Get
+                    Return ApplicationTheme.ThemeProperties
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property ToolStripGradientBegin As Color
+                Get
+                    Return Theme.PanelGradientBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ToolStripGradientMiddle As Color
+                Get
+                    Return Theme.PanelGradientBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ToolStripGradientEnd As Color
+                Get
+                    Return Theme.PanelGradientEnd
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ToolStripBorder As Color
+                Get
+                    Return Theme.BorderColor
+                End Get
+            End Property
+            Public Overrides ReadOnly Property MenuStripGradientBegin As Color
+                Get
+                    Return Theme.PanelGradientBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property MenuStripGradientEnd As Color
+                Get
+                    Return Theme.PanelGradientEnd
+                End Get
+            End Property
+            Public Overrides ReadOnly Property StatusStripGradientBegin As Color
+                Get
+                    Return Theme.PanelGradientBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property StatusStripGradientEnd As Color
+                Get
+                    Return Theme.StatusStripGradientEnd
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ToolStripDropDownBackground As Color
+                Get
+                    Return Theme.SolidBackground
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ImageMarginGradientBegin As Color
+                Get
+                    Return Theme.PanelGradientBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ImageMarginGradientEnd As Color
+                Get
+                    Return Theme.PanelGradientEnd
+                End Get
+            End Property
+            Public Overrides ReadOnly Property MenuBorder As Color
+                Get
+                    Return Theme.BorderColor
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ButtonSelectedGradientBegin As Color
+                Get
+                    Return Theme.ThemedLinkMenuItemBackHoverBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ButtonSelectedGradientEnd As Color
+                Get
+                    Return Theme.ThemedLinkMenuItemBackHoverEnd
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ButtonPressedGradientBegin As Color
+                Get
+                    Return Theme.ThemedLinkMenuItemBackDownBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property ButtonPressedGradientEnd As Color
+                Get
+                    Return Theme.ThemedLinkMenuItemBackDownEnd
+                End Get
+            End Property
+            Public Overrides ReadOnly Property MenuItemSelected As Color
+                Get
+                    Return Theme.ThemedLinkMenuItemBackHoverBegin
+                End Get
+            End Property
+            Public Overrides ReadOnly Property MenuItemBorder As Color
+                Get
+                    Return Theme.ThemedLinkMenuItemBorderColor
+                End Get
+            End Property
+        End Class
+    End Class
+
 End Namespace
 
 Namespace UI

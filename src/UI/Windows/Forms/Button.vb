@@ -54,7 +54,7 @@ Public Class Button
                 _BindingField = value
             End Set
         End Property
-        Private Property BusinessObject() As Business.BusinessLayerBase Implements IBusinessBindable.BusinessObject
+        Public Property BusinessObject() As Business.BusinessLayerBase Implements IBusinessBindable.BusinessObject
             Get
                 Return _BusinessObject
             End Get
@@ -115,7 +115,7 @@ Public Class Button
                 MyBase.Enabled = value
             End Set
         End Property
-        Private Property LocalizationKey() As String Implements ILocalizable.LocalizationKey
+        Public Property LocalizationKey() As String Implements ILocalizable.LocalizationKey
             Get
                 Return _LocalizationKey
             End Get
@@ -199,7 +199,7 @@ Public Class Button
         End Function
 
 
-        Private Property ParentContainer() As IContainerControl Implements IInitOnFormLoad.ParentContainer
+        Public Property ParentContainer() As IContainerControl Implements IInitOnFormLoad.ParentContainer
             Get
                 ' Any failure in the lookup is ignored, and the cached value is returned, possibly
                 ' Nothing.

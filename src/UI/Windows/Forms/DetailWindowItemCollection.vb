@@ -141,7 +141,7 @@ Namespace UI.Windows.Forms
       ' Items are stored as given, so blank names stay blank, and one event is raised for the
       ' whole batch.
       Me.InnerList.AddRange(Items)
-      For Each Item In Items
+      For Each Item As DetailWindowItem In Items
         AddItemHandler(Item)
       Next
       RaiseEvent CollectionContentsChanged()

@@ -64,6 +64,7 @@ Namespace UI.Windows.Forms
     Private _TitleYOffset As Integer = 0
     Private _TitleShadow As Boolean = True
     Private _TransparentBackground As Boolean = True
+    Private _Background As Bitmap
     Private _BorderColor As Color = SystemColors.Highlight
     Private _MinimizeButtonStyle As MinimizeButtonType = MinimizeButtonType.Triangle
     Private _MinimizeButtonWidth As Integer = 18
@@ -197,7 +198,7 @@ Namespace UI.Windows.Forms
     ''' Represents the <see cref="IContainerControl">IContainerControl</see> that implements this interface.
     ''' </summary>
     ''' <value>An <see cref="IContainerControl"/> implementing the interface.</value>
-    Public Property ParentContainer() As IContainerControl Implements IPreInitOnFormLoad.ParentContainer
+    Public Property ParentContainer() As IContainerControl Implements IPreInitOnFormLoad.ParentContainer, IContainerControl.ParentContainer
       Get
         ' At design time, if no container is set, the root component being designed is used when
         ' it implements IContainerControl. When the root is this control, Nothing is returned.
@@ -2561,7 +2562,7 @@ Namespace UI.Windows.Forms
       Dim Handled As Boolean = False
       If PropertyName.Equals("Text") Then
         Handled = True
-        CType(Me, UserControl).Text = LocalizedText
+        CType(Me, System.Windows.Forms.UserControl).Text = LocalizedText
       End If
       Return Handled
     End Function
@@ -2687,7 +2688,7 @@ Namespace UI.Windows.Forms
     ''' Called when the ParentForm has loaded - use this to handle any code that needs to react to the
     ''' controls parent form loading.
     ''' </summary>
-    <Obsolete("This method will no longer be enforced - bind the event in the user control instead", True)> _
+    <Obsolete("This method will no longer be enforced - bind the event in the user control instead")> _
     Public Event ParentFormLoading() Implements IInitOnFormLoad.ParentFormLoading
 
     ''' <summary>

@@ -894,16 +894,16 @@ Partial Public Class ThemedDetailWindow
         ' the item descriptors.
         Return CType(Me, ICustomTypeDescriptor).GetProperties(Nothing)
     End Function
-    Private Function GetConverterFromRegisteredType() As System.ComponentModel.TypeConverter Implements System.ComponentModel.ICustomTypeDescriptor.GetConverterFromRegisteredType
+    Private Function GetConverterFromRegisteredType() As System.ComponentModel.TypeConverter
         Return TypeDescriptor.GetConverter(Me.GetType)
     End Function
-    Private Function GetEventsFromRegisteredType() As System.ComponentModel.EventDescriptorCollection Implements System.ComponentModel.ICustomTypeDescriptor.GetEventsFromRegisteredType
+    Private Function GetEventsFromRegisteredType() As System.ComponentModel.EventDescriptorCollection
         Return TypeDescriptor.GetEvents(Me.GetType)
     End Function
-    Private Function GetPropertiesFromRegisteredType() As System.ComponentModel.PropertyDescriptorCollection Implements System.ComponentModel.ICustomTypeDescriptor.GetPropertiesFromRegisteredType
+    Private Function GetPropertiesFromRegisteredType() As System.ComponentModel.PropertyDescriptorCollection
         Return TypeDescriptor.GetProperties(Me.GetType)
     End Function
-    Private ReadOnly Property RequireRegisteredTypes() As Boolean? Implements System.ComponentModel.ICustomTypeDescriptor.RequireRegisteredTypes
+    Private ReadOnly Property RequireRegisteredTypes() As Boolean?
         Get
             Return False
         End Get

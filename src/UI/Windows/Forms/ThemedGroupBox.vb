@@ -1380,7 +1380,7 @@ Namespace UI.Windows.Forms
             Return WasLocalized
         End Function
 
-        Public Sub ForceRedraw() Implements ILocalizable.ForceRedraw
+        Public Sub ForceRedraw()
             Invalidate()
         End Sub
 

@@ -26,6 +26,7 @@ Namespace UI.Windows.Forms
         ''' display.
         ''' </summary>
         Public Sub New()
+            MyBase.New()
             'Set the renderer.
             SetRenderer()
 

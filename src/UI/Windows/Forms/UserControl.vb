@@ -15,7 +15,7 @@ Namespace UI.Windows.Forms
 ''' (explicitly or in a base class).  
 ''' </summary>
 <VelmeNex.StrataFrame.Extensibility.HideFromExtensibility()> _
-Partial Public Class UserControl : Inherits System.Windows.Forms.UserControl : Implements IInitOnFormLoad, IPreInitOnFormLoad, IContainerControl, ISupportInitialize
+Partial Public Class UserControl : Inherits System.Windows.Forms.UserControl : Implements IInitOnFormLoad, IPreInitOnFormLoad, IContainerControl, ISupportInitialize, INestedInitOnFormLoad
 
     Public Sub New()
         MyBase.New()
@@ -101,7 +101,7 @@ Partial Public Class UserControl : Inherits System.Windows.Forms.UserControl : I
     ''' The parent container for any objects added to it.  Container objects (usually IInitOnFormLoad objects)
     ''' attach themselves to a parent container when they are added the container control within the UI.
     ''' </summary>
-    Public Property ParentContainer() As IContainerControl Implements IContainerControl.ParentContainer
+    Public Property ParentContainer() As IContainerControl Implements IContainerControl.ParentContainer, IInitOnFormLoad.ParentContainer
         Get
             Try
                 ' In the designer the container is taken from the root component being designed.

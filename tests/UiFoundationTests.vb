@@ -1,0 +1,160 @@
+Imports VelmeNex.StrataFrame.Application
+Imports VelmeNex.StrataFrame.UI
+Imports VelmeNex.StrataFrame.UI.Windows.Forms
+
+Public Class UiFoundationTests
+
+    Private Sub AddClosingForm(ByVal e As InitializingApplicationEventArgs)
+        e.Forms.Add(GetType(ApplicationTests.ClosingForm), New ArrayList From {"x"})
+    End Sub
+
+    ''' <summary>Shows the form (so that it loads), lets it paint, and hands it to the check.</summary>
+    Friend Shared Sub WithShownForm(ByVal form As Form, ByVal check As Action)
+        Try
+            form.Show()
+            System.Windows.Forms.Application.DoEvents()
+            check()
+        Finally
+            form.Close()
+            form.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RunApplicationRegistersMessageResourcesAndControlsTakeTheirTextByKey()
+        AddHandler StrataFrameApplication.InitializingApplication, AddressOf AddClosingForm
+        Try
+            StrataFrameApplication.RunApplication()
+        Finally
+            RemoveHandler StrataFrameApplication.InitializingApplication, AddressOf AddClosingForm
+        End Try
+        Localization.MessageLocaleID = 1033
+        Assert.Equal("Localized caption", Localization.RetrieveTextValue("Tests_Caption", "default"))
+        Assert.Equal("default", Localization.RetrieveTextValue("Tests_NoSuchKey", "default"))
+
+        Dim Form As New BaseForm
+        Dim Header As New GradientFormHeader With {.Title = "Title", .LocalizationKey = "Tests_Header", .ParentContainer = Form}
+        Form.Controls.Add(Header)
+        WithShownForm(Form, Sub() Assert.Equal("Localized header", Header.Title))
+    End Sub
+
+    <Fact>
+    Public Sub ClickingALinkItemRaisesItsEventsAndSwitchesTheLinkedPage()
+        Dim Pages As New PanelManager
+        Dim First As New PanelManagerPage With {.Name = "First"}
+        Dim Second As New PanelManagerPage With {.Name = "Second"}
+        Pages.PageCollection.Add(First)
+        Pages.PageCollection.Add(Second)
+        Dim Menu As New ThemedLinkMenu With {.LinkedPanelManager = Pages}
+        Menu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "a", .Title = "A", .PanelManagerPageName = "First"})
+        Menu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "b", .Title = "B", .PanelManagerPageName = "second"})
+        Dim Changed As New List(Of String)
+        AddHandler Menu.ActiveItemChanged, Sub(s, e) Changed.Add(e.Item.Key)
+        Dim Form As New Form
+        Form.Controls.Add(Pages)
+        Form.Controls.Add(Menu)
+        WithShownForm(Form, Sub()
+                                Menu.SetActiveItem(0)
+                                Assert.Same(First, Pages.CurrentPage)
+                                Assert.True(Menu.SetActiveItem(Menu.ItemCollection(1)))
+                                Assert.Same(Second, Pages.CurrentPage)
+                                Assert.True(Second.Visible)
+                                Assert.False(First.Visible)
+                                Assert.Equal(New String() {"a", "b"}, Changed.ToArray())
+                                ' The active item again changes nothing.
+                                Assert.False(Menu.SetActiveItem(Menu.ItemCollection(1)))
+                            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ControlsOnAnUnopenedTabPageInitializeWhenTheFormLoads()
+        Localization.RegisterEmbeddedXmlFile(GetType(UiFoundationTests).Assembly, "Tests.Messages_1033.xml")
+        Localization.MessageLocaleID = 1033
+        Dim Form As New BaseForm
+        Dim Tabs As New TabControl With {.ParentContainer = Form}
+        Dim Opened As New TabPage With {.Text = "Opened", .ParentContainer = Form}
+        Dim Unopened As New TabPage With {.Text = "Unopened", .LocalizationKey = "Tests_Caption", .ParentContainer = Form}
+        Dim Header As New GradientFormHeader With {.Title = "Title", .LocalizationKey = "Tests_Header", .ParentContainer = Form}
+        Unopened.Controls.Add(Header)
+        Tabs.TabPages.Add(Opened)
+        Tabs.TabPages.Add(Unopened)
+        Tabs.LoadTabsIntoControl()
+        Form.Controls.Add(Tabs)
+        WithShownForm(Form, Sub()
+                                Assert.Equal(0, Tabs.SelectedIndex)
+                                Assert.Equal("Localized caption", Unopened.Text)
+                                Assert.Equal("Localized header", Header.Title)
+                            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ThemedContainerCollapsesToItsTitleAndRestores()
+        Dim Form As New BaseForm
+        Dim Container As New ThemedContainer With {.Title = "Box", .MinimizeBodyBehavior = MinimizeBodyBehaviorType.Jump, .ParentContainer = Form}
+        Container.SetBounds(0, 0, 300, 200)
+        Dim Body As New Label With {.Text = "body", .Top = 60}
+        Container.Controls.Add(Body)
+        Form.Controls.Add(Container)
+        Dim Events As New List(Of String)
+        AddHandler Container.BodyHidden, Sub() Events.Add("hidden")
+        AddHandler Container.BodyRestored, Sub() Events.Add("restored")
+        WithShownForm(Form, Sub()
+                                Container.HideBody()
+                                Assert.False(Container.IsBodyVisible)
+                                Assert.Equal(Container.TitleHeight, Container.Height)
+                                Container.ShowBody()
+                                Assert.True(Container.IsBodyVisible)
+                                Assert.Equal(200, Container.Height)
+                                Assert.True(Body.Visible)
+                                Assert.Equal(New String() {"hidden", "restored"}, Events.ToArray())
+                            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DetailWindowRowsTakeTheirValuesThroughDataBinding()
+        Dim Table As New DataTable
+        Table.Columns.Add("name", GetType(String))
+        Table.Rows.Add("first")
+        Table.Rows.Add("second")
+        Dim Details As New ThemedDetailWindow
+        Details.Items.Add(New DetailWindowItem("Name", "") With {.Name = "NameRow"})
+        Details.Items.Add(New DetailWindowItem("Fixed", "unchanged") With {.Name = "FixedRow"})
+        Details.zDataBindings.Add("NameRow", Table, "name")
+        Dim Form As New Form
+        Form.Controls.Add(Details)
+        WithShownForm(Form, Sub()
+                                Assert.Equal("first", Details.Items("NameRow").Value)
+                                Form.BindingContext(Table).Position = 1
+                                Assert.Equal("second", Details.Items("NameRow").Value)
+                                Assert.Equal("unchanged", Details.Items("FixedRow").Value)
+                            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ThemedControlsPaintWithTheApplicationThemeAndFollowItsChanges()
+        Dim Panel As New ThemedPanel With {.RenderAsSolidBackground = True, .BaseColor = Color.Green}
+        Panel.SetBounds(0, 0, 40, 40)
+        Dim Form As New Form
+        Form.Controls.Add(Panel)
+        Dim Painted = Function()
+                          Using Image As New Bitmap(40, 40)
+                              Panel.DrawToBitmap(Image, New Rectangle(0, 0, 40, 40))
+                              Return Image.GetPixel(20, 20).ToArgb()
+                          End Using
+                      End Function
+        Dim OldTheme As ApplicationThemeName = ApplicationTheme.Theme
+        WithShownForm(Form, Sub()
+                                Try
+                                    Dim Component As New DefaultApplicationTheme With {.Theme = ApplicationThemeName.None}
+                                    Assert.Equal(Color.Green.ToArgb(), Painted())
+                                    Component.Theme = ApplicationThemeName.CoolBreeze
+                                    Assert.Equal(New CoolBreezeTheme().SolidBackground.ToArgb(), Painted())
+                                    ApplicationTheme.ThemeProperties = New CoolBreezeTheme With {.SolidBackground = Color.Red}
+                                    Assert.Equal(Color.Red.ToArgb(), Painted())
+                                Finally
+                                    ApplicationTheme.Theme = OldTheme
+                                End Try
+                            End Sub)
+    End Sub
+
+End Class
