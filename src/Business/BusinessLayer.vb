@@ -49,7 +49,7 @@ Namespace Business
     ''' navigation, editing state, rules, and the controls bound to its fields. Subclasses declare
     ''' the table, its fields and their property descriptors.
     ''' </summary>
-    Public Class BusinessLayer
+    Partial Public Class BusinessLayer
         Inherits BusinessLayerBase
         Implements ICustomTypeDescriptor, IInitOnFormLoad
 
