@@ -537,7 +537,8 @@ Namespace Business
         End Sub
 
         ''' <summary>
-        ''' Deletes the current row; the next row (or the last) becomes current.
+        ''' Deletes the current row (in the database too, unless only marked for the next Save); the
+        ''' next row (or the last) becomes current.
         ''' </summary>
         Public Function DeleteCurrentRow(Optional ByVal onlyMarkForDeletion As Boolean = False) As Boolean
             Dim Row As DataRow = CurrentRow
@@ -545,6 +546,7 @@ Namespace Business
             Dim Index As Integer = _RowIndex
             _BrokenRules.Remove(Row)
             Row.Delete()
+            If Not onlyMarkForDeletion AndAlso Row.RowState = DataRowState.Deleted Then SaveRows(New List(Of DataRow) From {Row})
             _RowIndex = Math.Min(Index, Count - 1)
             InternalEditingState = BusinessEditingState.None
             Refresh()

@@ -142,8 +142,14 @@ namespace Microsoft.Data.SqlClient
 
         internal static bool IsDropDatabase(string sql) => sql != null && DropDatabase.IsMatch(sql);
 
+        // SCOPE_IDENTITY(), which the business layer reads after inserting a row with an
+        // auto-incremented key, becomes lastval(): the value that the insert's serial column took.
+        private static readonly Regex ScopeIdentity =
+            new Regex(@"\bSCOPE_IDENTITY\s*\(\s*\)", RegexOptions.IgnoreCase | RegexOptions.CultureInvariant);
+
         internal static string TranslateSql(string sql)
         {
+            if (!string.IsNullOrEmpty(sql)) sql = ScopeIdentity.Replace(sql, "lastval()");
             if (string.IsNullOrEmpty(sql) || sql.IndexOf('[') < 0) return sql;
 
             var sb = new StringBuilder(sql.Length);

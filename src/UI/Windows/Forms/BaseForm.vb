@@ -172,6 +172,21 @@ Namespace UI.Windows.Forms
             Return True
         End Function
 
+        ''' <summary>
+        ''' Checks the rules of every changed business object, then saves them; False when a rule
+        ''' is broken or a save fails.
+        ''' </summary>
+        Public Function Save() As Boolean
+            Dim Dirty As List(Of BusinessLayer) = GetListOfSaveBOs().Where(Function(b) b.IsDirty).ToList()
+            For Each Bo As BusinessLayer In Dirty
+                If Not Bo.CheckRulesOnRow(True) Then Return False
+            Next
+            For Each Bo As BusinessLayer In Dirty
+                If Not Bo.Save() Then Return False
+            Next
+            Return True
+        End Function
+
         Public Sub NavigateFirst()
             Navigate(BusinessNavigationDirection.First)
         End Sub
@@ -284,13 +299,19 @@ Namespace UI.Windows.Forms
 
         Public Overrides Sub AddBusinessObject(ByVal BusinessObject As BusinessLayerBase, ByVal initializeOnLoad As Boolean)
             Dim Bo As BusinessLayer = TryCast(BusinessObject, BusinessLayer)
-            If Bo IsNot Nothing AndAlso Not BusinessObjects.Contains(Bo) Then AddHandler Bo.BusinessRulesChecked, AddressOf BusinessObject_BusinessRulesChecked
+            If Bo IsNot Nothing AndAlso Not BusinessObjects.Contains(Bo) Then
+                AddHandler Bo.BusinessRulesChecked, AddressOf BusinessObject_BusinessRulesChecked
+                AddHandler Bo.RowCollisionFound, AddressOf BusinessObject_RowCollisionFound
+            End If
             MyBase.AddBusinessObject(BusinessObject, initializeOnLoad)
         End Sub
 
         Public Overrides Sub RemoveBusinessObject(ByVal BusinessObject As BusinessLayerBase, ByVal removeFromInitOnLoad As Boolean)
             Dim Bo As BusinessLayer = TryCast(BusinessObject, BusinessLayer)
-            If Bo IsNot Nothing Then RemoveHandler Bo.BusinessRulesChecked, AddressOf BusinessObject_BusinessRulesChecked
+            If Bo IsNot Nothing Then
+                RemoveHandler Bo.BusinessRulesChecked, AddressOf BusinessObject_BusinessRulesChecked
+                RemoveHandler Bo.RowCollisionFound, AddressOf BusinessObject_RowCollisionFound
+            End If
             MyBase.RemoveBusinessObject(BusinessObject, removeFromInitOnLoad)
         End Sub
 
@@ -306,6 +327,17 @@ Namespace UI.Windows.Forms
             If e.CountOfBrokenRulesTotal > 0 Then
                 Messaging.InfoBox.ErrorBox(Localization.RetrieveTextValue(BrokenRulesAlertTitleKey, BrokenRulesAlertTitle), String.Format(Localization.RetrieveTextValue(BrokenRulesAlertTextKey, BrokenRulesAlertText), e.CountOfBrokenRulesTotal), Me)
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Lets the user choose, field by field, between the local and the server value of a row
+        ''' that another user changed.
+        ''' </summary>
+        Private Sub BusinessObject_RowCollisionFound(ByVal e As Data.RowCollisionEventArgs)
+            Using Dialog As New SoftCollisionDialog
+                Dialog.Collision = e.Collision
+                e.Resolved = Dialog.ShowDialog(Me) = DialogResult.OK
+            End Using
         End Sub
 
         ''' <summary>
