@@ -393,7 +393,7 @@ Namespace UI.Windows.Forms
 
 
         <Browsable(True)> _
-        Public Property ParentContainer() As IContainerControl
+        Public Property ParentContainer() As IContainerControl Implements IInitOnFormLoad.ParentContainer
             Get
                 ' In design mode with no container set, the designer's root component is used,
                 ' unless the toolstrip itself is the root. A root that does not implement
@@ -836,20 +836,21 @@ Public Property NavigatePriorButtonTooltip() As String
 		'''  which is called when the parent form initializes this object.</remarks>
         Private Sub HandleIsDirtyChangedEvent(ByVal sender As Object, ByVal e As EventArgs)
             ' Works out the editing state from the BO's dirty flag and the RowState of its current
-            ' row. Dirty with an Added row gives Add, dirty with any other row state gives Edit,
-            ' and clean gives None. The sender must be a BusinessLayer, or CType throws.
+            ' row. Dirty with an Added row gives Add, dirty with any other row state (or with no
+            ' current row, as while a deleted row is saved) gives Edit, and clean gives None. The
+            ' sender must be a BusinessLayer, or CType throws.
             Dim currentState As BusinessEditingState = BusinessEditingState.None
 
             Dim objBO As BusinessLayer = CType(sender, BusinessLayer)
 
             'Determine the current editing state
             If objBO.IsDirty = True _
-            AndAlso objBO.CurrentRow.RowState = DataRowState.Added Then
+            AndAlso objBO.CurrentRow IsNot Nothing AndAlso objBO.CurrentRow.RowState = DataRowState.Added Then
                 'Since we are using OnQuery, we can only have one loud record at a time.  
                 'If the current row is being added, we are in the add state.
                 currentState = BusinessEditingState.Add
             ElseIf objBO.IsDirty = True _
-            AndAlso objBO.CurrentRow.RowState <> DataRowState.Added Then
+            AndAlso (objBO.CurrentRow Is Nothing OrElse objBO.CurrentRow.RowState <> DataRowState.Added) Then
                 'No rows are in the edit state, but the BO is dirty therefore the current row must be an edit
                 currentState = BusinessEditingState.Edit
             Else
