@@ -21,6 +21,8 @@ Public Class MainForm
     Friend ReadOnly Details As New ThemedDetailWindow
     Friend ReadOnly Container As New ThemedContainer
     Friend ReadOnly CollapseButton As New System.Windows.Forms.Button
+    Friend ReadOnly Customers As New BrowseDemoBO
+    Friend ReadOnly Toolbar As New MaintenanceFormToolStrip
 
     Public Sub New()
         Text = "VelmeNex StrataFrame example"
@@ -83,6 +85,17 @@ Public Class MainForm
         Controls.Add(Pages)
         Controls.Add(LinkMenu)
         Controls.Add(Header)
+
+        ' The maintenance tool strip works on the customers; its Browse button finds one.
+        If BrowseDemoBO.DatabaseAvailable Then Customers.FillAll()
+        PrimaryBusinessObject = Customers
+        Toolbar.ParentContainer = Me
+        Toolbar.AutoManageIsDirtyChangedEvent = True
+        Toolbar.BrowseDialog = BrowsePage.CreateBrowseDialog(Customers)
+        BrowsePage.ShowNavigationCaptions(Toolbar)
+        LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "customers", .Title = "Customers", .PanelManagerPageName = "BrowsePage"})
+        Pages.PageCollection.Add(New BrowsePage(Customers))
+        Controls.Add(Toolbar)
         LinkMenu.SetActiveItem(0)
     End Sub
 

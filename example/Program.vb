@@ -14,6 +14,7 @@ Public Module Program
     End Sub
 
     Private Sub SetDataSources()
+        BrowseDemoBO.PrepareDatabase()
     End Sub
 
     Private Sub InitializingApplication(ByVal e As InitializingApplicationEventArgs)

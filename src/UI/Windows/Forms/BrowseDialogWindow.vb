@@ -712,10 +712,15 @@ Namespace UI.Windows.Forms
 
         ''' <summary>
         ''' The dialog's keys: AcceptKey takes the selected row, CancelKey closes, SearchKey
-        ''' searches (or takes the selected row when the results list has the focus).
+        ''' searches (or takes the selected row when the results list has the focus); an open
+        ''' drop-down list keeps its keys.
         ''' </summary>
         Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
-            If keyData = _Browse.AcceptKey Then
+            Dim List As SWF.ComboBox = TryCast(ActiveControl, SWF.ComboBox)
+            If List IsNot Nothing AndAlso List.DroppedDown Then
+                ' The keys of an open list close it.
+                Return MyBase.ProcessCmdKey(msg, keyData)
+            ElseIf keyData = _Browse.AcceptKey Then
                 AcceptSelection()
                 Return True
             ElseIf keyData = _Browse.CancelKey Then
@@ -751,7 +756,8 @@ Namespace UI.Windows.Forms
 
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
             MyBase.OnLoad(e)
-            Dim Fields As Integer = _FieldsGroup.Height - _FieldsTable.Height + _Rows.Count * RowHeight + 8
+            PerformLayout()
+            Dim Fields As Integer = _FieldsGroup.TitleHeight + _Rows.Count * RowHeight + If(_AdvancedOptions.Visible, _AdvancedOptions.Height, 0) + 20
             Dim MainDistance As Integer = If(_Layout.SearchFieldsHeight > 0, _Layout.SearchFieldsHeight, Math.Min(Fields, _MainSplitter.Height \ 2))
             Dim LeftDistance As Integer = _LeftSplitter.Width - _Layout.InformationPanelWidth
             If _UserSettings IsNot Nothing Then
