@@ -229,6 +229,7 @@ Namespace Business
                     _CurrentDataTable = New DataTable(TableName)
                     _CurrentDataTable.Columns.AddRange(CreateTableSchema())
                     AddHandler _CurrentDataTable.ColumnChanged, AddressOf DataChanged
+                    AddHandler _CurrentDataTable.ColumnChanged, AddressOf CurrentRowColumnChanged
                     AddHandler _CurrentDataTable.RowChanged, AddressOf DataChanged
                     AddHandler _CurrentDataTable.RowDeleted, AddressOf DataChanged
                     AddHandler _CurrentDataTable.TableCleared, AddressOf DataChanged
@@ -636,13 +637,15 @@ Namespace Business
                 NewBinding.FormatString = Bindable.BindingFormat
                 NewBinding.ControlUpdateMode = Bindable.ControlSourceUpdateMode
                 Ctl.DataBindings.Add(NewBinding)
+                WatchPropertyChanged(control, True)
             End If
-            If Not Bindable.IgnoreManageUIReadOnlyState Then Bindable.BindingEditable = _EditingState <> BusinessEditingState.None
+            If Not Bindable.IgnoreManageUIReadOnlyState AndAlso Bindable.BindingEditable <> (_EditingState <> BusinessEditingState.None) Then Bindable.BindingEditable = _EditingState <> BusinessEditingState.None
         End Sub
 
         Private Sub UnbindControl(ByVal control As Object)
             Dim Ctl As Control = TryCast(control, Control)
             If Ctl Is Nothing Then Return
+            WatchPropertyChanged(control, False)
             Dim Existing As Binding = FindBinding(Ctl)
             If Existing IsNot Nothing Then Ctl.DataBindings.Remove(Existing)
         End Sub
@@ -669,7 +672,12 @@ Namespace Business
                 BindControl(Item)
                 Dim Ctl As Control = TryCast(Item, Control)
                 Dim Existing As Binding = If(Ctl Is Nothing, Nothing, FindBinding(Ctl))
-                If Existing IsNot Nothing AndAlso Existing.IsBinding Then Existing.ReadValue()
+                _ReadingIntoControls = True
+                Try
+                    If Existing IsNot Nothing AndAlso Existing.IsBinding Then Existing.ReadValue()
+                Finally
+                    _ReadingIntoControls = False
+                End Try
             Next
         End Sub
 
@@ -849,7 +857,8 @@ Namespace Business
 
         ''' <summary>
         ''' A field descriptor that reads the empty value of the field's type where the business
-        ''' object has no current row or the field is null, and writes only to a current row.
+        ''' object has no current row or the field is null, and writes only to a current row and
+        ''' only a value other than the one the field holds.
         ''' </summary>
         Private Class CurrentRowFieldDescriptor
             Inherits PropertyDescriptor
@@ -871,6 +880,9 @@ Namespace Business
 
             Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
                 If DirectCast(component, BusinessLayer).CurrentRow Is Nothing Then Return
+                ' A control that only shows the field (while the business object shows its values,
+                ' or afterwards) writes back what it read: an unchanged row stays unchanged.
+                If DirectCast(component, BusinessLayer)._ReadingIntoControls OrElse Object.Equals(GetValue(component), value) Then Return
                 _Inner.SetValue(component, value)
                 OnValueChanged(component, EventArgs.Empty)
             End Sub

@@ -50,7 +50,7 @@ Public Class CheckBox
         End Property
         Private _BindingUpdateMode As DataSourceUpdateMode = DataSourceUpdateMode.OnPropertyChanged
 
-        Private Property BindingField() As String Implements IBusinessBindable.BindingField
+        Public Property BindingField() As String Implements IBusinessBindable.BindingField
             Get
                 Return _BindingField
             End Get
@@ -137,7 +137,7 @@ Public Class CheckBox
                 MyBase.Enabled = value
             End Set
         End Property
-        Private Property BusinessObjectEvaluated() As Boolean Implements IInitializeBusinessObject.BusinessObjectEvaluated
+        Public Property BusinessObjectEvaluated() As Boolean Implements IInitializeBusinessObject.BusinessObjectEvaluated
             Get
                 Return _BusinessObjectEvaluated
             End Get
@@ -231,7 +231,7 @@ Public Class CheckBox
         End Function
 
 
-        Private Property ParentContainer() As IContainerControl Implements IInitOnFormLoad.ParentContainer
+        Public Property ParentContainer() As IContainerControl Implements IInitOnFormLoad.ParentContainer
             Get
                 ' Any failure in the lookup is ignored, and the cached value is returned, possibly
                 ' Nothing.

@@ -42,7 +42,7 @@ Namespace UI.Windows.Forms
         <System.ComponentModel.Category("StrataFrame: Framework")> _
         <System.ComponentModel.Description("Determines how the data source will be updated from the interaction with the control.")> _
         Public Shadows Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode _
-        Implements IBusinessBindable.DataSourceUpdateMode
+        Implements IBusinessBindable.BindingUpdateMode
             Get
                 Return _BindingUpdateMode
             End Get
@@ -189,7 +189,7 @@ Namespace UI.Windows.Forms
 
 #Region " IInitOnFormLoad Properties and Methods "
 
-        Public Property ControlSourceUpdateMode() As System.Windows.Forms.ControlUpdateMode Implements IInitOnFormLoad.ControlSourceUpdateMode
+        Public Property ControlSourceUpdateMode() As System.Windows.Forms.ControlUpdateMode Implements IBusinessBindable.ControlSourceUpdateMode
             Get
                 Return _ControlSourceUpdateMode
             End Get

@@ -751,7 +751,7 @@ Namespace UI.Windows.Forms
 
     <Category("StrataFrame: Framework")> _
     <Description("Determines how the data source will be updated from the interaction with the control.")> _
-    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
       Get
         Return _BindingUpdateMode
       End Get

@@ -44,7 +44,7 @@ Namespace UI.Windows.Forms
 
     <System.ComponentModel.Category("StrataFrame: Framework")>
     <System.ComponentModel.Description("Determines how the data source will be updated from the interaction with the control.")>
-    Public Property DataSourceUpdateMode() As DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
       Get
         Return Me._BindingUpdateMode
       End Get
@@ -104,7 +104,7 @@ Namespace UI.Windows.Forms
       End Set
     End Property
 
-    Public Property BindingFormat() As String Implements IBusinessBindable.Format
+    Public Property BindingFormat() As String Implements IBusinessBindable.BindingFormat
       Get
         Return Me._BindingFormat
       End Get
@@ -114,10 +114,10 @@ Namespace UI.Windows.Forms
     End Property
 
     ''' <summary>
-    ''' Editability maps onto Enabled, so setting Editable to False disables the label and greys its
+    ''' Editability maps onto Enabled, so setting BindingEditable to False disables the label and greys its
     ''' text.
     ''' </summary>
-    Public Property BindingEditable() As Boolean Implements IBusinessBindable.Editable
+    Public Property BindingEditable() As Boolean Implements IBusinessBindable.BindingEditable
       Get
         Return Me.Enabled
       End Get

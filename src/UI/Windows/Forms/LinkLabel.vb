@@ -44,7 +44,7 @@ Namespace UI.Windows.Forms
 
     <System.ComponentModel.Category("StrataFrame: Framework")>
     <System.ComponentModel.Description("Determines how the data source will be updated from the interaction with the control.")>
-    Public Property DataSourceUpdateMode() As DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
       Get
         Return Me._BindingUpdateMode
       End Get
@@ -103,7 +103,7 @@ Namespace UI.Windows.Forms
       End Set
     End Property
 
-    Public Property BindingFormat() As String Implements IBusinessBindable.Format
+    Public Property BindingFormat() As String Implements IBusinessBindable.BindingFormat
       Get
         Return Me._BindingFormat
       End Get
@@ -116,7 +116,7 @@ Namespace UI.Windows.Forms
     ''' Editability is Enabled itself, so a read-only business object can disable the link and stop
     ''' it from being clicked.
     ''' </summary>
-    Public Property BindingEditable() As Boolean Implements IBusinessBindable.Editable
+    Public Property BindingEditable() As Boolean Implements IBusinessBindable.BindingEditable
       Get
         Return Me.Enabled
       End Get

@@ -16,7 +16,7 @@ Namespace UI.Windows.Forms
     Public Class MaskedTextbox
         Inherits System.Windows.Forms.MaskedTextBox
         Implements IBusinessBindable
-        Implements ComponentModel.IInitializeBusinessObject
+        Implements IInitializeBusinessObject
         Implements UI.IThemeChangedWatcher
 
 #Region "Declarations"
@@ -124,7 +124,7 @@ Namespace UI.Windows.Forms
 
         <Category("StrataFrame: Framework"),
          Description("Determines how the data source will be updated from the interaction with the control.")>
-        Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode
+        Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
             Get
                 Return _BindingUpdateMode
             End Get

@@ -50,7 +50,7 @@ Namespace UI.Windows.Forms
 
         <Category("StrataFrame: Framework"),
          Description("Determines how the data source will be updated from the interaction with the control.")>
-        Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode
+        Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
             Get
                 Return _BindingUpdateMode
             End Get

@@ -99,7 +99,7 @@ Namespace UI.Windows.Forms
         Private _BindingUpdateMode As System.Windows.Forms.DataSourceUpdateMode = System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged
         <Category("StrataFrame: Framework"), _
         Description("Determines how the data source will be updated from the interaction with the control.")> _
-        Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode
+        Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
             Get
                 Return _BindingUpdateMode
             End Get
@@ -170,7 +170,7 @@ Namespace UI.Windows.Forms
         <Category("StrataFrame: Framework"), _
         DefaultValue(False), _
         Description("If True, the control will ignore that auto manage editing state of the business object.  The control will not be automatically enabled/disabled by the business object.")> _
-        Public Property IgnoreManageUIReadOnlyState() As Boolean
+        Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
             Get
                 Return _IgnoreManageUIReadOnlyState
             End Get

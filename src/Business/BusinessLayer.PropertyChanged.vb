@@ -1,0 +1,57 @@
+Imports System.ComponentModel
+Imports VelmeNex.StrataFrame.UI
+
+Namespace Business
+
+    Partial Public Class BusinessLayer
+
+        Private _WritingFromControl As Boolean = False
+        Private _ReadingIntoControls As Boolean = False
+
+        ''' <summary>
+        ''' Some bound controls (the radio button group, the IP control) tell of a change of their
+        ''' bound property only through INotifyPropertyChanged, which a Binding does not follow on
+        ''' every runtime. The business object follows it for them.
+        ''' </summary>
+        Private Sub WatchPropertyChanged(ByVal control As Object, ByVal watch As Boolean)
+            Dim Notifier As INotifyPropertyChanged = TryCast(control, INotifyPropertyChanged)
+            If Notifier Is Nothing Then Return
+            RemoveHandler Notifier.PropertyChanged, AddressOf BoundControl_PropertyChanged
+            If watch Then AddHandler Notifier.PropertyChanged, AddressOf BoundControl_PropertyChanged
+        End Sub
+
+        ''' <summary>
+        ''' Writes the bound property of the control to the field when the binding updates on each
+        ''' change; not while the business object itself shows its values in the controls, and not
+        ''' again while such a write is under way.
+        ''' </summary>
+        Private Sub BoundControl_PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
+            Dim Bindable As IBusinessBindable = TryCast(sender, IBusinessBindable)
+            Dim Ctl As Control = TryCast(sender, Control)
+            If Bindable Is Nothing OrElse Ctl Is Nothing OrElse _WritingFromControl OrElse _ReadingIntoControls Then Return
+            If Not String.Equals(e.PropertyName, Bindable.BindingProperty, StringComparison.OrdinalIgnoreCase) Then Return
+            Dim Existing As Binding = FindBinding(Ctl)
+            If Existing Is Nothing OrElse Not Existing.IsBinding OrElse Existing.DataSourceUpdateMode <> DataSourceUpdateMode.OnPropertyChanged Then Return
+            _WritingFromControl = True
+            Try
+                Existing.WriteValue()
+            Finally
+                _WritingFromControl = False
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' A field of the current row changed (through a control, a child form's control bound to
+        ''' this object, or code): the controls bound to that field show the new value.
+        ''' </summary>
+        Private Sub CurrentRowColumnChanged(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs)
+            If e.Row IsNot CurrentRow OrElse _ReadingIntoControls Then Return
+            For Each Item As Object In _BoundControls.ToArray()
+                Dim Bindable As IBusinessBindable = TryCast(Item, IBusinessBindable)
+                If Bindable IsNot Nothing AndAlso String.Equals(Bindable.BindingField, e.Column.ColumnName, StringComparison.OrdinalIgnoreCase) Then Refresh(Item)
+            Next
+        End Sub
+
+    End Class
+
+End Namespace
