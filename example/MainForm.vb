@@ -21,6 +21,7 @@ Public Class MainForm
     Friend ReadOnly Details As New ThemedDetailWindow
     Friend ReadOnly Container As New ThemedContainer
     Friend ReadOnly CollapseButton As New System.Windows.Forms.Button
+    Friend WithEvents Customers As New CustomerBO
 
     Public Sub New()
         Text = "VelmeNex StrataFrame example"
@@ -46,6 +47,10 @@ Public Class MainForm
         Pages.Dock = DockStyle.Fill
         Pages.PageCollection.Add(ControlsPage)
         Pages.PageCollection.Add(ContainerPage)
+        PrimaryBusinessObject = Customers
+        Customers.ParentContainer = Me
+        LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "bound", .Title = "Business object", .PanelManagerPageName = "BoundControlsPage"})
+        Pages.PageCollection.Add(New BoundControlsPage(Me))
 
         GroupTab.Text = "Group box"
         GroupTab.ParentContainer = Me
@@ -84,6 +89,10 @@ Public Class MainForm
         Controls.Add(LinkMenu)
         Controls.Add(Header)
         LinkMenu.SetActiveItem(0)
+    End Sub
+
+    Private Sub Customers_ParentFormLoading() Handles Customers.ParentFormLoading
+        Customers.FillWithSampleRows()
     End Sub
 
 End Class

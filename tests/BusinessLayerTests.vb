@@ -156,8 +156,14 @@ Public Class BusinessLayerTests
 
     <Fact>
     Public Sub BoundControlsShowTheCurrentRowWriteEditsAndFollowTheEditingState()
-        Dim Bo As PersonBO = PersonBO.Filled()
+        Dim Bo As New PersonBO
         Dim Form As New BaseForm With {.PrimaryBusinessObject = Bo}
+        Dim Loads As Integer = 0
+        AddHandler Bo.ParentFormLoading, Sub()
+                                             Loads += 1
+                                             Bo.CopyDataFrom(PersonBO.Filled(), BusinessCloneDataType.ClearAndFillFromCompleteTable)
+                                         End Sub
+        Bo.ParentContainer = Form
         Dim Name As New Textbox With {.BindingField = "p_name"}
         Dim Masked As New MaskedTextbox With {.BindingField = "p_name"}
         Dim Active As New CheckBox With {.BindingField = "p_active"}
@@ -168,22 +174,32 @@ Public Class BusinessLayerTests
         Dim Caption As New Label With {.BindingField = "p_name"}
         Dim Link As New LinkLabel With {.BindingField = "p_name"}
         Dim Box As New GroupBox With {.BindingField = "p_name"}
+#Disable Warning BC40000 ' The IP control is obsolete, and still one of the bound controls.
         Dim Ip As New IPControl With {.BindingField = "p_ip"}
+#Enable Warning BC40000
         Dim Photo As New PictureBox With {.BindingField = "p_photo"}
         Dim Bound As Control() = {Name, Masked, Active, Level, Group, Caption, Link, Box, Ip, Photo}
+        ' Bound on a page that is shown only after the form loads.
+        Dim Pages As New PanelManager With {.Dock = DockStyle.Fill}
+        Dim Page As New PanelManagerPage With {.AutoScroll = True}
+        Pages.PageCollection.Add(New PanelManagerPage)
+        Pages.PageCollection.Add(Page)
+        Form.Controls.Add(Pages)
         For Each Ctl As Control In Bound
-            Ctl.Top = Form.Controls.Count * 30
-            Form.Controls.Add(Ctl)
+            Ctl.Top = Page.Controls.Count * 30
+            Page.Controls.Add(Ctl)
             DirectCast(Ctl, IBusinessBindable).BusinessObject = Bo
         Next
         UiFoundationTests.WithShownForm(Form,
             Sub()
+                Pages.SetActivePage(Page)
                 Assert.Equal({"Ann", "Ann", "Ann", "Ann", "10.0.0.1"}, {Name.Text, Masked.Text, Caption.Text, Box.Text, Ip.IPText})
                 Assert.True(Active.Checked)
                 Assert.Equal(2D, Level.Value)
                 Assert.Equal(2, Group.Value)
                 Assert.Equal(4, Photo.Image.Width)
                 Assert.False(Bo.IsDirty)
+                Assert.Equal(1, Loads)
                 Assert.False(Name.Enabled OrElse Active.Enabled OrElse Level.Enabled OrElse Group.Enabled OrElse Ip.Enabled OrElse Photo.Enabled)
                 Bo.Edit()
                 Assert.True(Name.Enabled AndAlso Masked.Enabled AndAlso Active.Enabled AndAlso Level.Enabled AndAlso Group.Enabled AndAlso Ip.Enabled AndAlso Photo.Enabled)

@@ -637,7 +637,7 @@ Namespace Business
                 NewBinding.FormatString = Bindable.BindingFormat
                 NewBinding.ControlUpdateMode = Bindable.ControlSourceUpdateMode
                 Ctl.DataBindings.Add(NewBinding)
-                WatchPropertyChanged(control, True)
+                WatchBoundControl(control, True)
             End If
             If Not Bindable.IgnoreManageUIReadOnlyState AndAlso Bindable.BindingEditable <> (_EditingState <> BusinessEditingState.None) Then Bindable.BindingEditable = _EditingState <> BusinessEditingState.None
         End Sub
@@ -645,7 +645,7 @@ Namespace Business
         Private Sub UnbindControl(ByVal control As Object)
             Dim Ctl As Control = TryCast(control, Control)
             If Ctl Is Nothing Then Return
-            WatchPropertyChanged(control, False)
+            WatchBoundControl(control, False)
             Dim Existing As Binding = FindBinding(Ctl)
             If Existing IsNot Nothing Then Ctl.DataBindings.Remove(Existing)
         End Sub

@@ -201,7 +201,7 @@ Namespace UI.Windows.Forms
         Public Property ParentContainer As IContainerControl Implements IContainerControl.ParentContainer
 
         Public Sub AddObjectToInitOnLoad(ByVal ObjectToInit As IInitOnFormLoad) Implements IContainerControl.AddObjectToInitOnLoad
-            If Not _IgnoreObjectInitOrder Then _ObjectsToInit.Add(ObjectToInit)
+            If Not _IgnoreObjectInitOrder AndAlso Not _ObjectsToInit.Contains(ObjectToInit) Then _ObjectsToInit.Add(ObjectToInit)
         End Sub
 
         Public Sub AddObjectToPreInitOnLoad(ByVal ObjectToPreInit As IPreInitOnFormLoad) Implements IContainerControl.AddObjectToPreInitOnLoad
@@ -262,6 +262,7 @@ Namespace UI.Windows.Forms
         Public Sub New()
             _ErrorProvider.ContainerControl = Me
             AddHandler FormNavigated, Sub(e) _ErrorProvider.Clear()
+            AddHandler FormEditingStateChanged, Sub(e) If e.EditingState = BusinessEditingState.None Then _ErrorProvider.Clear()
         End Sub
 
         Public Property AutoShowDeleteConfirmation As Boolean = True

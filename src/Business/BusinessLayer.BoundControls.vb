@@ -9,15 +9,31 @@ Namespace Business
         Private _ReadingIntoControls As Boolean = False
 
         ''' <summary>
-        ''' Some bound controls (the radio button group, the IP control) tell of a change of their
-        ''' bound property only through INotifyPropertyChanged, which a Binding does not follow on
-        ''' every runtime. The business object follows it for them.
+        ''' Follows a bound control where a Binding does not on every runtime: some controls (the
+        ''' radio button group, the IP control) tell of a change of their bound property only
+        ''' through INotifyPropertyChanged; and a control placed in a container that joins its form
+        ''' later (a page shown later) finds no binding context when it is bound, so it is bound
+        ''' again when its handle is made.
         ''' </summary>
-        Private Sub WatchPropertyChanged(ByVal control As Object, ByVal watch As Boolean)
+        Private Sub WatchBoundControl(ByVal control As Object, ByVal watch As Boolean)
             Dim Notifier As INotifyPropertyChanged = TryCast(control, INotifyPropertyChanged)
-            If Notifier Is Nothing Then Return
-            RemoveHandler Notifier.PropertyChanged, AddressOf BoundControl_PropertyChanged
-            If watch Then AddHandler Notifier.PropertyChanged, AddressOf BoundControl_PropertyChanged
+            If Notifier IsNot Nothing Then RemoveHandler Notifier.PropertyChanged, AddressOf BoundControl_PropertyChanged
+            If Notifier IsNot Nothing AndAlso watch Then AddHandler Notifier.PropertyChanged, AddressOf BoundControl_PropertyChanged
+            Dim Ctl As Control = TryCast(control, Control)
+            If Ctl IsNot Nothing Then RemoveHandler Ctl.HandleCreated, AddressOf BoundControl_HandleCreated
+            If Ctl IsNot Nothing AndAlso watch Then AddHandler Ctl.HandleCreated, AddressOf BoundControl_HandleCreated
+        End Sub
+
+        ''' <summary>
+        ''' A binding that never found its binding manager is made anew, and the control shows the
+        ''' current row.
+        ''' </summary>
+        Private Sub BoundControl_HandleCreated(ByVal sender As Object, ByVal e As EventArgs)
+            Dim Ctl As Control = DirectCast(sender, Control)
+            Dim Existing As Binding = FindBinding(Ctl)
+            If Existing Is Nothing OrElse Existing.IsBinding OrElse Ctl.BindingContext Is Nothing Then Return
+            UnbindControl(Ctl)
+            Refresh(Ctl)
         End Sub
 
         ''' <summary>
