@@ -202,6 +202,7 @@ Public Class BusinessLayerTests
                 Assert.Equal(1, Loads)
                 Assert.False(Name.Enabled OrElse Active.Enabled OrElse Level.Enabled OrElse Group.Enabled OrElse Ip.Enabled OrElse Photo.Enabled)
                 Bo.Edit()
+                Page.Refresh()
                 Assert.True(Name.Enabled AndAlso Masked.Enabled AndAlso Active.Enabled AndAlso Level.Enabled AndAlso Group.Enabled AndAlso Ip.Enabled AndAlso Photo.Enabled)
                 Name.Text = "Anna"
                 Assert.Equal({"Anna", "Anna", "Anna"}, {Bo("p_name"), Caption.Text, Link.Text})

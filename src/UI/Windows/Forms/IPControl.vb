@@ -43,7 +43,7 @@ Namespace UI.Windows.Forms
 
     Private Declare Function HideCaret Lib "user32" Alias "HideCaret" (ByVal hwnd As IntPtr) As Integer
     Private Declare Function ShowCaret Lib "user32" Alias "ShowCaret" (ByVal hwnd As IntPtr) As Integer
-    Private Declare Function SetCaretPos Lib "user32" Alias "SetCaretPos" (ByVal x As Integer, ByVal y As Integer) As Integer
+    Private Declare Function NativeSetCaretPos Lib "user32" Alias "SetCaretPos" (ByVal x As Integer, ByVal y As Integer) As Integer
 
 #End Region
 
