@@ -7,13 +7,13 @@ Imports VelmeNex.StrataFrame.UI.Windows.Forms
 Public Class BrowsePage
     Inherits PanelManagerPage
 
-    Private ReadOnly _Customers As BrowseDemoBO
+    Private ReadOnly _Customers As CustomerBO
     Private _Showing As Boolean
     Private ReadOnly _Record As New System.Windows.Forms.Label With {.Location = New Point(16, 16), .AutoSize = True, .Font = New Font("Arial", 11)}
     Private ReadOnly _Name As New System.Windows.Forms.TextBox With {.Location = New Point(120, 112), .Width = 260}
     Private ReadOnly _Credit As New System.Windows.Forms.TextBox With {.Location = New Point(120, 144), .Width = 120}
 
-    Public Sub New(ByVal customers As BrowseDemoBO)
+    Public Sub New(ByVal customers As CustomerBO)
         Name = "BrowsePage"
         Dock = DockStyle.Fill
         _Customers = customers
@@ -70,7 +70,7 @@ Public Class BrowsePage
     ''' The browse dialog of the tool strip: two search fields, results by name, credit and
     ''' customer since, and CustomerInfoPanel beside them.
     ''' </summary>
-    Public Shared Function CreateBrowseDialog(ByVal customers As BrowseDemoBO) As BrowseDialog
+    Public Shared Function CreateBrowseDialog(ByVal customers As CustomerBO) As BrowseDialog
         Dim Dialog As New BrowseDialog With {
             .BusinessObjectToPopulate = customers,
             .HeaderTitle = "Find a customer",

@@ -21,7 +21,7 @@ Public Class MainForm
     Friend ReadOnly Details As New ThemedDetailWindow
     Friend ReadOnly Container As New ThemedContainer
     Friend ReadOnly CollapseButton As New System.Windows.Forms.Button
-    Friend ReadOnly Customers As New BrowseDemoBO
+    Friend WithEvents Customers As New CustomerBO
     Friend ReadOnly Toolbar As New MaintenanceFormToolStrip
 
     Public Sub New()
@@ -48,6 +48,10 @@ Public Class MainForm
         Pages.Dock = DockStyle.Fill
         Pages.PageCollection.Add(ControlsPage)
         Pages.PageCollection.Add(ContainerPage)
+        PrimaryBusinessObject = Customers
+        Customers.ParentContainer = Me
+        LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "bound", .Title = "Business object", .PanelManagerPageName = "BoundControlsPage"})
+        Pages.PageCollection.Add(New BoundControlsPage(Me))
 
         GroupTab.Text = "Group box"
         GroupTab.ParentContainer = Me
@@ -87,8 +91,7 @@ Public Class MainForm
         Controls.Add(Header)
 
         ' The maintenance tool strip works on the customers; its Browse button finds one.
-        If BrowseDemoBO.DatabaseAvailable Then Customers.FillAll()
-        PrimaryBusinessObject = Customers
+        If CustomerBO.DatabaseAvailable Then Customers.FillAll()
         Toolbar.ParentContainer = Me
         Toolbar.AutoManageIsDirtyChangedEvent = True
         Toolbar.BrowseDialog = BrowsePage.CreateBrowseDialog(Customers)

@@ -14,7 +14,7 @@ Public Module Program
     End Sub
 
     Private Sub SetDataSources()
-        BrowseDemoBO.PrepareDatabase()
+        CustomerBO.PrepareDatabase()
     End Sub
 
     Private Sub InitializingApplication(ByVal e As InitializingApplicationEventArgs)
