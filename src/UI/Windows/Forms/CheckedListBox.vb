@@ -196,7 +196,7 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal SortOrder As SortOrder)
                 _SortDirection = SortOrder
-                Dim DataSourceView As DataView = CType(MyBase.DataSource, DataView)
+                Dim DataSourceView As DataView = TryCast(MyBase.DataSource, DataView)
                 If Not DesignMode AndAlso _Sorted AndAlso DataSourceView IsNot Nothing Then
                     Select Case SortOrder
                         Case SortOrder.Ascending
@@ -291,7 +291,7 @@ Namespace UI.Windows.Forms
             End Set
         End Property
 
-        Public Property BindingProperty() As String
+        Public Property BindingProperty() As String Implements IBusinessBindable.BindingProperty
             Get
                 Return _BindingProperty
             End Get
@@ -340,11 +340,11 @@ Namespace UI.Windows.Forms
 
         Public Overloads Sub Requery()
             ' An empty parameter array lets the population code run without query parameters.
-            PopulateCombo(New Object() {})
+            IListControl_PopulateList(New Object() {})
         End Sub
 
-        Public Overloads Sub Requery(ByVal ParamArray Parameters() As Object) Implements IListControl.Requery
-            PopulateCombo(Parameters)
+        Public Overloads Sub Requery(ByVal ParamArray Parameters() As Object)
+            IListControl_PopulateList(Parameters)
         End Sub
 
         Private Sub IListControl_PopulateList(ByVal ParamArray Parameters() As Object) Implements IListControl.PopulateList
@@ -373,7 +373,7 @@ Namespace UI.Windows.Forms
         End Sub
 
         <Category("StrataFrame: Item Population"), Description("Determines how the population of the list will be handled during the form initialization.")> _
-        Public Property PopulateOnLoad() As PopulateOnLoadOptions Implements IInitOnFormLoad.PopulateOnLoad
+        Public Property PopulateOnLoad() As PopulateOnLoadOptions Implements IPopulateOnFormLoad.PopulateOnLoad
             Get
                 Return _PopulateOnLoad
             End Get
@@ -440,7 +440,7 @@ Namespace UI.Windows.Forms
             RaiseEvent ParentFormLoading()
         End Sub
 
-        Protected Sub InitializeObject()
+        Protected Sub InitializeObject() Implements IInitOnFormLoad.InitializeObject
             ' Populates on form load only when PopulateOnLoad is Populate and the control has a
             ' non-blank name.
             If _PopulateOnLoad = PopulateOnLoadOptions.Populate AndAlso Name.Trim.Length > 0 Then

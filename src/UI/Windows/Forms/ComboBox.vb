@@ -119,7 +119,7 @@ Partial Public Class ComboBox
                 "UseMultiColumns property is set to True."), _
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Visible), _
     DefaultValue("|")> _
-    Public Property ColumnSeparator() As String Implements IListControl.ColumnSeparator
+    Public Property ColumnSeparator() As String
         Get
             Return _ColumnSeparator
         End Get
@@ -143,7 +143,7 @@ Partial Public Class ComboBox
                 "down item display text."), _
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Visible), _
     DefaultValue("")> _
-    Public Property DropDownMember() As String Implements IListControl.DropDownMember
+    Public Property DropDownMember() As String
         Get
             Return _DropDownMember
         End Get
@@ -157,7 +157,7 @@ Partial Public Class ComboBox
     Description("The columns and settings associated with each column " & _
                 "when rendering multiple columns within the drop-down window."), _
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content)> _
-    Public Property Columns() As MultiColumnItemCollection Implements IListControl.Columns
+    Public Property Columns() As MultiColumnItemCollection
         Get
             Return _Columns
         End Get
@@ -171,7 +171,7 @@ Partial Public Class ComboBox
     Description("Indicates that the drop down will use multiple columns."), _
     DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Visible), _
     DefaultValue(False)> _
-    Public Property UseMultiColumns() As Boolean Implements IListControl.UseMultiColumns
+    Public Property UseMultiColumns() As Boolean
         Get
             Return _UseMultiColumns
         End Get
@@ -214,7 +214,7 @@ Partial Public Class ComboBox
     ' Added to remove ambiguity
     <Category("StrataFrame: Framework"), _
     Description("Determines how the data source will be updated from the interaction with the control.")> _
-    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
         Get
             Return _BindingUpdateMode
         End Get
@@ -418,7 +418,7 @@ Partial Public Class ComboBox
 
     '*** Added to remove ambiguity
     ' Note that this property is no longer used directly.   It now simply returns the Enabled value.
-    Public Property BindingEditable() As Boolean
+    Public Property BindingEditable() As Boolean Implements IBusinessBindable.BindingEditable
         Get
             Return Me.Enabled
         End Get
@@ -530,12 +530,12 @@ Partial Public Class ComboBox
 
     ' Added a method to implicitly call the populate combo
     Public Sub Requery()
-        PopulateCombo()
+        PopulateList()
     End Sub
 
     ' Added a method to implicitly call the populate combo
     Public Sub Requery(ByVal ParamArray Parameters() As Object)
-        PopulateCombo(Parameters)
+        PopulateList(Parameters)
     End Sub
 
     '*** This overload is needed to allow the ComboBox and its associated designer, interfaces etc. to properly act as a 

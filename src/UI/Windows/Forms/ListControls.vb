@@ -169,7 +169,7 @@ Namespace UI.Windows.Forms
 #Region " Public Properties "
 
         <Description("Determines how the data source will be updated from the interaction with the control."), Category("StrataFrame: Framework")>
-        Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.DataSourceUpdateMode
+        Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
             Get
                 Return _BindingUpdateMode
             End Get
@@ -360,13 +360,13 @@ Namespace UI.Windows.Forms
 
         Public Overloads Sub Requery()
 
-            PopulateCombo(New Object() {})
+            PopulateList(New Object() {})
 
         End Sub
 
         Public Overloads Sub Requery(ByVal ParamArray Parameters() As Object)
 
-            PopulateCombo(Parameters)
+            PopulateList(Parameters)
 
         End Sub
 
@@ -402,7 +402,7 @@ Namespace UI.Windows.Forms
 #Region " Public Properties "
 
         <Description("Determines how the population of the list will be handled during the form initialization."), Category("StrataFrame: Item Population")>
-        Public Property PopulateOnLoad() As PopulateOnLoadOptions
+        Public Property PopulateOnLoad() As PopulateOnLoadOptions Implements IPopulateOnFormLoad.PopulateOnLoad
             Get
                 Return _PopulateOnLoad
             End Get
@@ -483,7 +483,7 @@ Namespace UI.Windows.Forms
 
         End Sub
 
-        Protected Sub InitializeObject()
+        Protected Sub InitializeObject() Implements IInitOnFormLoad.InitializeObject
             ' Only the Populate option fills the list at form load. Other options leave the
             ' filling to Requery.
             If _PopulateOnLoad = PopulateOnLoadOptions.Populate Then Requery()
@@ -535,6 +535,8 @@ Namespace UI.Windows.Forms
         Private Const DISPLAY As String = "display"
         Private Const VALUE As String = "value"
         Private Const DROPDOWN As String = "dropdown"
+
+        Private Shared ReadOnly _HeldUpdateModes As New Dictionary(Of System.Windows.Forms.Binding, DataSourceUpdateMode)
 
         ''' <summary>
         ''' The control must implement IListControl and IListDataSource, or the casts throw
@@ -590,6 +592,14 @@ Namespace UI.Windows.Forms
                 theControl.DataBindings.CopyTo(_Bindings, 0)
                 theControl.DataBindings.Clear()
 
+                ' Mono leaves a removed binding attached to the control, where it would still
+                ' write the passing SelectedValue changes into the bound field, so its update
+                ' mode is held at Never until RestoreBindings puts it back.
+                For Each binding As System.Windows.Forms.Binding In _Bindings
+                    _HeldUpdateModes(binding) = binding.DataSourceUpdateMode
+                    binding.DataSourceUpdateMode = DataSourceUpdateMode.Never
+                Next
+
             Else
 
                 ' An empty array, so RestoreBindings adds nothing.
@@ -607,11 +617,19 @@ Namespace UI.Windows.Forms
 
                 For Each binding As System.Windows.Forms.Binding In Bindings
 
+                    If _HeldUpdateModes.ContainsKey(binding) Then
+                        binding.DataSourceUpdateMode = _HeldUpdateModes(binding)
+                        _HeldUpdateModes.Remove(binding)
+                    End If
+
                     ' A binding that cannot be re-added is kept out of the collection and set to
                     ' Never in both directions, so it moves no values.
                     Try
 
                         lstControl.DataBindings.Add(binding)
+                        ' Mono does not read a binding added back to its control, so the field's
+                        ' value is read into the control here.
+                        binding.ReadValue()
 
                     Catch
 
