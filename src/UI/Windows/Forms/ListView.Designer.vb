@@ -3,6 +3,15 @@ Namespace UI.Windows.Forms
 Partial Class ListView
     Inherits System.Windows.Forms.ListView
 
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Component Designer.
+        InitializeComponent()
+
+    End Sub
+
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
 
         If disposing Then

@@ -1271,7 +1271,7 @@ Namespace UI.Windows.Forms
 
 #End Region
 
-    Protected Sub InitializeObject()
+    Protected Sub InitializeObject() Implements IInitOnFormLoad.InitializeObject
 
         ' Other PopulateOnLoad options leave filling the list to the caller.
         If Me.PopulateOnLoad = PopulateOnLoadOptions.UseFormSetting Then 'Do the default initialization.
