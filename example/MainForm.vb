@@ -40,6 +40,7 @@ Public Class MainForm
         LinkMenu.LinkedPanelManager = Pages
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "controls", .Title = "Themed controls", .PanelManagerPageName = "ControlsPage"})
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "container", .Title = "Container", .PanelManagerPageName = "ContainerPage"})
+        LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "lists", .Title = "Lists", .PanelManagerPageName = "ListsPage"})
 
         ControlsPage.Name = "ControlsPage"
         ContainerPage.Name = "ContainerPage"
@@ -52,6 +53,7 @@ Public Class MainForm
         Customers.ParentContainer = Me
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "bound", .Title = "Business object", .PanelManagerPageName = "BoundControlsPage"})
         Pages.PageCollection.Add(New BoundControlsPage(Me))
+        Pages.PageCollection.Add(New ListsPage(Me))
 
         GroupTab.Text = "Group box"
         GroupTab.ParentContainer = Me

@@ -9,8 +9,6 @@ Namespace Business
     ''' </summary>
     Partial Public Class BusinessLayer
 
-        Public Event AfterSave(ByVal e As AfterSaveUndoEventArgs)
-
         ''' <summary>
         ''' Raised when a row that another user changed is saved; a handler lets the user choose
         ''' each field's value and sets Resolved.
@@ -87,8 +85,11 @@ Namespace Business
                     Pair.Key(Field.Key) = Field.Value
                 Next
             Next
+            PrimaryKeyPostPreSaveValues.Clear()
             For Each Pair As KeyValuePair(Of DataRow, Object) In NewKeys
-                Pair.Key(PrimaryKeyField) = Convert.ChangeType(Pair.Value, Pair.Key.Table.Columns(PrimaryKeyField).DataType)
+                Dim NewKey As Object = Convert.ChangeType(Pair.Value, Pair.Key.Table.Columns(PrimaryKeyField).DataType)
+                PrimaryKeyPostPreSaveValues.Add(Pair.Key(PrimaryKeyField), NewKey)
+                Pair.Key(PrimaryKeyField) = NewKey
             Next
             For Each Row As DataRow In rows
                 If Row.RowState <> DataRowState.Detached Then Row.AcceptChanges()

@@ -60,10 +60,6 @@ Namespace Data
         End Sub
     End Class
 
-    Public Class AfterSaveUndoEventArgs
-        Inherits EventArgs
-    End Class
-
     ''' <summary>
     ''' A field that the user changed while another user saved a different value.
     ''' </summary>
