@@ -79,6 +79,11 @@ Public Class ListSourceBO
         CopyDataFrom(View.ToTable(), BusinessCloneDataType.ClearAndFillFromCompleteTable)
     End Sub
 
+    ''' <summary>The rows of another business object as it shows them (for the ListView).</summary>
+    Public Sub FillFrom(ByVal source As BusinessLayer)
+        CopyDataFrom(source, BusinessCloneDataType.ClearAndFillFromDefaultView)
+    End Sub
+
     ''' <summary>
     ''' A field of the current row, for data binding.
     ''' </summary>

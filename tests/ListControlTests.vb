@@ -1,5 +1,6 @@
 Imports System.ComponentModel
 Imports VelmeNex.StrataFrame.Business
+Imports VelmeNex.StrataFrame.Messaging
 Imports VelmeNex.StrataFrame.UI
 Imports VelmeNex.StrataFrame.UI.Windows.Forms
 
@@ -62,6 +63,11 @@ Public Class ListControlTests
 
         Public Sub FillByCity(ByVal city As String)
             CopyDataFrom(New DataView(Source, "city = '" & city.Replace("'", "''") & "'", "", DataViewRowState.CurrentRows).ToTable(), BusinessCloneDataType.ClearAndFillFromCompleteTable)
+        End Sub
+
+        ''' <summary>The rows of another business object, as it shows them.</summary>
+        Public Sub FillFrom(ByVal source As BusinessLayer)
+            CopyDataFrom(source, BusinessCloneDataType.ClearAndFillFromDefaultView)
         End Sub
 
         Private Class Field
@@ -189,6 +195,97 @@ Public Class ListControlTests
         Dim Form As New Form
         Form.Controls.Add(Combo)
         UiFoundationTests.WithShownForm(Form, Sub() Assert.ThrowsAny(Of Exception)(Sub() Combo.Requery()))
+    End Sub
+
+    ''' <summary>A form that lists its parts in a ListView.</summary>
+    Public Class PartListForm
+        Inherits BaseForm
+        Friend Parts As New PartBO
+        Friend ReadOnly List As New VelmeNex.StrataFrame.UI.Windows.Forms.ListView
+        Friend ReadOnly AddButton As New Button
+        Friend ReadOnly EditButton As New Button
+        Friend ReadOnly DeleteButton As New Button
+    End Class
+
+    ''' <summary>A child form that renames the current part of its (translated) business object and closes.</summary>
+    Public Class PartChildForm
+        Inherits BaseForm
+        Friend Parts As New PartBO
+        Protected Overrides Sub OnShown(ByVal e As EventArgs)
+            MyBase.OnShown(e)
+            Parts("name") = "Drill"
+            DialogResult = DialogResult.OK
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' W4: the ListView fills from a business object method, shapes rows through RowPopulating,
+    ''' and its add and edit buttons open the child form through ChildFormDialog, requery and
+    ''' reselect; delete asks and removes.
+    ''' </summary>
+    <Fact>
+    Public Sub ListViewFillsShapesRowsAndAddsEditsAndDeletesThroughItsChildForm()
+        Dim Form As New PartListForm
+        Form.Parts.FillAll()
+        Dim List As VelmeNex.StrataFrame.UI.Windows.Forms.ListView = Form.List
+        Dim Settings As New ListViewPopulationSettings With {.BusinessObjectType = GetType(PartBO).FullName, .MethodToExecute = "FillFrom;VelmeNex.StrataFrame.Business.BusinessLayer", .ValueMember = "pk"}
+        Settings.DisplayFieldNames.AddRange({"name", "city"})
+        Settings.FormatColumns.Add(New ListViewPopulationColumn With {.FormatString = "{0} ({1})"})
+        Settings.FormatColumns.Add(New ListViewPopulationColumn With {.PopulationType = ListViewColumnPopulationType.BusinessObject})
+        List.PopulationDataSourceSettings = Settings
+        List.Columns.Add("Part")
+        List.Columns.Add("Code")
+        AddHandler List.ListPopulating, Sub(e) e.Parameters(0).Value = Form.Parts
+        AddHandler List.RowPopulating, Sub(e)
+                                           e.Values.ItemByColumnIndex(1).DisplayValue = "P" & e.BusinessObject("pk").ToString()
+                                           If e.BusinessObject("city").Equals("Rome") Then e.RowForeColor = Color.Red
+                                       End Sub
+        Dim Child As New ChildFormDialog With {.ChildForm = GetType(PartChildForm).FullName, .ParentForm = Form}
+        Child.BusinessObjectTranslations.Add(New BusinessObjectTranslationItem With {.SourceBusinessObject = "PartListForm.Parts", .DestinationBusinessObject = "PartChildForm.Parts"})
+        List.ChildForm = Child
+        List.BusinessObject = Form.Parts
+        List.AddObject = Form.AddButton
+        List.EditObject = Form.EditButton
+        List.DeleteObject = Form.DeleteButton
+        List.DeleteMessageKey = "Delete this part?"
+        List.ParentContainer = Form
+        AddHandler List.ChildFormResults, Sub(s, e) e.Requery = (e.Results = DialogResult.OK)
+        Dim Asked As New List(Of String)
+        Dim Answer As EventHandler = Sub(s, e)
+                                         Asked.Add(DirectCast(s, MessageForm).Message.Text)
+                                         DirectCast(s, MessageForm).Choose(MessageFunctionType.Yes)
+                                     End Sub
+        Form.Controls.AddRange({List, Form.AddButton, Form.EditButton, Form.DeleteButton})
+        Dim Rows = Function() List.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "/" & i.SubItems(1).Text).ToArray()
+        AddHandler MessageForm.MessageShown, Answer
+        Try
+            UiFoundationTests.WithShownForm(Form, Sub()
+                                                      Assert.Equal({"Anvil (Paris)/P1", "Bolt (Rome)/P2", "Chisel (Paris)/P3"}, Rows())
+                                                      Assert.Equal(Color.Red, List.Items(1).ForeColor)
+                                                      Assert.False(Form.EditButton.Enabled)
+                                                      List.Items(1).Selected = True
+                                                      Form.EditButton.PerformClick()
+                                                      Assert.Equal("Drill (Rome)/P2", Rows()(1))
+                                                      Assert.Equal(BusinessEditingState.Edit, Form.Parts.EditingState)
+                                                      Assert.True(List.Items(1).Selected)
+                                                      Form.AddButton.PerformClick()
+                                                      Assert.Equal("Drill ()/P-1", Rows()(3))
+                                                      Assert.True(List.Items(3).Selected)
+                                                      List.Items(0).Selected = True
+                                                      Form.DeleteButton.PerformClick()
+                                                      Assert.Equal({"Delete this part?"}, Asked.ToArray())
+                                                      Assert.Equal({"Drill (Rome)/P2", "Chisel (Paris)/P3", "Drill ()/P-1"}, Rows())
+                                                  End Sub)
+        Finally
+            RemoveHandler MessageForm.MessageShown, Answer
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ListViewReportsAnUnknownFillMethodAsAUIException()
+        Dim List As New VelmeNex.StrataFrame.UI.Windows.Forms.ListView With {.PopulationDataSourceSettings = New ListViewPopulationSettings With {.BusinessObjectType = GetType(PartBO).FullName, .MethodToExecute = "FillEverything;", .ValueMember = "pk"}}
+        Dim Failure As UIException = Assert.Throws(Of UIException)(Sub() List.Requery())
+        Assert.Contains(GetType(PartBO).FullName, Failure.Message)
     End Sub
 
 End Class
