@@ -55,7 +55,7 @@ Namespace UI.Windows.Forms
 
     <System.ComponentModel.Category("StrataFrame: Framework")>
     <System.ComponentModel.Description("Determines how the data source will be updated from the interaction with the control.")>
-    Public Property DataSourceUpdateMode As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.DataSourceUpdateMode
+    Public Property DataSourceUpdateMode As System.Windows.Forms.DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
       Get
         Return _BindingUpdateMode
       End Get

@@ -1,3 +1,4 @@
+Imports ContentAlignment = System.Drawing.ContentAlignment
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports VelmeNex.StrataFrame.Business
@@ -1372,7 +1373,7 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
      Description("If True, the control will ignore that auto manage " & _
                  "editing state of the business object.  The control will not be automatically " & _
                  "enabled/disabled by the business object.")> _
-    Public Property IgnoreManageUIReadOnlyState() As Boolean
+    Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
         Get
             Return _IgnoreManageUIReadOnlyState
         End Get

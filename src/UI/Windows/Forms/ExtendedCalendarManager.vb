@@ -502,7 +502,7 @@ Namespace UI.Windows.Forms
         Private _ParentControl As Control
 
         <Browsable(False)>
-        Public ReadOnly Property ParentForm() As BaseForm Implements IInitOnFormLoad.ParentForm
+        Public ReadOnly Property ParentForm() As BaseForm
             Get
                 Try
 

@@ -19,7 +19,7 @@ Namespace UI.Windows.Forms
 
 #Region "  Private Fields  "
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-        Friend WithEvents _ActiveRichTextControl As RichTextBox = Nothing
+        Friend WithEvents _ActiveRichTextControl As System.Windows.Forms.RichTextBox = Nothing
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Friend WithEvents _tmLostFocus As Timer = New Timer()
         ''' <summary>
@@ -42,7 +42,7 @@ Namespace UI.Windows.Forms
         ''' </summary>
         ''' <remarks></remarks>
         Sub New()
-
+            MyBase.New()
             ' This call is required by the Windows Form Designer.
             InitializeComponent()
             ' Add any initialization after the InitializeComponent() call.
@@ -113,11 +113,11 @@ Namespace UI.Windows.Forms
             "dynamically set when a rich text " & _
             "control receives focus."), _
         DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-        Public Property ActiveRichTextControl() As RichTextBox
+        Public Property ActiveRichTextControl() As System.Windows.Forms.RichTextBox
             Get
                 Return _ActiveRichTextControl
             End Get
-            Set(ByVal value As RichTextBox)
+            Set(ByVal value As System.Windows.Forms.RichTextBox)
                 ' Assigning here rewires SelectionChanged through WithEvents and refreshes the
                 ' buttons at once. It does not copy the selection's font into the combos, which
                 ' happens only on SelectionChanged.
@@ -760,7 +760,7 @@ Namespace UI.Windows.Forms
             ' The local copy holds the target while the modal dialog is open. If the lost-focus
             ' timer clears the field in the meantime, the chosen colour still reaches the box that
             ' was active at the click.
-            Dim rtb As RichTextBox = _ActiveRichTextControl
+            Dim rtb As System.Windows.Forms.RichTextBox = _ActiveRichTextControl
             If Not rtb Is Nothing Then
                 With Me._ColorDialog
                     ' The dialog opens on the selection's current colour.
@@ -810,7 +810,7 @@ Namespace UI.Windows.Forms
         Private Sub cmdPicture_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdPicture.Click
 
             ' The local copy keeps the target across the modal file dialog, as in cmdColor_Click.
-            Dim rtb As RichTextBox = _ActiveRichTextControl
+            Dim rtb As System.Windows.Forms.RichTextBox = _ActiveRichTextControl
             If Not rtb Is Nothing Then
                 If (Me.brwImage.ShowDialog = DialogResult.OK) Then
                     InsertImageIntoRTF(rtb, Me.brwImage.FileName)
@@ -994,7 +994,7 @@ Namespace UI.Windows.Forms
         ''' <param name="rtfControl">The RTF control to format.</param>
         ''' <param name="Color">The color to set the foreground of the selection to.</param>
         ''' <remarks></remarks>
-        Private Sub FormatColor(ByVal rtfControl As RichTextBox, ByVal Color As Color)
+        Private Sub FormatColor(ByVal rtfControl As System.Windows.Forms.RichTextBox, ByVal Color As Color)
 
             rtfControl.SelectionColor = Color
 
@@ -1053,7 +1053,7 @@ Namespace UI.Windows.Forms
         ''' <param name="rtfControl">The RTF Control to place our graphic</param>
         ''' <param name="imgPath">The path to the image to place in the richtext control</param>
         ''' <remarks></remarks>
-        Private Sub InsertImageIntoRTF(ByVal rtfControl As RichTextBox, ByVal imgPath As String)
+        Private Sub InsertImageIntoRTF(ByVal rtfControl As System.Windows.Forms.RichTextBox, ByVal imgPath As String)
 
             ' FromFile keeps the image file open while the bitmap exists. The picture travels
             ' through the clipboard, so whatever the user had copied is replaced even when

@@ -106,7 +106,7 @@ Public Class RichTextbox
 
     <Category("StrataFrame: Framework")> _
     <Description("Determines how the data source will be updated from the interaction with the control.")> _
-    Public Property DataSourceUpdateMode() As DataSourceUpdateMode
+    Public Property DataSourceUpdateMode() As DataSourceUpdateMode Implements IBusinessBindable.BindingUpdateMode
         Get
             Return _BindingUpdateMode
         End Get
@@ -192,7 +192,7 @@ Public Class RichTextbox
     <Category("StrataFrame: Framework")> _
     <DefaultValue(False)> _
     <Description("If True, the control will ignore that auto manage editing state of the business object.  The control will not be automatically enabled/disabled by the business object.")> _
-    Public Property IgnoreManageUIReadOnlyState() As Boolean
+    Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
         Get
             Return _IgnoreManageUIReadOnlyState
         End Get
@@ -334,7 +334,7 @@ Public Class RichTextbox
         RaisePropertyChangedEvent(Me, New PropertyChangedEventArgs("Rtf"))
     End Sub
 
-    Public Property ControlSourceUpdateMode() As System.Windows.Forms.ControlUpdateMode Implements IBusinessBindable.BindingControlSourceUpdateMode
+    Public Property ControlSourceUpdateMode() As System.Windows.Forms.ControlUpdateMode Implements IBusinessBindable.ControlSourceUpdateMode
         Get
             Return _ControlSourceUpdateMode
         End Get

@@ -212,7 +212,7 @@ Namespace UI.Windows.Forms
                     ' For example, a line starting with a tab and two spaces gives a line feed
                     ' followed by a tab and two spaces. Copying stops at the first other
                     ' character, including the line break.
-                    If c.Equals(ControlChars.Tab) OrElse c.Equals(ControlChars.Space) Then
+                    If c.Equals(ControlChars.Tab) OrElse c.Equals(" "c) Then
                         sPad &= c
                     Else
                         Exit For
@@ -1031,7 +1031,7 @@ Namespace UI.Windows.Forms
             End Set
         End Property
 
-        Public Property BindingEditable() As Boolean
+        Public Property BindingEditable() As Boolean Implements IBusinessBindable.BindingEditable
             Get
                 Return Not Me.ReadOnly
             End Get
