@@ -69,21 +69,23 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
 
 #Region " Shared "
 
-    <DllImport("user32.dll", EntryPoint:="CreateCaret")> _
+    ' The caret calls go through NativeCaret, which falls back to the Windows Forms driver's caret
+    ' where user32 is not there (Mono on Linux).
     Private Shared Sub CreateCaret(ByVal hwnd As IntPtr, ByVal bmp As Bitmap, ByVal nWidth As Int32, ByVal nHeight As Int32)
+        NativeCaret.Create(hwnd, nWidth, nHeight)
     End Sub
 
-    <DllImport("user32.dll", EntryPoint:="HideCaret")> _
-    Private Shared Function HideCaret(ByVal hwnd As IntPtr) As Boolean
-    End Function
+    Private Shared Sub HideCaret(ByVal hwnd As IntPtr)
+        NativeCaret.SetVisible(hwnd, False)
+    End Sub
 
-    <DllImport("user32.dll", EntryPoint:="ShowCaret")> _
-    Private Shared Function ShowCaret(ByVal hwnd As IntPtr) As Boolean
-    End Function
+    Private Shared Sub ShowCaret(ByVal hwnd As IntPtr)
+        NativeCaret.SetVisible(hwnd, True)
+    End Sub
 
-    <DllImport("user32.dll", EntryPoint:="SetCaretPos")> _
-    Private Shared Function SetCaretPos(ByVal x As Int32, ByVal y As Int32) As Boolean
-    End Function
+    Private Shared Sub SetCaretPos(ByVal x As Int32, ByVal y As Int32)
+        NativeCaret.SetPosition(x, y)
+    End Sub
 
     Private Sub DateBox_DateFormatOverrideChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         UpdateText()
