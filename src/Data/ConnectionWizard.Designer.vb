@@ -37,13 +37,7 @@ Partial Class ConnectionWizard
         '
         'ConnectionWizardControl
         '
-        Me.ConnectionWizardControl.AllowDragDrop = False
-        Me.ConnectionWizardControl.AllowInsertDelete = False
-        Me.ConnectionWizardControl.AllowSort = False
-        Me.ConnectionWizardControl.ControlPanel = Nothing
         Me.ConnectionWizardControl.Controls.Add(Me.ApplicationConnectionSettingsPage1)
-        Me.ConnectionWizardControl.DefaultBehaviorPermission = VelmeNex.StrataFrame.UI.BehaviorPermissionTypes.NoChange
-        Me.ConnectionWizardControl.DefaultHeaderColor = System.Drawing.Color.Empty
         Me.ConnectionWizardControl.DefaultHeaderDetailText = "Use the navigation buttons and the on-screen instructions below to connect to the" & _
             " application data sources."
         Me.ConnectionWizardControl.DefaultHeaderImage = CType(resources.GetObject("ConnectionWizardControl.DefaultHeaderImage"), System.Drawing.Image)
@@ -84,26 +78,17 @@ Partial Class ConnectionWizard
         Me.piWizard.BackgroundStyle = VelmeNex.StrataFrame.UI.ProgressIndicatorBackgroundStyle.Auto
         Me.piWizard.DescriptionBackColor = System.Drawing.SystemColors.ControlLightLight
         Me.piWizard.DescriptionHeight = 120
-        Me.piWizard.FirstVisibleItemIndex = 0
         ProgressIndicatorItem5.Description = Nothing
-        ProgressIndicatorItem5.ID = "00000000-0000-0000-0000-000000000000"
         ProgressIndicatorItem5.ItemType = VelmeNex.StrataFrame.UI.ProgressIndicatorItemType.DataItem
         ProgressIndicatorItem5.Key = "CurrentProgress"
-        ProgressIndicatorItem5.ParentID = "00000000-0000-0000-0000-000000000000"
         ProgressIndicatorItem5.Status = VelmeNex.StrataFrame.UI.ProgressIndicatorItemStatus.Default
         ProgressIndicatorItem5.Title = "Current Progress"
-        ProgressIndicatorItem5.Visible = True
-        ProgressIndicatorItem5.VisibleToParent = False
         ProgressIndicatorItem6.Description = "General settings that relate to the application connections as a whole.  These se" & _
             "ttings are used for identification purposes."
-        ProgressIndicatorItem6.ID = "00000000-0000-0000-0000-000000000000"
         ProgressIndicatorItem6.ItemType = VelmeNex.StrataFrame.UI.ProgressIndicatorItemType.Default
         ProgressIndicatorItem6.Key = "AppSettings"
-        ProgressIndicatorItem6.ParentID = "00000000-0000-0000-0000-000000000000"
         ProgressIndicatorItem6.Status = VelmeNex.StrataFrame.UI.ProgressIndicatorItemStatus.Default
         ProgressIndicatorItem6.Title = "Application Settings"
-        ProgressIndicatorItem6.Visible = True
-        ProgressIndicatorItem6.VisibleToParent = True
         Me.piWizard.ItemCollection.AddRange(New VelmeNex.StrataFrame.UI.Windows.Forms.ProgressIndicatorItem() {ProgressIndicatorItem5, ProgressIndicatorItem6})
         Me.piWizard.Location = New System.Drawing.Point(4, 5)
         Me.piWizard.Name = "piWizard"

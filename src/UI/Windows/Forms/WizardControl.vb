@@ -2193,9 +2193,10 @@ Public Class WizardControl
         End If
 
         If _PageCollection.Count > 1 Then
-            ' A page whose NavigationType is AllowBackwardsNavigation is always flagged as a
-            ' finish page. Any other page is flagged only when it is the last in the collection.
-            If Not CurrentPage.NavigationType = WizardPageNavigationType.AllowBackwardsNavigation Then
+            ' A page whose NavigationType is AllowBackwardsNavigation (the default) is flagged as a
+            ' finish page only when it is the last in the collection. Any other page is always
+            ' flagged, which lets a wizard finish early from such a page.
+            If CurrentPage.NavigationType = WizardPageNavigationType.AllowBackwardsNavigation Then
                 WizardNavigation1.SetFinishPage(_CurrentPageIndex = _PageCollection.Count - 1)
             Else
                 WizardNavigation1.SetFinishPage(True)
