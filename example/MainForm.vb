@@ -38,6 +38,7 @@ Public Class MainForm
         LinkMenu.LinkedPanelManager = Pages
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "controls", .Title = "Themed controls", .PanelManagerPageName = "ControlsPage"})
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "container", .Title = "Container", .PanelManagerPageName = "ContainerPage"})
+        LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "editors", .Title = "Editing controls", .PanelManagerPageName = "ControlsDemoPage"})
 
         ControlsPage.Name = "ControlsPage"
         ContainerPage.Name = "ContainerPage"
@@ -46,6 +47,7 @@ Public Class MainForm
         Pages.Dock = DockStyle.Fill
         Pages.PageCollection.Add(ControlsPage)
         Pages.PageCollection.Add(ContainerPage)
+        Pages.PageCollection.Add(New ControlsDemoPage)
 
         GroupTab.Text = "Group box"
         GroupTab.ParentContainer = Me

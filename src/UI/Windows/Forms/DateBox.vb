@@ -1080,6 +1080,8 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
             ' If the control has focus:
             For Each oTextItem As TextSelectionItem In oTextItems
                 If oTextItem.Selected Then
+                    ' The highlight is filled first: Mono's TextRenderer ignores the back colour.
+                    dc.FillRectangle(SystemBrushes.Highlight, New Rectangle(iStartX, TextArea.Top, oTextItem.Width, TextArea.Height))
                     TextRenderer.DrawText(dc, oTextItem.Text, Font, New Rectangle(iStartX, TextArea.Top, TextArea.Width - iStartX, TextArea.Height), SystemColors.HighlightText, SystemColors.Highlight, _ActiveTextFormatFlags)
                 Else
                     TextRenderer.DrawText(dc, oTextItem.Text, Font, New Rectangle(iStartX, TextArea.Top, TextArea.Width - iStartX, TextArea.Height), oColor, _ActiveTextFormatFlags)

@@ -536,6 +536,9 @@ Namespace UI.Windows.Forms
             ' Tab stops are first applied when the control is created. After that, the CharsPerTab
             ' setter reapplies them.
             SetSelectionTabs(_CharsPerTab)
+            ' Under Mono the rich text box drops formatting made before its window existed, so text
+            ' set earlier (as designer code does) is coloured again here.
+            ColorizeText(HighlightArea.All)
         End Sub
 
         Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)

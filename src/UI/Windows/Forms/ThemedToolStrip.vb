@@ -97,13 +97,15 @@ Namespace UI.Windows.Forms
 #End Region
 
         ''' <summary>
-        ''' Each call assigns a new renderer instance or Nothing, then repaints.
+        ''' Each call assigns a new renderer instance or the default one, then repaints.
         ''' </summary>
         Friend Sub SetRenderer()
             If _ThemeSupport = ApplicationThemeSupport.PropertyDefault AndAlso ApplicationTheme.Theme <> ApplicationThemeName.None Then
                 Renderer = New ApplicationThemeToolstripRender()
             Else
-                Renderer = Nothing
+                ' Back to the default renderer. (Setting Renderer to Nothing does this in .NET, but
+                ' under Mono it leaves the strip with no renderer, and painting throws.)
+                RenderMode = ToolStripRenderMode.ManagerRenderMode
             End If
 
             Invalidate()
@@ -130,7 +132,7 @@ Namespace UI.Windows.Forms
         Public Sub OnApplicationThemeChanged(ByVal properties As ApplicationThemeProperties) Implements IThemeChangedWatcher.OnApplicationThemeChanged
             'No theme is active -- toss.
             If ApplicationTheme.Theme = ApplicationThemeName.None Then
-                Renderer = Nothing
+                RenderMode = ToolStripRenderMode.ManagerRenderMode
                 Invalidate()
             Else
                 'Set the renderer.
