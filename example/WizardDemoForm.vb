@@ -31,13 +31,15 @@ Public Class WizardDemoForm
         AgreeBox.SetBounds(200, 30, 250, 24)
         Refused.SetBounds(200, 60, 350, 24)
         Refused.ForeColor = Color.DarkRed
+        Refused.BackColor = Color.Transparent
+        AgreeBox.BackColor = Color.Transparent
         ChoosePage.Controls.Add(AgreeBox)
         ChoosePage.Controls.Add(Refused)
 
         ConfirmPage.Name = "ConfirmPage"
         ConfirmPage.HeaderTitle = "Confirm"
         ConfirmPage.HeaderDetailText = "Step two of two: Finish, or Back to change your mind."
-        ConfirmPage.Controls.Add(New System.Windows.Forms.Label With {.Text = "All set.", .AutoSize = True, .Location = New Point(200, 30)})
+        ConfirmPage.Controls.Add(New System.Windows.Forms.Label With {.Text = "All set.", .AutoSize = True, .Location = New Point(200, 30), .BackColor = Color.Transparent})
 
         Wizard.Dock = DockStyle.Fill
         Wizard.ShowHelpButton = False
