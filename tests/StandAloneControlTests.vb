@@ -385,6 +385,26 @@ Public Class StandAloneControlTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ColorizedTextBoxColoursTheKeywordsOfItsRawText()
+#Disable Warning BC40000 ' The control is marked obsolete in favour of SyntaxEditor.
+        Dim Box As New ColorizedTextBox With {.Size = New Size(300, 80)}
+#Enable Warning BC40000
+        Box.Keywords.Add(New ColorizedKeyWords With {.Regex = New Regex("\bSELECT\b"), .ForeColor = Color.Red})
+        Dim Changed As Integer = 0
+        AddHandler Box.PropertyChanged, Sub(s, e) Changed += 1
+        UiFoundationTests.WithShownForm(NewForm(Box),
+            Sub()
+                Box.RawText = "SELECT a FROM b"
+                Box.Select(0, 6)
+                Assert.Equal(Color.Red.ToArgb(), Box.SelectionColor.ToArgb())
+                Box.Select(7, 1)
+                Assert.NotEqual(Color.Red.ToArgb(), Box.SelectionColor.ToArgb())
+                Assert.StartsWith("SELECT a FROM b", Box.RawText)
+                Assert.True(Changed > 0)
+            End Sub)
+    End Sub
+
 #End Region
 
 #Region " W18 tab order "

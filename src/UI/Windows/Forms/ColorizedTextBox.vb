@@ -126,12 +126,13 @@ Namespace UI.Windows.Forms
     Public Property RawText() As String
       Get
         ' RawText is read from the scratch box, which is refreshed only when ColorizeText runs, so
-        ' it holds the text as of the last colorize and not keystrokes since then.
-        Me._Box.SelectAll()
+        ' it holds the text as of the last colorize and not keystrokes since then. The scratch box
+        ' is selected by range: under Mono, SelectAll selects nothing once Rtf has been loaded.
+        Me._Box.Select(0, Me._Box.TextLength)
         Return Me._Box.SelectedText
       End Get
       Set(ByVal Value As String)
-        Me._Box.SelectAll()
+        Me._Box.Select(0, Me._Box.TextLength)
         ' An equal value does nothing, so no re-colorize and no PropertyChanged. This keeps a
         ' binding write-back from looping.
         If Not Me._Box.SelectedText.Equals(Value) Then
@@ -165,7 +166,7 @@ Namespace UI.Windows.Forms
       Dim chgChanges As FormattingChange() = CreateChanges()
 
       ' Reset the formatting of the whole text
-      Me._Box.SelectAll()
+      Me._Box.Select(0, Me._Box.TextLength)
       Me._Box.SelectionColor = Me.ForeColor
       Me._Box.SelectionBackColor = Me.BackColor
       Me._Box.SelectionFont = Me.Font
@@ -191,7 +192,7 @@ Namespace UI.Windows.Forms
 
     Private Function CreateChanges() As FormattingChange()
       Dim lsChanges As New List(Of FormattingChange)
-      Me._Box.SelectAll()
+      Me._Box.Select(0, Me._Box.TextLength)
       ' Regex indices are taken against this plain text and then used as selection indices in the
       ' same box, so the two must come from the same content.
       Dim strText As String = Me._Box.SelectedText
