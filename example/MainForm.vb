@@ -41,6 +41,7 @@ Public Class MainForm
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "controls", .Title = "Themed controls", .PanelManagerPageName = "ControlsPage"})
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "container", .Title = "Container", .PanelManagerPageName = "ContainerPage"})
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "lists", .Title = "Lists", .PanelManagerPageName = "ListsPage"})
+        LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "editors", .Title = "Editing controls", .PanelManagerPageName = "ControlsDemoPage"})
 
         ControlsPage.Name = "ControlsPage"
         ContainerPage.Name = "ContainerPage"
@@ -54,6 +55,7 @@ Public Class MainForm
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "bound", .Title = "Business object", .PanelManagerPageName = "BoundControlsPage"})
         Pages.PageCollection.Add(New BoundControlsPage(Me))
         Pages.PageCollection.Add(New ListsPage(Me))
+        Pages.PageCollection.Add(New ControlsDemoPage)
 
         GroupTab.Text = "Group box"
         GroupTab.ParentContainer = Me

@@ -1,3 +1,4 @@
+Imports ContentAlignment = System.Drawing.ContentAlignment
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports VelmeNex.StrataFrame.Business
@@ -68,21 +69,23 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
 
 #Region " Shared "
 
-    <DllImport("user32.dll", EntryPoint:="CreateCaret")> _
+    ' The caret calls go through NativeCaret, which falls back to the Windows Forms driver's caret
+    ' where user32 is not there (Mono on Linux).
     Private Shared Sub CreateCaret(ByVal hwnd As IntPtr, ByVal bmp As Bitmap, ByVal nWidth As Int32, ByVal nHeight As Int32)
+        NativeCaret.Create(hwnd, nWidth, nHeight)
     End Sub
 
-    <DllImport("user32.dll", EntryPoint:="HideCaret")> _
-    Private Shared Function HideCaret(ByVal hwnd As IntPtr) As Boolean
-    End Function
+    Private Shared Sub HideCaret(ByVal hwnd As IntPtr)
+        NativeCaret.SetVisible(hwnd, False)
+    End Sub
 
-    <DllImport("user32.dll", EntryPoint:="ShowCaret")> _
-    Private Shared Function ShowCaret(ByVal hwnd As IntPtr) As Boolean
-    End Function
+    Private Shared Sub ShowCaret(ByVal hwnd As IntPtr)
+        NativeCaret.SetVisible(hwnd, True)
+    End Sub
 
-    <DllImport("user32.dll", EntryPoint:="SetCaretPos")> _
-    Private Shared Function SetCaretPos(ByVal x As Int32, ByVal y As Int32) As Boolean
-    End Function
+    Private Shared Sub SetCaretPos(ByVal x As Int32, ByVal y As Int32)
+        NativeCaret.SetPosition(x, y)
+    End Sub
 
     Private Sub DateBox_DateFormatOverrideChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         UpdateText()
@@ -1077,6 +1080,8 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
             ' If the control has focus:
             For Each oTextItem As TextSelectionItem In oTextItems
                 If oTextItem.Selected Then
+                    ' The highlight is filled first: Mono's TextRenderer ignores the back colour.
+                    dc.FillRectangle(SystemBrushes.Highlight, New Rectangle(iStartX, TextArea.Top, oTextItem.Width, TextArea.Height))
                     TextRenderer.DrawText(dc, oTextItem.Text, Font, New Rectangle(iStartX, TextArea.Top, TextArea.Width - iStartX, TextArea.Height), SystemColors.HighlightText, SystemColors.Highlight, _ActiveTextFormatFlags)
                 Else
                     TextRenderer.DrawText(dc, oTextItem.Text, Font, New Rectangle(iStartX, TextArea.Top, TextArea.Width - iStartX, TextArea.Height), oColor, _ActiveTextFormatFlags)
@@ -1372,7 +1377,7 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
      Description("If True, the control will ignore that auto manage " & _
                  "editing state of the business object.  The control will not be automatically " & _
                  "enabled/disabled by the business object.")> _
-    Public Property IgnoreManageUIReadOnlyState() As Boolean
+    Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
         Get
             Return _IgnoreManageUIReadOnlyState
         End Get

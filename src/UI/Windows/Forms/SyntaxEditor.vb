@@ -212,7 +212,7 @@ Namespace UI.Windows.Forms
                     ' For example, a line starting with a tab and two spaces gives a line feed
                     ' followed by a tab and two spaces. Copying stops at the first other
                     ' character, including the line break.
-                    If c.Equals(ControlChars.Tab) OrElse c.Equals(ControlChars.Space) Then
+                    If c.Equals(ControlChars.Tab) OrElse c.Equals(" "c) Then
                         sPad &= c
                     Else
                         Exit For
@@ -536,6 +536,9 @@ Namespace UI.Windows.Forms
             ' Tab stops are first applied when the control is created. After that, the CharsPerTab
             ' setter reapplies them.
             SetSelectionTabs(_CharsPerTab)
+            ' Under Mono the rich text box drops formatting made before its window existed, so text
+            ' set earlier (as designer code does) is coloured again here.
+            ColorizeText(HighlightArea.All)
         End Sub
 
         Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
@@ -1031,7 +1034,7 @@ Namespace UI.Windows.Forms
             End Set
         End Property
 
-        Public Property BindingEditable() As Boolean
+        Public Property BindingEditable() As Boolean Implements IBusinessBindable.BindingEditable
             Get
                 Return Not Me.ReadOnly
             End Get
