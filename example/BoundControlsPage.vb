@@ -12,6 +12,7 @@ Public Class BoundControlsPage
     Friend ReadOnly ActiveBox As New CheckBox With {.BindingField = "cust_active", .Text = "Active"}
     Friend ReadOnly CreditBox As New NumericUpDown With {.BindingField = "cust_credit", .Maximum = 100000, .DecimalPlaces = 2}
     Friend ReadOnly TypeGroup As New RadioButtonGroup With {.BindingField = "cust_type"}
+    Friend ReadOnly SinceBox As New DateBox With {.BindingField = "cust_since", .Width = 120}
     Friend ReadOnly NameShown As New Label With {.BindingField = "cust_name", .AutoSize = True}
     Friend ReadOnly Position As New System.Windows.Forms.Label With {.AutoSize = True}
     Private ReadOnly ChildDialog As New ChildFormDialog With {.ChildForm = GetType(CustomerChildForm).FullName}
@@ -24,9 +25,9 @@ Public Class BoundControlsPage
         TypeGroup.Size = New Size(220, 24)
         Dim Row As Integer = 16
         For Each Item As KeyValuePair(Of String, Control) In New Dictionary(Of String, Control) From {
-                {"Name", NameBox}, {"", ActiveBox}, {"Credit limit", CreditBox}, {"Type", TypeGroup}, {"Name in the business object:", NameShown}}
+                {"Name", NameBox}, {"", ActiveBox}, {"Credit limit", CreditBox}, {"Type", TypeGroup}, {"Customer since", SinceBox}, {"Name in the business object:", NameShown}}
             Controls.Add(New System.Windows.Forms.Label With {.Text = Item.Key, .AutoSize = True, .Location = New Point(16, Row + 3), .BackColor = Color.Transparent})
-            If Item.Value IsNot NameBox AndAlso Item.Value IsNot CreditBox Then Item.Value.BackColor = Color.Transparent
+            If Item.Value IsNot NameBox AndAlso Item.Value IsNot CreditBox AndAlso Item.Value IsNot SinceBox Then Item.Value.BackColor = Color.Transparent
             Item.Value.Location = New Point(If(Item.Value Is NameShown, 200, 110), Row + If(Item.Value Is NameShown, 3, 0))
             If Item.Value Is NameBox OrElse Item.Value Is CreditBox Then Item.Value.Width = 220
             Controls.Add(Item.Value)
