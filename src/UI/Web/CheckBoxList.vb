@@ -154,14 +154,14 @@ Namespace UI.Web
           ' direction.
           If _Sorted AndAlso CType(DataSource, DataView) IsNot Nothing Then
             Select Case Value
-              Case Windows.Forms.SortOrder.Ascending
+              Case Global.System.Windows.Forms.SortOrder.Ascending
                 ' The sort expression is built from DataTextField. For DataTextField "Name",
                 ' ascending gives "Name" and descending gives "Name DESC". Items that are already
                 ' bound keep their order until the next DataBind.
                 CType(DataSource, DataView).Sort = DataTextField
-              Case Windows.Forms.SortOrder.Descending
+              Case Global.System.Windows.Forms.SortOrder.Descending
                 CType(DataSource, DataView).Sort = DataTextField & " DESC"
-              Case Windows.Forms.SortOrder.None
+              Case Global.System.Windows.Forms.SortOrder.None
                 ' An empty expression removes the view's sort, so rows come back in the underlying
                 ' table's order.
                 CType(DataSource, DataView).Sort = ""

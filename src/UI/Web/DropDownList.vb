@@ -18,6 +18,16 @@ Namespace UI.Web
     Inherits WebControls.DropDownList
     Implements IWebBusinessBindable, IWebListControl
 
+    ''' <summary>
+    ''' Raised before the list fills itself through a business object method whose parameter
+    ''' values the caller did not give; handlers set them in e.Parameters.
+    ''' </summary>
+    Public Event ListPopulating(e As ListPopulatingEventArgs) Implements IWebListControl.ListPopulating
+
+    Friend Sub RaiseListPopulatingEvent(e As ListPopulatingEventArgs) Implements IWebListControl.RaiseListPopulatingEvent
+      RaiseEvent ListPopulating(e)
+    End Sub
+
 #Region "IWebBusinessBindable Implementation"
 
     ''' <summary>
@@ -227,14 +237,14 @@ Namespace UI.Web
           ' it.
           If _Sorted AndAlso CType(DataSource, DataView) IsNot Nothing Then
             Select Case Value
-              Case Windows.Forms.SortOrder.Ascending
+              Case Global.System.Windows.Forms.SortOrder.Ascending
                 ' The sort expression comes from DataTextField. With DataTextField "Name",
                 ' ascending gives "Name" and descending gives "Name DESC". Bound Items keep their
                 ' order until DataBind runs again.
                 CType(DataSource, DataView).Sort = DataTextField
-              Case Windows.Forms.SortOrder.Descending
+              Case Global.System.Windows.Forms.SortOrder.Descending
                 CType(DataSource, DataView).Sort = DataTextField & " DESC"
-              Case Windows.Forms.SortOrder.None
+              Case Global.System.Windows.Forms.SortOrder.None
                 ' An empty expression clears the view's sort, leaving rows in the table's own
                 ' order.
                 CType(DataSource, DataView).Sort = ""

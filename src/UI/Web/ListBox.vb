@@ -3,7 +3,6 @@ Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports MS = Microsoft.VisualBasic.CompilerServices
 Imports VelmeNex.StrataFrame.Tools
 
 Namespace UI.Web
@@ -344,7 +343,7 @@ Namespace UI.Web
         PopulateList()
     End Sub
 
-    Sub Requery(ByVal ParamArray Parameters() As Object) Implements IWebListControl.Requery
+    Sub Requery(ByVal ParamArray Parameters() As Object)
         PopulateList(Parameters)
     End Sub
 

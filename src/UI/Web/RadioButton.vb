@@ -43,7 +43,7 @@ Namespace UI.Web
 
 #Region " IBusinessBindable "
 
-        Public Property BindingField() As String Implements IBusinessBindable.BindingField
+        Public Property BindingField() As String Implements IWebBusinessBindable.BindingField
             Get
                 Return _BindingField
             End Get
@@ -52,7 +52,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property BindingProperty() As String Implements IBusinessBindable.BindingProperty
+        Public Property BindingProperty() As String Implements IWebBusinessBindable.BindingProperty
             Get
                 Return _BindingProperty
             End Get
@@ -61,7 +61,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property BindingFormat() As String Implements IBusinessBindable.BindingFormat
+        Public Property BindingFormat() As String Implements IWebBusinessBindable.BindingFormat
             Get
                 Return _BindingFormat
             End Get
@@ -70,7 +70,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property BusinessObjectName() As String Implements IBusinessBindable.BusinessObjectName
+        Public Property BusinessObjectName() As String Implements IWebBusinessBindable.BusinessObjectName
             Get
                 Return _BusinessObjectName
             End Get
@@ -79,7 +79,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
+        Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IWebBusinessBindable.IgnoreManageUIReadOnlyState
             Get
                 Return _IgnoreManageUIReadOnlyState
             End Get
@@ -93,7 +93,7 @@ Namespace UI.Web
         ''' </summary>
         <Category("StrataFrame: Data Binding"), _
           Description("Determines the direction(s) databinding occurs.")> _
-        Public Property BindingDirection() As VelmeNex.StrataFrame.UI.BindingDirections Implements IBusinessBindable.BindingDirection
+        Public Property BindingDirection() As VelmeNex.StrataFrame.UI.BindingDirections Implements IWebBusinessBindable.BindingDirection
             Get
                 Return _BindingDirection
             End Get

@@ -318,7 +318,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property ErrorMessage() As String Implements IBusinessBindable.ErrorMessage
+        Public Property ErrorMessage() As String Implements IWebBusinessBindable.ErrorMessage
             Get
                 Return _ErrorMessage
             End Get
@@ -327,7 +327,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property InError() As Boolean Implements IBusinessBindable.InError
+        Public Property InError() As Boolean Implements IWebBusinessBindable.InError
             Get
                 Return _InError
             End Get
@@ -339,7 +339,7 @@ Namespace UI.Web
         ''' <summary>
         ''' Only the single BindingProperty is bound.
         ''' </summary>
-        Public ReadOnly Property HasAdditionalBindings() As Boolean Implements IBusinessBindable.HasAdditionalBindings
+        Public ReadOnly Property HasAdditionalBindings() As Boolean Implements IWebBusinessBindable.HasAdditionalBindings
             Get
                 Return False
             End Get

@@ -104,7 +104,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property ErrorMessage() As String Implements IBusinessBindable.ErrorMessage
+        Public Property ErrorMessage() As String Implements IWebBusinessBindable.ErrorMessage
             Get
                 Return _ErrorMessage
             End Get
@@ -113,7 +113,7 @@ Namespace UI.Web
             End Set
         End Property
 
-        Public Property InError() As Boolean Implements IBusinessBindable.InError
+        Public Property InError() As Boolean Implements IWebBusinessBindable.InError
             Get
                 Return _InError
             End Get
@@ -125,7 +125,7 @@ Namespace UI.Web
         ''' <summary>
         ''' Only the one BindingProperty is bound.
         ''' </summary>
-        Public ReadOnly Property HasAdditionalBindings() As Boolean Implements IBusinessBindable.HasAdditionalBindings
+        Public ReadOnly Property HasAdditionalBindings() As Boolean Implements IWebBusinessBindable.HasAdditionalBindings
             Get
                 Return False
             End Get

@@ -63,7 +63,7 @@ Public Class WebListControl
                     ' parameter types. Without a semicolon the second part is missing and this
                     ' line throws. "FillAll;" gives no types and selects the parameterless
                     ' overload.
-                    CSV_Types = .MethodToExecute.Split(";")(1).Split(",", StringSplitOptions.RemoveEmptyEntries)
+                    CSV_Types = .MethodToExecute.Split(";")(1).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                     methodName = .MethodToExecute.Split(";")(0)
                     If CSV_Types.Length > 0 Then
                         e = New ListPopulatingEventArgs
