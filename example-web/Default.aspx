@@ -30,6 +30,9 @@
         <table class="form">
             <tr><td>Name</td><td><sf:TextBox ID="txtName" runat="server" BusinessObjectName="Customers" BindingField="name" Width="220px" /></td></tr>
             <tr><td>E-mail</td><td><sf:TextBox ID="txtEmail" runat="server" BusinessObjectName="Customers" BindingField="email" Width="220px" /></td></tr>
+            <tr><td></td><td><sf:HyperLink ID="lnkEmail" runat="server" BusinessObjectName="Customers" BindingField="email" BindingFormat="write to {0}" BindingDirection="BoToUi">
+                    <AdditionalBindings><sf:WebBinding BusinessObjectName="Customers" BindingField="email" BindingProperty="NavigateUrl" BindingFormat="mailto:{0}" /></AdditionalBindings>
+                </sf:HyperLink></td></tr>
             <tr><td>Credit</td><td><sf:TextBox ID="txtCredit" runat="server" BusinessObjectName="Customers" BindingField="credit" BindingFormat="0.00" Width="100px" /></td></tr>
             <tr><td>Active</td><td><sf:CheckBox ID="chkActive" runat="server" BusinessObjectName="Customers" BindingField="active" Text="Active customer" /></td></tr>
             <tr><td>Level</td><td><sf:DropDownList ID="ddlLevel" runat="server" BusinessObjectName="Customers" BindingField="level" PopulationType="Enum" PopulationEnumName="ExampleWeb.CustomerLevel" EnumSeparatePascalCase="true" SortDirection="None" /></td></tr>

@@ -14,13 +14,15 @@ Namespace Business
 
         ''' <summary>
         ''' Shows the current row's field in the control through its own binding; marks the control
-        ''' in error with the message of the latest broken rule on its field (or clears it), and
-        ''' makes it editable only while the object is adding or editing, unless the control
-        ''' ignores the editing state.
+        ''' in error with the message of the latest broken rule on its field (or clears it) where
+        ''' the control writes the field (a control that only shows it stays clear), and makes it
+        ''' editable only while the object is adding or editing, unless the control ignores the
+        ''' editing state.
         ''' </summary>
         Public Sub BindDataToWebControlPrimary(ByVal control As IWebBusinessBindable)
             BindDataToWebControl(control, control)
-            Dim Rule As BrokenRule = BrokenRules.LastOrDefault(Function(r) String.Equals(r.FieldName, control.BindingField, StringComparison.OrdinalIgnoreCase))
+            Dim Rule As BrokenRule = Nothing
+            If (control.BindingDirection And BindingDirections.UiToBo) <> 0 Then Rule = BrokenRules.LastOrDefault(Function(r) String.Equals(r.FieldName, control.BindingField, StringComparison.OrdinalIgnoreCase))
             control.InError = Rule IsNot Nothing
             control.ErrorMessage = If(Rule Is Nothing, "", Rule.Description)
             If Not control.IgnoreManageUIReadOnlyState Then control.BindingEditable = _EditingState <> BusinessEditingState.None

@@ -82,6 +82,14 @@ Namespace UI
         ReadOnly Property AdditionalBindings() As WebBindingCollection
     End Interface
 
+    Public Class WebBindingCollection
+        Inherits System.Collections.ObjectModel.Collection(Of IWebBinding)
+    End Class
+
+End Namespace
+
+Namespace UI.Web
+
     ''' <summary>
     ''' An additional binding of a web control: another of its properties bound to a field, written
     ''' in markup as an item of the control's AdditionalBindings.
@@ -94,10 +102,6 @@ Namespace UI
         Public Property BindingFormat As String = "" Implements IWebBinding.BindingFormat
         Public Property BusinessObjectName As String = "" Implements IWebBinding.BusinessObjectName
         Public Property BindingDirection As BindingDirections = BindingDirections.BoToUi Implements IWebBinding.BindingDirection
-    End Class
-
-    Public Class WebBindingCollection
-        Inherits System.Collections.ObjectModel.Collection(Of IWebBinding)
     End Class
 
 End Namespace
