@@ -53,9 +53,13 @@ port=$(free_port "${WEB_PORT:-8089}")
 fcgi=$(free_port $((port + 1000)))
 
 # Mono's FastCGI server runs the ASP.NET application "/" from example-web/.
-(cd "$site" && MONO_IOMAP=all setsid fastcgi-mono-server4 --applications="/:$site" \
+cd "$site"
+MONO_IOMAP=all nohup fastcgi-mono-server4 --applications="/:$site" \
     --socket="tcp:127.0.0.1:$fcgi" --printlog --loglevels=Standard \
-    >"$run/fastcgi.log" 2>&1 < /dev/null & echo $! > "$run/fastcgi.pid")
+    >"$run/fastcgi.log" 2>&1 < /dev/null &
+echo $! > "$run/fastcgi.pid"
+cd - >/dev/null
+for _ in $(seq 1 60); do (echo > "/dev/tcp/127.0.0.1/$fcgi") 2>/dev/null && break; sleep 0.5; done
 
 mkdir -p "$run/temp"
 cat > "$run/nginx.conf" <<EOF

@@ -212,6 +212,7 @@ Namespace Business
             Private ReadOnly _Snapshot As Boolean
             Private ReadOnly _AutoDispose As Boolean
             Private ReadOnly _Items As New List(Of WebRowItem)
+            Private _Properties As PropertyDescriptorCollection
             Private _Rows As List(Of DataRow)
             Private _Index As Integer = -1
             Private _Current As WebRowItem
@@ -230,6 +231,7 @@ Namespace Business
 
             Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
                 If _Snapshot AndAlso _Rows Is Nothing Then _Rows = _Owner.View.Cast(Of DataRowView).Select(Function(r) r.Row).ToList()
+                If _Properties Is Nothing Then _Properties = WebRowItem.PropertiesOf(_Owner)
                 _Index += 1
                 Dim Count As Integer = If(_Snapshot, _Rows.Count, _Owner.View.Count)
                 If _Index >= Count Then
@@ -237,7 +239,7 @@ Namespace Business
                     If _AutoDispose Then ReleaseItems()
                     Return False
                 End If
-                _Current = New WebRowItem(_Owner, If(_Snapshot, _Rows(_Index), _Owner.View(_Index).Row))
+                _Current = New WebRowItem(_Owner, If(_Snapshot, _Rows(_Index), _Owner.View(_Index).Row), _Properties)
                 If _AutoDispose Then _Items.Add(_Current)
                 Return True
             End Function
@@ -269,10 +271,12 @@ Namespace Business
 
             Private _Owner As BusinessLayer
             Private _Row As DataRow
+            Private ReadOnly _Properties As PropertyDescriptorCollection
 
-            Public Sub New(ByVal owner As BusinessLayer, ByVal row As DataRow)
+            Public Sub New(ByVal owner As BusinessLayer, ByVal row As DataRow, ByVal properties As PropertyDescriptorCollection)
                 _Owner = owner
                 _Row = row
+                _Properties = properties
             End Sub
 
             Public Sub Release()
@@ -295,13 +299,20 @@ Namespace Business
             End Function
 
             Public Function GetProperties() As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
+                Return _Properties
+            End Function
+
+            ''' <summary>
+            ''' The properties of the object's items: the object's own, and one per column that no
+            ''' property of the object stands for.
+            ''' </summary>
+            Public Shared Function PropertiesOf(ByVal owner As BusinessLayer) As PropertyDescriptorCollection
                 Dim Result As New List(Of PropertyDescriptor)
-                If _Owner Is Nothing Then Return New PropertyDescriptorCollection(Result.ToArray())
-                For Each Descriptor As PropertyDescriptor In _Owner.GetProperties()
+                For Each Descriptor As PropertyDescriptor In owner.GetProperties()
                     Result.Add(New WebRowPropertyDescriptor(Descriptor.Name, Descriptor.PropertyType, Descriptor.IsReadOnly,
                                                             Function(bo) Descriptor.GetValue(bo), Sub(bo, value) Descriptor.SetValue(bo, value)))
                 Next
-                For Each Column As DataColumn In _Owner.CurrentDataTable.Columns
+                For Each Column As DataColumn In owner.CurrentDataTable.Columns
                     Dim Name As String = Column.ColumnName
                     If Not Result.Any(Function(d) String.Equals(d.Name, Name, StringComparison.OrdinalIgnoreCase)) Then
                         Result.Add(New WebRowPropertyDescriptor(Name, Column.DataType, Column.ReadOnly,

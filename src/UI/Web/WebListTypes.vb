@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
+Imports VelmeNex.StrataFrame.UI.Web
 
 Namespace UI
 
@@ -38,6 +39,10 @@ Namespace UI
         Sub ResetPopulationType()
     End Interface
 
+End Namespace
+
+Namespace UI.Web
+
     ''' <summary>
     ''' How a web list control fills itself from a business object: MethodToExecute
     ''' ("MethodName;Type1,Type2", the parameter types after the semicolon) fills a new instance of
@@ -58,7 +63,7 @@ Namespace UI
     ''' BusinessObjectType, as for WebListPopulationSettings, and each row shows the FormatColumns,
     ''' whose format strings index the DisplayFieldNames.
     ''' </summary>
-    <TypeConverter(GetType(ExpandableObjectConverter)), ParseChildren(True)>
+    <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Class WebListViewPopulationSettings
         Public Property BusinessObjectType As String = ""
         Public Property MethodToExecute As String = ""
