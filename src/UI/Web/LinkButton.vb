@@ -3,7 +3,6 @@ Imports System.ComponentModel
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 
-
 Namespace UI.Web
 
 ''' <summary>
