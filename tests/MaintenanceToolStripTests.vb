@@ -65,7 +65,18 @@ Public Class MaintenanceToolStripTests
                                                    Click(Strip, "cmdUndo")
                                                    Assert.Equal(1, Bo("person_age"))
                                                    Assert.Equal("New,Edit,Delete,First,Prior", Enabled(Strip))
-                                                   Click(Strip, "cmdDelete")
+                                                   Dim Asked As Integer = 0
+                                                   Dim Answer As EventHandler = Sub(sender, e)
+                                                                                    Asked += 1
+                                                                                    DirectCast(sender, VelmeNex.StrataFrame.Messaging.MessageForm).Choose(VelmeNex.StrataFrame.Messaging.MessageFunctionType.Yes)
+                                                                                End Sub
+                                                   AddHandler VelmeNex.StrataFrame.Messaging.MessageForm.MessageShown, Answer
+                                                   Try
+                                                       Click(Strip, "cmdDelete")
+                                                   Finally
+                                                       RemoveHandler VelmeNex.StrataFrame.Messaging.MessageForm.MessageShown, Answer
+                                                   End Try
+                                                   Assert.Equal(1, Asked)
                                                    Assert.Equal("First", Bo("person_name"))
                                                End Sub)
         Assert.Equal(1L, CLng(DataAccessTests.Execute("SELECT COUNT(*) FROM browse_people WHERE person_city = @c", New Microsoft.Data.SqlClient.SqlParameter("@c", City))))

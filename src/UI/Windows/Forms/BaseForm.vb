@@ -154,11 +154,11 @@ Namespace UI.Windows.Forms
         End Sub
 
         ''' <summary>
-        ''' Deletes the current record of the form's delete business objects, after the user
-        ''' agrees when showPrompt is True; saveImmediately writes the deletion at once.
+        ''' Deletes the current record of the form's delete business objects once the user agrees
+        ''' (ConfirmDelete); saveImmediately writes the deletion at once.
         ''' </summary>
         Public Function Delete(Optional ByVal showPrompt As Boolean = True, Optional ByVal saveImmediately As Boolean = False) As Boolean
-            If showPrompt AndAlso Not ConfirmDelete() Then Return False
+            If Not ConfirmDelete(showPrompt) Then Return False
             For Each Bo As BusinessLayer In GetListOfDeleteBOs()
                 If Bo.Count > 0 Then Bo.DeleteCurrentRow(Not saveImmediately)
             Next
@@ -168,7 +168,7 @@ Namespace UI.Windows.Forms
         ''' <summary>
         ''' Asks the user to confirm a deletion; a form without prompts returns True.
         ''' </summary>
-        Protected Overridable Function ConfirmDelete() As Boolean
+        Protected Overridable Function ConfirmDelete(ByVal showPrompt As Boolean) As Boolean
             Return True
         End Function
 
@@ -342,10 +342,11 @@ Namespace UI.Windows.Forms
         End Sub
 
         ''' <summary>
-        ''' Asks the user to confirm the deletion when AutoShowDeleteConfirmation is True.
+        ''' Asks the user to confirm the deletion when the caller asks for a prompt or
+        ''' AutoShowDeleteConfirmation is True.
         ''' </summary>
-        Protected Overrides Function ConfirmDelete() As Boolean
-            If Not AutoShowDeleteConfirmation Then Return True
+        Protected Overrides Function ConfirmDelete(ByVal showPrompt As Boolean) As Boolean
+            If Not showPrompt AndAlso Not AutoShowDeleteConfirmation Then Return True
             Dim Question As New Messaging.MessageItem With {
                 .Title = Localization.RetrieveTextValue("UI_DeleteRecordTitle", "Delete Record"),
                 .Text = Localization.RetrieveTextValue("UI_DeleteRecordText", "Are you sure you want to delete this record?"),
