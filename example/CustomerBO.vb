@@ -2,11 +2,12 @@ Imports System.ComponentModel
 Imports Microsoft.Data.SqlClient
 Imports VelmeNex.StrataFrame.Data
 Imports VelmeNex.StrataFrame.Business
+Imports VelmeNex.StrataFrame.DBEngine.SQL
 
 ''' <summary>
 ''' The example's business object: the rows of the "customers" table, declared the way the
-''' framework's generated business objects are, loaded from the example database that
-''' PrepareDatabase makes (with a few sample rows) when it is missing.
+''' framework's generated business objects are, loaded from the database of the connection chosen
+''' in the ConnectionWizard, where PrepareDatabase makes the table (with sample rows) when missing.
 ''' </summary>
 Public Class CustomerBO
     Inherits BusinessLayer
@@ -24,41 +25,26 @@ Public Class CustomerBO
     End Sub
 
     ''' <summary>
-    ''' The example database on the local server; STRATAFRAME_EXAMPLE_CONNECTION replaces it.
-    ''' </summary>
-    Public Shared ReadOnly Property ConnectionString As String
-        Get
-            Dim FromEnvironment As String = Environment.GetEnvironmentVariable("STRATAFRAME_EXAMPLE_CONNECTION")
-            If Not String.IsNullOrEmpty(FromEnvironment) Then Return FromEnvironment
-            Return "Data Source=127.0.0.1;User ID=postgres;Password=postgres;Initial Catalog=strataframe_example"
-        End Get
-    End Property
-
-    ''' <summary>
     ''' True once PrepareDatabase reached the database.
     ''' </summary>
     Public Shared Property DatabaseAvailable As Boolean
 
     ''' <summary>
-    ''' Registers the data source, and makes the database, the customers table and its sample rows
-    ''' when they are missing. A server that cannot be reached leaves DatabaseAvailable False.
+    ''' Makes the database of the default data source (the connection chosen in the
+    ''' ConnectionWizard, see Program.SetDataSources), the customers table and its sample rows
+    ''' when they are missing. Without a data source, or when the server cannot be reached,
+    ''' DatabaseAvailable stays False.
     ''' </summary>
     Public Shared Sub PrepareDatabase()
-        DataSourceManager.AddDataSource(New SqlDataSourceItem("", ConnectionString))
+        Dim Source As SqlDataSourceItem = Nothing
+        If Not DataSourceManager.DataSources.TryGetValue("", Source) Then Return
+        Dim ConnectionString As String = Source.ConnectionString
         Try
             Dim Builder As New SqlConnectionStringBuilder(ConnectionString)
-            Dim Database As String = Builder.InitialCatalog
-            Builder.Remove("Initial Catalog")
-            Using Server As New SqlConnection(Builder.ConnectionString)
-                Server.Open()
-                Using Check As New SqlCommand("SELECT COUNT(*) FROM pg_database WHERE datname = @name", Server)
-                    Check.Parameters.AddWithValue("@name", Database.ToLowerInvariant())
-                    If CLng(Check.ExecuteScalar()) = 0 Then
-                        Using Create As New SqlCommand("CREATE DATABASE [" & Database.Replace("]", "]]") & "]", Server)
-                            Create.ExecuteNonQuery()
-                        End Using
-                    End If
-                End Using
+            Using Server As New SQLServerSchema(Builder.DataSource, Builder.UserID, Builder.Password)
+                If Server.ErrorOccurred Then Return
+                If Not Server.IsDatabase(Builder.InitialCatalog) AndAlso
+                   Not New SQLStructure().CreateDatabase(Builder.InitialCatalog, Builder.DataSource, Builder.UserID, Builder.Password) Then Return
             End Using
             Using Connection As New SqlConnection(ConnectionString)
                 Connection.Open()

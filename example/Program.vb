@@ -1,4 +1,5 @@
 Imports VelmeNex.StrataFrame.Application
+Imports VelmeNex.StrataFrame.Data
 
 ''' <summary>
 ''' Starts the example the way an application of the framework starts: it handles SetDataSources
@@ -13,8 +14,16 @@ Public Module Program
         StrataFrameApplication.RunApplication()
     End Sub
 
+    ''' <summary>
+    ''' The example needs one SQL Server database, the default data source (key ""). The first
+    ''' start opens the ConnectionWizard for it; later starts use the saved connection.
+    ''' </summary>
     Private Sub SetDataSources()
-        CustomerBO.PrepareDatabase()
+        ConnectionManager.ApplicationKey = "VelmeNexStrataFrameExample"
+        ConnectionManager.ApplicationDefaultTitle = "Example connections"
+        ConnectionManager.ApplicationDefaultDescription = "The database of the example's customers."
+        ConnectionManager.RequiredDataSources.Add(New RequiredDataSource("Example database", "The SQL Server database that holds the example's customers.", "", "strataframe_example", DataSourceTypeOptions.SQLServer))
+        If ConnectionManager.SetDataSources() Then CustomerBO.PrepareDatabase()
     End Sub
 
     Private Sub InitializingApplication(ByVal e As InitializingApplicationEventArgs)

@@ -25,11 +25,12 @@ Namespace Business
         End Sub
 
         ''' <summary>
-        ''' A binding that never found its binding manager is made anew, and the control shows the
-        ''' current row.
+        ''' The control takes its editable state; a binding that never found its binding manager is
+        ''' made anew, and the control shows the current row.
         ''' </summary>
         Private Sub BoundControl_HandleCreated(ByVal sender As Object, ByVal e As EventArgs)
             Dim Ctl As Control = DirectCast(sender, Control)
+            BindControl(Ctl)
             Dim Existing As Binding = FindBinding(Ctl)
             If Existing Is Nothing OrElse Existing.IsBinding OrElse Ctl.BindingContext Is Nothing Then Return
             UnbindControl(Ctl)

@@ -641,7 +641,9 @@ Namespace Business
                 Ctl.DataBindings.Add(NewBinding)
                 WatchBoundControl(control, True)
             End If
-            If Not Bindable.IgnoreManageUIReadOnlyState AndAlso Bindable.BindingEditable <> (_EditingState <> BusinessEditingState.None) Then Bindable.BindingEditable = _EditingState <> BusinessEditingState.None
+            ' The editable state is set once the control has its handle: by then its designer code
+            ' has set all of its properties, IgnoreManageUIReadOnlyState among them.
+            If Ctl.IsHandleCreated AndAlso Not Bindable.IgnoreManageUIReadOnlyState AndAlso Bindable.BindingEditable <> (_EditingState <> BusinessEditingState.None) Then Bindable.BindingEditable = _EditingState <> BusinessEditingState.None
         End Sub
 
         Private Sub UnbindControl(ByVal control As Object)
@@ -714,6 +716,9 @@ Namespace Business
                     For Each Field As FieldInfo In SourceType.GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
                         If GetType([Delegate]).IsAssignableFrom(Field.FieldType) AndAlso Field.Name.EndsWith("Event") Then
                             Dim Handlers As [Delegate] = CType(Field.GetValue(source), [Delegate])
+                            ' The source's handlers of its own events (its Handles MyBase...) stay
+                            ' behind: they would work on the source's rows, and this object has its own.
+                            If Handlers IsNot Nothing Then Handlers = [Delegate].Combine(Handlers.GetInvocationList().Where(Function(h) h.Target IsNot source).ToArray())
                             If Handlers IsNot Nothing Then
                                 Field.SetValue(Me, [Delegate].Combine(CType(Field.GetValue(Me), [Delegate]), Handlers))
                                 Added.Add(New KeyValuePair(Of FieldInfo, [Delegate])(Field, Handlers))

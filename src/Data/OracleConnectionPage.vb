@@ -174,7 +174,7 @@ Public Class OracleConnectionPage
 
     End Sub
 
-    Private Sub cmdBrowseSharedFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdBrowseSharedFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowseSharedFolder.Click
 
         If Me.OpenSharedFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             Me.txtSharedFolder.Text = Me.OpenSharedFile.FileName.Trim()

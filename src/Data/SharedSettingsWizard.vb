@@ -54,7 +54,7 @@ Public Class SharedSettingsWizard
                 'do nothing
             End Try
 
-            NewConnection = ConnectionData.Add()
+            ConnectionData.Add()
             ' This field list mirrors the one in SaveSharedSettings. A field added to one must be
             ' added to the other, or it won't survive a save-and-import round trip.
             ConnectionData.cs_datasourcetype = _SharedSettings.ss_datasourcetype
@@ -255,7 +255,7 @@ Public Class SharedSettingsWizard
         End Try
         ' Cleared so the row added next is not hidden by a filter left from an earlier pass.
         ConnectionData.Filter = ""
-        NewConnection = ConnectionData.Add()
+        ConnectionData.Add()
 
         ' The four buttons share one RadioButtonGroup, so at most one of these branches runs.
         If rbSQLServer.Checked Then

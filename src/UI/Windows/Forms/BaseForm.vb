@@ -325,10 +325,20 @@ Namespace UI.Windows.Forms
             For Each Bo As BusinessLayer In BusinessObjects.OfType(Of BusinessLayer)()
                 ShowBrokenRules(Bo)
             Next
-            If e.CountOfBrokenRulesTotal > 0 Then
+            If e.CountOfBrokenRulesTotal > 0 AndAlso Not HandlesBusinessRulesChecked() Then
                 Messaging.InfoBox.ErrorBox(Localization.RetrieveTextValue(BrokenRulesAlertTitleKey, BrokenRulesAlertTitle), String.Format(Localization.RetrieveTextValue(BrokenRulesAlertTextKey, BrokenRulesAlertText), e.CountOfBrokenRulesTotal), Me)
             End If
         End Sub
+
+        ''' <summary>
+        ''' True for a form class that declares its own BusinessRulesChecked handler (such as the
+        ''' connection wizards): it shows its own alert, so the form does not show a second one.
+        ''' </summary>
+        Private Function HandlesBusinessRulesChecked() As Boolean
+            Dim Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+            Return Me.GetType().GetMethods(Flags).Any(Function(m) m.DeclaringType IsNot GetType(BaseForm) AndAlso GetType(BaseForm).IsAssignableFrom(m.DeclaringType) AndAlso
+                                                          m.GetParameters().Length = 1 AndAlso m.GetParameters()(0).ParameterType Is GetType(BusinessRulesCheckedEventArgs))
+        End Function
 
         ''' <summary>
         ''' Lets the user choose, field by field, between the local and the server value of a row

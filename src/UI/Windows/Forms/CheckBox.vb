@@ -58,7 +58,7 @@ Public Class CheckBox
                 _BindingField = value
             End Set
         End Property
-        Private Shadows Property BusinessObject() As Business.BusinessLayerBase Implements IBusinessBindable.BusinessObject
+        Public Shadows Property BusinessObject() As Business.BusinessLayerBase Implements IBusinessBindable.BusinessObject
             Get
                 ' On the first read the field is defaulted through
                 ' DefaultBusinessObjectToFormPrimary, using DesignMode and the designer host. The

@@ -134,6 +134,10 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal value As DockStyle)
                 MyBase.Dock = value
+                ' Undocked, Mono puts back the bounds the page had before it was docked without
+                ' moving its window, so a later move to those bounds would be skipped; reading the
+                ' window's bounds back keeps the two in step.
+                If value = DockStyle.None AndAlso IsHandleCreated Then UpdateBounds()
             End Set
         End Property
 
