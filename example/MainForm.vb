@@ -102,6 +102,8 @@ Public Class MainForm
         BrowsePage.ShowNavigationCaptions(Toolbar)
         LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "customers", .Title = "Customers", .PanelManagerPageName = "BrowsePage"})
         Pages.PageCollection.Add(New BrowsePage(Customers))
+        LinkMenu.ItemCollection.Add(New ThemedLinkMenuItem With {.Key = "connections", .Title = "Connections", .PanelManagerPageName = "ConnectionsPage"})
+        Pages.PageCollection.Add(New ConnectionsPage)
         Controls.Add(Toolbar)
         LinkMenu.SetActiveItem(0)
     End Sub

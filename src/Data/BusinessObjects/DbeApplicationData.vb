@@ -560,6 +560,8 @@ Namespace Data.BusinessObjects
             ' old table is removed first because a DataSet cannot hold two tables with the same
             ' name.
             _AppDataSet.Tables.Remove("AppData")
+            ' A table saved before a later fill still belongs to that fill's data set.
+            If CurrentDataTable.DataSet IsNot Nothing Then CurrentDataTable.DataSet.Tables.Remove(CurrentDataTable)
 
             ' The rename is needed because the file is read back through the "AppData" table name.
             CurrentDataTable.TableName = "AppData"

@@ -977,6 +977,8 @@ Public Class DbeConnectionData
     ''' </summary>
     Public Sub SaveToXML()
         _ConnectionDataSet.Tables.Remove("Connections")
+        ' A table saved before a later fill still belongs to that fill's data set.
+        If CurrentDataTable.DataSet IsNot Nothing Then CurrentDataTable.DataSet.Tables.Remove(CurrentDataTable)
         CurrentDataTable.TableName = "Connections"
         _ConnectionDataSet.Tables.Add(CurrentDataTable)
         VelmeNex.StrataFrame.Xml.XmlBasics.WriteXmlFile(_ConnectionDataSet,

@@ -294,6 +294,8 @@ Namespace Data.BusinessObjects
       ' The old table is removed first because a DataSet cannot hold two tables with the same
       ' name.
       _SharedSettingsDataSet.Tables.Remove("SharedSettings")
+      ' A table saved before a later fill still belongs to that fill's data set.
+      If CurrentDataTable.DataSet IsNot Nothing Then CurrentDataTable.DataSet.Tables.Remove(CurrentDataTable)
       ' The table is renamed before it is added so it is stored under the name that
       ' OpenSharedSettingsData and FillWithSharedSettings look up.
       Me.CurrentDataTable.TableName = "SharedSettings"
