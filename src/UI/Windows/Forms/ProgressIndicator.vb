@@ -1523,7 +1523,7 @@ Namespace UI.Windows.Forms
             End If
 
             ' Scans from the stepped position in the step direction and stops at the first Item
-            ' row, skipping headers. Example with Header, A, B and index -1: a forward step goes
+            ' row (an item left to AutoDetermine counts as one), skipping headers. Example with Header, A, B and index -1: a forward step goes
             ' to 0, skips the header and activates A at 1. Two more forward steps complete A and
             ' activate B, then complete B and leave the index at 3. If no Item lies in that
             ' direction, the index stays where the single step left it, which may be a header or a
@@ -1532,7 +1532,7 @@ Namespace UI.Windows.Forms
 
                 If CurrentIndex < 0 OrElse CurrentIndex > _ItemCollection.Count - 1 Then Exit For
 
-                If _ItemCollection(CurrentIndex).ItemType = ProgressIndicatorItemType.Item Then
+                If _ItemCollection(CurrentIndex).ItemType <> ProgressIndicatorItemType.Header Then
                     _CurrentItemIndex = CurrentIndex
                     Exit For
                 End If
