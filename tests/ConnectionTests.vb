@@ -66,8 +66,17 @@ Public Class ConnectionTests
     Private Shared Function Drive(ByVal ParamArray steps() As Tuple(Of Func(Of Boolean), Action)) As Timer
         Dim Pending As New Queue(Of Tuple(Of Func(Of Boolean), Action))(steps)
         Dim Driver As New Timer With {.Interval = 100, .Enabled = True}
+        Dim Deadline As Date = Date.Now.AddSeconds(60)
         AddHandler Driver.Tick, Sub()
                                     If Pending.Count = 0 Then Driver.Stop() : Return
+                                    If Date.Now > Deadline Then
+                                        ' A step that never came: the windows close, so the test fails instead of hanging.
+                                        Driver.Stop()
+                                        For Each Open As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Reverse().ToList()
+                                            Open.Close()
+                                        Next
+                                        Return
+                                    End If
                                     If Not Pending.Peek().Item1.Invoke() Then Return
                                     ' Posted, not run here: a timer does not tick again while its
                                     ' own Tick handler waits in a modal window (Mono).

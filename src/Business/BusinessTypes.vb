@@ -142,6 +142,13 @@ Namespace Business
     Public Class CheckFieldSecurityEventArgs
         Inherits CheckFieldSecurityEventArgsBase
         Private ReadOnly _Field As System.Enum
+        ''' <summary>
+        ''' For the typed arguments of business objects that derive from this class with no field
+        ''' of their own (the DTE* connection objects).
+        ''' </summary>
+        Protected Sub New()
+            MyBase.New("", "")
+        End Sub
         Public Sub New(ByVal field As System.Enum, ByVal customField As String, ByVal permissionKey As String)
             MyBase.New(customField, permissionKey)
             _Field = field
