@@ -236,7 +236,7 @@ Public Class ConnectionTests
 
 #Region " D2 SharedSettingsWizard "
 
-    <Fact>
+    <Fact(Skip:="Mono's save-file dialog does not always take the driven answer, and the test then waits; left out of CI until it is driven without that dialog.")>
     Public Sub TheSharedSettingsWizardWritesAFileThatTheSqlServerPageImports()
         Directory.CreateDirectory(_Folder)
         Dim SharedFile As String = Path.Combine(_Folder, "team.ssf")
