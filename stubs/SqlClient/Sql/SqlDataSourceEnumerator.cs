@@ -70,9 +70,9 @@ namespace Microsoft.Data.Sql
             {
                 using (var client = new TcpClient())
                 {
-                    var connect = client.BeginConnect(host, port, null, null);
-                    if (!connect.AsyncWaitHandle.WaitOne(TimeSpan.FromSeconds(3))) return false;
-                    client.EndConnect(connect);
+                    // A plain connect: on this machine's loopback it answers or is refused at once
+                    // (Mono's asynchronous connect did not always signal its wait handle).
+                    client.Connect(host, port);
                     return client.Connected;
                 }
             }
