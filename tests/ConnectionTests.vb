@@ -94,6 +94,9 @@ Public Class ConnectionTests
     ''' Open button.
     ''' </summary>
     Private Shared Function AnswerFileDialog(ByVal path As String) As Tuple(Of Func(Of Boolean), Action)
+        ' The dialog may open in the desktop folder, which a bare machine lacks: it then stops
+        ' at a message box before the dialog is up.
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", IO.Path.GetTempPath())
         Dim Dialog As Func(Of Form) = Function() System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm")
         Return [Step](Function() Dialog() IsNot Nothing,
                       Sub()
@@ -236,7 +239,7 @@ Public Class ConnectionTests
 
 #Region " D2 SharedSettingsWizard "
 
-    <Fact(Skip:="Mono's save-file dialog does not always take the driven answer, and the test then waits; left out of CI until it is driven without that dialog.")>
+    <Fact>
     Public Sub TheSharedSettingsWizardWritesAFileThatTheSqlServerPageImports()
         Directory.CreateDirectory(_Folder)
         Dim SharedFile As String = Path.Combine(_Folder, "team.ssf")
