@@ -52,7 +52,7 @@ Namespace Business
         ''' RowCollisionFound; unless it is resolved, nothing is saved and False is returned.
         ''' </summary>
         Public Function Save() As Boolean
-            Return SaveRows(CurrentDataTable.Rows.Cast(Of DataRow)().Where(Function(r) r.RowState <> DataRowState.Unchanged).ToList())
+            Return SaveRows(ChangedRows().ToList())
         End Function
 
         Private Function SaveRows(ByVal rows As List(Of DataRow)) As Boolean

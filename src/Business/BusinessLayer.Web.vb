@@ -267,7 +267,7 @@ Namespace Business
         ''' (and written to) this row.
         ''' </summary>
         Private Class WebRowItem
-            Implements ICustomTypeDescriptor
+            Inherits CustomTypeDescriptor
 
             Private _Owner As BusinessLayer
             Private _Row As DataRow
@@ -298,7 +298,7 @@ Namespace Business
                 End Try
             End Function
 
-            Public Function GetProperties() As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
+            Public Overrides Function GetProperties() As PropertyDescriptorCollection
                 Return _Properties
             End Function
 
@@ -322,53 +322,25 @@ Namespace Business
                 Return New PropertyDescriptorCollection(Result.ToArray())
             End Function
 
-            Private Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
+            Public Overrides Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection
                 Return GetProperties()
             End Function
 
-            Private Function GetAttributes() As AttributeCollection Implements ICustomTypeDescriptor.GetAttributes
-                Return AttributeCollection.Empty
-            End Function
-
-            Private Function GetClassName() As String Implements ICustomTypeDescriptor.GetClassName
+            Public Overrides Function GetClassName() As String
                 Return If(_Owner Is Nothing, Nothing, _Owner.GetType().Name)
             End Function
 
-            Private Function GetComponentName() As String Implements ICustomTypeDescriptor.GetComponentName
+            Public Overrides Function GetConverter() As TypeConverter
                 Return Nothing
             End Function
 
-            Private Function GetConverter() As TypeConverter Implements ICustomTypeDescriptor.GetConverter
-                Return Nothing
-            End Function
-
-            Private Function GetDefaultEvent() As EventDescriptor Implements ICustomTypeDescriptor.GetDefaultEvent
-                Return Nothing
-            End Function
-
-            Private Function GetDefaultProperty() As PropertyDescriptor Implements ICustomTypeDescriptor.GetDefaultProperty
-                Return Nothing
-            End Function
-
-            Private Function GetEditor(ByVal editorBaseType As Type) As Object Implements ICustomTypeDescriptor.GetEditor
-                Return Nothing
-            End Function
-
-            Private Function GetEvents() As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-                Return EventDescriptorCollection.Empty
-            End Function
-
-            Private Function GetEvents(ByVal attributes() As Attribute) As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-                Return EventDescriptorCollection.Empty
-            End Function
-
-            Private Function GetPropertyOwner(ByVal pd As PropertyDescriptor) As Object Implements ICustomTypeDescriptor.GetPropertyOwner
+            Public Overrides Function GetPropertyOwner(ByVal pd As PropertyDescriptor) As Object
                 Return Me
             End Function
         End Class
 
         Private Class WebRowPropertyDescriptor
-            Inherits PropertyDescriptor
+            Inherits FieldPropertyDescriptor
 
             Private ReadOnly _Type As Type
             Private ReadOnly _ReadOnly As Boolean
@@ -376,7 +348,7 @@ Namespace Business
             Private ReadOnly _Set As Action(Of BusinessLayer, Object)
 
             Public Sub New(ByVal name As String, ByVal type As Type, ByVal isReadOnly As Boolean, ByVal getter As Func(Of BusinessLayer, Object), ByVal setter As Action(Of BusinessLayer, Object))
-                MyBase.New(name, Nothing)
+                MyBase.New(name)
                 _Type = type
                 _ReadOnly = isReadOnly
                 _Get = getter
@@ -411,17 +383,6 @@ Namespace Business
                     Return _Type
                 End Get
             End Property
-
-            Public Overrides Function CanResetValue(ByVal component As Object) As Boolean
-                Return False
-            End Function
-
-            Public Overrides Sub ResetValue(ByVal component As Object)
-            End Sub
-
-            Public Overrides Function ShouldSerializeValue(ByVal component As Object) As Boolean
-                Return False
-            End Function
         End Class
 
 #End Region

@@ -307,9 +307,16 @@ Namespace Business
 
         Public ReadOnly Property IsDirty As Boolean
             Get
-                Return CurrentDataTable.GetChanges() IsNot Nothing
+                Return ChangedRows().Any()
             End Get
         End Property
+
+        ''' <summary>
+        ''' The added, modified and deleted rows.
+        ''' </summary>
+        Private Function ChangedRows() As IEnumerable(Of DataRow)
+            Return CurrentDataTable.Rows.Cast(Of DataRow)().Where(Function(r) r.RowState <> DataRowState.Unchanged)
+        End Function
 
         Private Sub DataChanged(ByVal sender As Object, ByVal e As EventArgs)
             Dim Dirty As Boolean = IsDirty
@@ -868,12 +875,12 @@ Namespace Business
         ''' only a value other than the one the field holds.
         ''' </summary>
         Private Class CurrentRowFieldDescriptor
-            Inherits PropertyDescriptor
+            Inherits FieldPropertyDescriptor
 
             Private ReadOnly _Inner As PropertyDescriptor
 
             Public Sub New(ByVal inner As PropertyDescriptor)
-                MyBase.New(inner.Name, Nothing)
+                MyBase.New(inner.Name)
                 _Inner = inner
             End Sub
 
@@ -911,17 +918,6 @@ Namespace Business
                     Return _Inner.PropertyType
                 End Get
             End Property
-
-            Public Overrides Function CanResetValue(ByVal component As Object) As Boolean
-                Return False
-            End Function
-
-            Public Overrides Sub ResetValue(ByVal component As Object)
-            End Sub
-
-            Public Overrides Function ShouldSerializeValue(ByVal component As Object) As Boolean
-                Return False
-            End Function
         End Class
 
 #End Region
