@@ -10,46 +10,21 @@ Namespace UI.Windows.Forms
     Public MustInherit Class BrowseDialogBase
         Inherits System.ComponentModel.Component
 
-        Private _BusinessObjectToPopulate As BusinessLayerBase = Nothing
-        Private _BusinessObjectType As String = ""
-        Private _SearchFields As New SearchFieldCollection
-
         ''' <summary>
         ''' The business object that receives the browse results.
         ''' </summary>
-        Public Overridable Property BusinessObjectToPopulate() As BusinessLayerBase
-            Get
-                Return _BusinessObjectToPopulate
-            End Get
-            Set(ByVal Value As BusinessLayerBase)
-                _BusinessObjectToPopulate = Value
-            End Set
-        End Property
+        Public MustOverride Property BusinessObjectToPopulate() As BusinessLayerBase
 
         ''' <summary>
         ''' The full name of the business object type searched; used when BusinessObjectToPopulate
         ''' is not set.
         ''' </summary>
-        Public Overridable Property BusinessObjectType() As String
-            Get
-                Return _BusinessObjectType
-            End Get
-            Set(ByVal Value As String)
-                _BusinessObjectType = Value
-            End Set
-        End Property
+        Public MustOverride Property BusinessObjectType() As String
 
         ''' <summary>
         ''' The fields the user can search on.
         ''' </summary>
-        Public Overridable Property SearchFields() As SearchFieldCollection
-            Get
-                Return _SearchFields
-            End Get
-            Set(ByVal Value As SearchFieldCollection)
-                _SearchFields = Value
-            End Set
-        End Property
+        Public MustOverride Property SearchFields() As SearchFieldCollection
 
     End Class
 

@@ -38,7 +38,6 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Private Class SearchFieldRow
             Public Item As SearchFieldItem
-            Public Caption As SWF.Label
             Public OperatorList As SWF.ComboBox
             Public Value As SWF.Control
             Public SecondValue As SWF.Control
@@ -50,12 +49,10 @@ Namespace UI.Windows.Forms
         Private Class ListEntry
             Public ReadOnly Text As String
             Public ReadOnly Value As Object
-            Public ReadOnly IsTopMost As Boolean
 
-            Public Sub New(ByVal text As String, ByVal value As Object, ByVal isTopMost As Boolean)
+            Public Sub New(ByVal text As String, ByVal value As Object)
                 Me.Text = text
                 Me.Value = value
-                Me.IsTopMost = isTopMost
             End Sub
 
             Public Overrides Function ToString() As String
@@ -279,7 +276,7 @@ Namespace UI.Windows.Forms
             _FieldsTable.RowCount = _Browse.SearchFields.Count + 1
             For Each Item As SearchFieldItem In _Browse.SearchFields
                 Dim Row As New SearchFieldRow With {.Item = Item}
-                Row.Caption = New SWF.Label With {.Text = Item.GetCaption(), .AutoSize = False, .Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft, .BackColor = Color.Transparent, .Name = "lblSearch_" & Item.FieldName}
+                Dim Caption As New SWF.Label With {.Text = Item.GetCaption(), .AutoSize = False, .Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleLeft, .BackColor = Color.Transparent, .Name = "lblSearch_" & Item.FieldName}
                 Row.OperatorList = New SWF.ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Dock = DockStyle.Fill, .Name = "SearchOperator_" & Item.FieldName}
                 For Each Op As SearchFieldOperator In Item.GetOperators()
                     Row.OperatorList.Items.Add(New OperatorEntry(Op))
@@ -288,7 +285,7 @@ Namespace UI.Windows.Forms
                 Row.SecondValue = CreateValueControl(Row, "SearchValue2_")
                 AddHandler Row.OperatorList.SelectedIndexChanged, Sub() ShowSecondValue(Row)
                 _FieldsTable.RowStyles.Add(New SWF.RowStyle(SizeType.Absolute, RowHeight))
-                _FieldsTable.Controls.Add(Row.Caption, 0, _Rows.Count)
+                _FieldsTable.Controls.Add(Caption, 0, _Rows.Count)
                 _FieldsTable.Controls.Add(Row.OperatorList, 1, _Rows.Count)
                 _FieldsTable.Controls.Add(Row.Value, 2, _Rows.Count)
                 _FieldsTable.Controls.Add(Row.SecondValue, 3, _Rows.Count)
@@ -322,18 +319,18 @@ Namespace UI.Windows.Forms
         ''' The entries of a list search field, the top-most entry first.
         ''' </summary>
         Private Function GetListEntries(ByVal item As SearchFieldItem) As List(Of Object)
-            Dim Entries As New List(Of Object) From {New ListEntry(item.TopMostText, item.TopMostValue, True)}
+            Dim Entries As New List(Of Object) From {New ListEntry(item.TopMostText, item.TopMostValue)}
             Select Case item.FieldType
                 Case SearchFieldDataType.Boolean
-                    Entries.Add(New ListEntry(Localization.RetrieveTextValue("UI_Yes", "Yes"), True, False))
-                    Entries.Add(New ListEntry(Localization.RetrieveTextValue("UI_No", "No"), False, False))
+                    Entries.Add(New ListEntry(Localization.RetrieveTextValue("UI_Yes", "Yes"), True))
+                    Entries.Add(New ListEntry(Localization.RetrieveTextValue("UI_No", "No"), False))
                 Case SearchFieldDataType.Enumeration
                     Dim EnumType As Type = Tools.Common.GetTypeFromReferencedAssemblies(item.EnumerationType)
                     If EnumType Is Nothing OrElse Not EnumType.IsEnum Then
                         Throw New InvalidOperationException("The enumeration type '" & item.EnumerationType & "' of the search field " & item.FieldName & " was not found.")
                     End If
                     For Each Value As Object In [Enum].GetValues(EnumType)
-                        Entries.Add(New ListEntry(Value.ToString(), Convert.ChangeType(Value, [Enum].GetUnderlyingType(EnumType)), False))
+                        Entries.Add(New ListEntry(Value.ToString(), Convert.ChangeType(Value, [Enum].GetUnderlyingType(EnumType))))
                     Next
                 Case SearchFieldDataType.BusinessObjectList
                     Entries.AddRange(GetBusinessObjectEntries(item))
@@ -369,7 +366,7 @@ Namespace UI.Windows.Forms
                 Method.Invoke(Bo, Args.ToValueArray())
                 For Index As Integer = 0 To Bo.Count - 1
                     Bo.MoveAbsolute(Index)
-                    Entries.Add(New ListEntry(Convert.ToString(Bo(item.ListDisplayField)), Bo(item.ListValueField), False))
+                    Entries.Add(New ListEntry(Convert.ToString(Bo(item.ListDisplayField)), Bo(item.ListValueField)))
                 Next
             End Using
             Return Entries
@@ -595,7 +592,7 @@ Namespace UI.Windows.Forms
             Row.Font = Item.Font
             RaiseEvent RowPopulating(Row)
 
-            Dim DisplayValues As Object() = _DisplayFields.Select(Function(f) If(IsDBNull(bo(f)), Nothing, bo(f))).ToArray()
+            Dim DisplayValues As Object() = _DisplayFields.Select(Function(f) bo(f)).ToArray()
             For Column As Integer = 0 To _Columns.Count - 1
                 Dim Text As String
                 If _Columns(Column).PopulationType = BrowseColumnPopulationType.PopulatedThroughEvent Then

@@ -22,18 +22,6 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Public Property ListAutoInvertSortOrder As Boolean = True
 
-        Public ReadOnly Property Order As SortOrder
-            Get
-                Return _Order
-            End Get
-        End Property
-
-        Public ReadOnly Property Column As Integer
-            Get
-                Return _Column
-            End Get
-        End Property
-
         ''' <summary>
         ''' Sorts on the column in the order given; on the column already sorted, with
         ''' ListAutoInvertSortOrder, the current order is inverted instead.
