@@ -15,15 +15,8 @@ Public Class DefaultPage
     Inherits BasePage
     Implements ITypeResolver
 
-    Protected txtName As Web.TextBox
-    Protected txtEmail As Web.TextBox
-    Protected txtCredit As Web.TextBox
-    Protected lblCustomer As Web.Label
-    Protected chkActive As Web.CheckBox
-    Protected ddlLevel As Web.DropDownList
     Protected ddlReferredBy As Web.DropDownList
     Protected lvCustomers As Web.ListView
-    Protected gvCustomers As GridView
     Protected btnPrevious As Button
     Protected btnSave As Button
     Protected btnNext As Button

@@ -1,14 +1,13 @@
 #!/usr/bin/env bash
-# Serves the web example: builds it (its code-behind into example-web/bin), starts PostgreSQL
-# (stubs/pg-setup.sh, for the business objects that read the database), Mono's FastCGI server
-# and nginx in front of it, both on 127.0.0.1, and prints the page's address.
+# Serves the web example: builds it (its code-behind into example-web/bin), starts Mono's FastCGI
+# server and nginx in front of it, both on 127.0.0.1, and prints the page's address.
 #
 #   bash example-web/serve.sh          start (again: the earlier servers are stopped first)
 #   bash example-web/serve.sh stop     stop the servers
 #
 # Installs nginx and mono-fastcgi-server4 (apt) when missing. The port is WEB_PORT (8089), or the
-# next free one; the FastCGI server takes the first free port from WEB_PORT + 1000. Set
-# WEB_NO_POSTGRES=1 to leave PostgreSQL alone. Logs and pid files are in /tmp/strataframe-web.
+# next free one; the FastCGI server takes the first free port from WEB_PORT + 1000. Logs and pid
+# files are in /tmp/strataframe-web.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 site="$PWD/example-web"
@@ -41,10 +40,6 @@ command -v fastcgi-mono-server4 >/dev/null 2>&1 || need="$need mono-fastcgi-serv
 if [ -n "$need" ]; then
   apt-get update -qq
   DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null
-fi
-
-if [ "${WEB_NO_POSTGRES:-}" != "1" ]; then
-  bash stubs/pg-setup.sh || echo "PostgreSQL did not start; the example keeps its data in memory." >&2
 fi
 
 dotnet build example-web/ExampleWeb.vbproj -nologo -v q >"$run/build.log" 2>&1 || { cat "$run/build.log"; exit 1; }

@@ -18,7 +18,11 @@ fi
 # The newest installed major version.
 ver=$(ls /usr/lib/postgresql | sort -n | tail -1)
 
-if ! pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main"' | grep -q .; then
+# The line of its "main" cluster (version, name, port, status, ...), and whether it runs.
+cluster() { pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main"'; }
+online() { cluster | awk '$4 == "online"' | grep -q .; }
+
+if ! cluster | grep -q .; then
   pg_createcluster "$ver" main --port="$PG_PORT" >/dev/null
 fi
 
@@ -31,12 +35,12 @@ if [ "$(cat "$conf" 2>/dev/null)" != "$want" ]; then
   echo "$want" > "$conf"
   chown postgres:postgres "$conf"
   # Restart a running cluster so the setting takes effect.
-  if pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main" && $4 == "online"' | grep -q .; then
+  if online; then
     pg_ctlcluster "$ver" main restart
   fi
 fi
 
-if ! pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main" && $4 == "online"' | grep -q .; then
+if ! online; then
   pg_ctlcluster "$ver" main start || service postgresql start
 fi
 
@@ -47,4 +51,4 @@ for _ in $(seq 1 30); do
 done
 
 su postgres -c "psql -qc \"ALTER USER postgres WITH PASSWORD 'postgres'\"" >/dev/null
-echo "PostgreSQL $ver running on 127.0.0.1:$(pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main" {print $3}')"
+echo "PostgreSQL $ver running on 127.0.0.1:$(cluster | awk '{print $3}')"

@@ -70,10 +70,7 @@ Namespace Data
                 If String.IsNullOrEmpty(Folder) Then
                     Folder = Path.Combine(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "VelmeNex"), "StrataFrame")
                 End If
-                If Not Folder.EndsWith(Path.DirectorySeparatorChar.ToString()) AndAlso Not Folder.EndsWith(Path.AltDirectorySeparatorChar.ToString()) Then
-                    Folder &= Path.DirectorySeparatorChar
-                End If
-                Return Folder
+                Return Strings.StringBasics.AddBS(Folder)
             End Get
             Set(ByVal value As String)
                 _ConnectionDataFolder = If(value, "")
@@ -146,7 +143,7 @@ Namespace Data
                 Connections.FillAll(activePK)
                 Dim Result As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
                 For Each Required As RequiredDataSource In _RequiredDataSources
-                    If Not Connections.Seek("cs_parentpk=" & activePK & " AND cs_datasourcekey='" & Replace(Required.DataSourceKey, "'", "''") & "'") Then Return Nothing
+                    If Not Connections.Seek("cs_datasourcekey='" & Replace(Required.DataSourceKey, "'", "''") & "'") Then Return Nothing
                     If Connections.cs_datasourcetype = DataSourceTypeOptions.SQLServer Then Result(Required.DataSourceKey) = SqlConnectionString(Connections)
                 Next
                 Return Result

@@ -149,8 +149,9 @@ namespace Microsoft.Data.SqlClient
 
         internal static string TranslateSql(string sql)
         {
-            if (!string.IsNullOrEmpty(sql)) sql = ScopeIdentity.Replace(sql, "lastval()");
-            if (string.IsNullOrEmpty(sql) || sql.IndexOf('[') < 0) return sql;
+            if (string.IsNullOrEmpty(sql)) return sql;
+            sql = ScopeIdentity.Replace(sql, "lastval()");
+            if (sql.IndexOf('[') < 0) return sql;
 
             var sb = new StringBuilder(sql.Length);
             int i = 0;

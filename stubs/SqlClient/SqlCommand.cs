@@ -9,7 +9,7 @@ using Npgsql;
 
 namespace Microsoft.Data.SqlClient
 {
-    public sealed class SqlCommand : DbCommand, ICloneable
+    public sealed class SqlCommand : DbCommand
     {
         private readonly SqlParameterCollection _parameters = new SqlParameterCollection();
         private int _commandTimeout = 30;
@@ -17,12 +17,6 @@ namespace Microsoft.Data.SqlClient
         public SqlCommand() { }
         public SqlCommand(string cmdText) { CommandText = cmdText; }
         public SqlCommand(string cmdText, SqlConnection connection) { CommandText = cmdText; Connection = connection; }
-        public SqlCommand(string cmdText, SqlConnection connection, SqlTransaction transaction)
-        {
-            CommandText = cmdText;
-            Connection = connection;
-            Transaction = transaction;
-        }
 
         public override string CommandText { get; set; } = "";
 
@@ -71,10 +65,13 @@ namespace Microsoft.Data.SqlClient
                 throw new InvalidOperationException("ExecuteReader requires an open and available Connection. The connection's current state is " + Connection.State + ".");
 
             var text = CommandText ?? "";
-            if (CommandType == CommandType.Text && PgTranslation.IsDropDatabase(text))
-                NpgsqlConnection.ClearAllPools();
+            if (CommandType == CommandType.Text)
+            {
+                if (PgTranslation.IsDropDatabase(text)) NpgsqlConnection.ClearAllPools();
+                text = PgTranslation.TranslateSql(text);
+            }
 
-            var pg = new NpgsqlCommand(CommandType == CommandType.Text ? PgTranslation.TranslateSql(text) : text, Connection.Pg)
+            var pg = new NpgsqlCommand(text, Connection.Pg)
             {
                 CommandType = CommandType,
                 CommandTimeout = CommandTimeout,
@@ -86,30 +83,16 @@ namespace Microsoft.Data.SqlClient
             return pg;
         }
 
-        /// <summary>Copies output and return values back to this command's parameters.</summary>
-        internal void CopyOutputs(NpgsqlCommand pg)
-        {
-            for (int i = 0; i < _parameters.Count && i < pg.Parameters.Count; i++)
-            {
-                var p = _parameters[i];
-                if (p.Direction != ParameterDirection.Input) p.Value = pg.Parameters[i].Value;
-            }
-        }
-
         public override int ExecuteNonQuery()
         {
             var pg = BuildPg();
-            var n = PgTranslation.Call(() => pg.ExecuteNonQuery());
-            CopyOutputs(pg);
-            return n;
+            return PgTranslation.Call(() => pg.ExecuteNonQuery());
         }
 
         public override object ExecuteScalar()
         {
             var pg = BuildPg();
-            var value = PgTranslation.Call(() => pg.ExecuteScalar());
-            CopyOutputs(pg);
-            return value;
+            return PgTranslation.Call(() => pg.ExecuteScalar());
         }
 
         public new SqlDataReader ExecuteReader() => ExecuteReader(CommandBehavior.Default);
@@ -118,7 +101,7 @@ namespace Microsoft.Data.SqlClient
         {
             var pg = BuildPg();
             var reader = PgTranslation.Call(() => pg.ExecuteReader(behavior));
-            return new SqlDataReader(this, pg, reader);
+            return new SqlDataReader(reader);
         }
 
         protected override DbDataReader ExecuteDbDataReader(CommandBehavior behavior) => ExecuteReader(behavior);
@@ -126,18 +109,5 @@ namespace Microsoft.Data.SqlClient
         public override void Prepare() { }
 
         public override void Cancel() => _running?.Cancel();
-
-        public object Clone()
-        {
-            var c = new SqlCommand(CommandText, Connection, Transaction)
-            {
-                CommandType = CommandType,
-                CommandTimeout = CommandTimeout,
-                UpdatedRowSource = UpdatedRowSource,
-                DesignTimeVisible = DesignTimeVisible,
-            };
-            foreach (SqlParameter p in _parameters) c.Parameters.Add((SqlParameter)p.Clone());
-            return c;
-        }
     }
 }

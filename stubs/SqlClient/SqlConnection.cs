@@ -8,7 +8,7 @@ using Npgsql;
 
 namespace Microsoft.Data.SqlClient
 {
-    public sealed class SqlConnection : DbConnection, ICloneable
+    public sealed class SqlConnection : DbConnection
     {
         private string _connectionString = "";
         private SqlConnectionStringBuilder _parsed = new SqlConnectionStringBuilder();
@@ -90,8 +90,6 @@ namespace Microsoft.Data.SqlClient
         /// without its templates; restriction 0 is a database name. Other names go to Npgsql's
         /// GetSchema, whose collections and columns are PostgreSQL's.
         /// </summary>
-        public override DataTable GetSchema() => PgTranslation.Call(() => _pg.GetSchema());
-
         public override DataTable GetSchema(string collectionName) => GetSchema(collectionName, null);
 
         public override DataTable GetSchema(string collectionName, string[] restrictionValues)
@@ -118,8 +116,6 @@ namespace Microsoft.Data.SqlClient
                 }
             });
         }
-
-        public object Clone() => new SqlConnection(_connectionString);
 
         protected override void Dispose(bool disposing)
         {

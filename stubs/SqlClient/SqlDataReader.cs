@@ -11,14 +11,10 @@ namespace Microsoft.Data.SqlClient
 {
     public sealed class SqlDataReader : DbDataReader
     {
-        private readonly SqlCommand _command;
-        private readonly NpgsqlCommand _pgCommand;
         private readonly NpgsqlDataReader _pg;
 
-        internal SqlDataReader(SqlCommand command, NpgsqlCommand pgCommand, NpgsqlDataReader pg)
+        internal SqlDataReader(NpgsqlDataReader pg)
         {
-            _command = command;
-            _pgCommand = pgCommand;
             _pg = pg;
         }
 
@@ -29,7 +25,6 @@ namespace Microsoft.Data.SqlClient
         {
             if (_pg.IsClosed) return;
             PgTranslation.Call(() => _pg.Close());
-            _command.CopyOutputs(_pgCommand);
         }
 
         protected override void Dispose(bool disposing)

@@ -1,7 +1,6 @@
 // Microsoft.Data.SqlClient stand-in (hands on to PostgreSQL through Npgsql): command parameters.
 // Each SqlParameter becomes an NpgsqlParameter of the same name when its command runs; a type is
-// passed on only when the caller set one (SqlDbType or DbType), otherwise Npgsql infers it from
-// the value.
+// passed on only when the caller set a DbType, otherwise Npgsql infers it from the value.
 
 using System;
 using System.Collections;
@@ -12,10 +11,9 @@ using Npgsql;
 
 namespace Microsoft.Data.SqlClient
 {
-    public sealed class SqlParameter : DbParameter, ICloneable
+    public sealed class SqlParameter : DbParameter
     {
         private DbType? _dbType;
-        private SqlDbType? _sqlDbType;
         private string _name = "";
         private string _sourceColumn = "";
 
@@ -25,22 +23,6 @@ namespace Microsoft.Data.SqlClient
         {
             ParameterName = parameterName;
             Value = value;
-        }
-
-        public SqlParameter(string parameterName, SqlDbType dbType)
-        {
-            ParameterName = parameterName;
-            SqlDbType = dbType;
-        }
-
-        public SqlParameter(string parameterName, SqlDbType dbType, int size) : this(parameterName, dbType)
-        {
-            Size = size;
-        }
-
-        public SqlParameter(string parameterName, SqlDbType dbType, int size, string sourceColumn) : this(parameterName, dbType, size)
-        {
-            SourceColumn = sourceColumn;
         }
 
         public override string ParameterName { get => _name; set => _name = value ?? ""; }
@@ -56,28 +38,11 @@ namespace Microsoft.Data.SqlClient
 
         public override DbType DbType
         {
-            get => _dbType ?? (_sqlDbType.HasValue ? ToDbType(_sqlDbType.Value) : InferDbType(Value));
-            set { _dbType = value; _sqlDbType = null; }
+            get => _dbType ?? DbType.Object;
+            set => _dbType = value;
         }
 
-        public SqlDbType SqlDbType
-        {
-            get => _sqlDbType ?? ToSqlDbType(DbType);
-            set { _sqlDbType = value; _dbType = null; }
-        }
-
-        public override void ResetDbType()
-        {
-            _dbType = null;
-            _sqlDbType = null;
-        }
-
-        public object Clone()
-        {
-            var p = (SqlParameter)MemberwiseClone();
-            if (Value is ICloneable c && !(Value is string)) p.Value = c.Clone();
-            return p;
-        }
+        public override void ResetDbType() => _dbType = null;
 
         public override string ToString() => ParameterName;
 
@@ -95,99 +60,8 @@ namespace Microsoft.Data.SqlClient
                 SourceColumn = SourceColumn,
                 SourceVersion = SourceVersion,
             };
-            // SqlDbType.Variant means "any": let Npgsql infer it.
             if (_dbType.HasValue) pg.DbType = _dbType.Value;
-            else if (_sqlDbType.HasValue && _sqlDbType.Value != SqlDbType.Variant) pg.DbType = ToDbType(_sqlDbType.Value);
             return pg;
-        }
-
-        // SqlDbType <-> DbType, as SQL Server's client pairs them.
-        private static DbType ToDbType(SqlDbType t)
-        {
-            switch (t)
-            {
-                case SqlDbType.BigInt: return DbType.Int64;
-                case SqlDbType.Binary:
-                case SqlDbType.VarBinary:
-                case SqlDbType.Image:
-                case SqlDbType.Timestamp: return DbType.Binary;
-                case SqlDbType.Bit: return DbType.Boolean;
-                case SqlDbType.Char: return DbType.AnsiStringFixedLength;
-                case SqlDbType.VarChar:
-                case SqlDbType.Text: return DbType.AnsiString;
-                case SqlDbType.NChar: return DbType.StringFixedLength;
-                case SqlDbType.Date: return DbType.Date;
-                case SqlDbType.DateTime:
-                case SqlDbType.SmallDateTime: return DbType.DateTime;
-                case SqlDbType.DateTime2: return DbType.DateTime2;
-                case SqlDbType.DateTimeOffset: return DbType.DateTimeOffset;
-                case SqlDbType.Decimal: return DbType.Decimal;
-                case SqlDbType.Money:
-                case SqlDbType.SmallMoney: return DbType.Currency;
-                case SqlDbType.Float: return DbType.Double;
-                case SqlDbType.Int: return DbType.Int32;
-                case SqlDbType.Real: return DbType.Single;
-                case SqlDbType.SmallInt: return DbType.Int16;
-                case SqlDbType.TinyInt: return DbType.Byte;
-                case SqlDbType.UniqueIdentifier: return DbType.Guid;
-                case SqlDbType.Time: return DbType.Time;
-                case SqlDbType.Xml: return DbType.Xml;
-                case SqlDbType.Variant: return DbType.Object;
-                default: return DbType.String; // NVarChar, NText and the rest
-            }
-        }
-
-        private static SqlDbType ToSqlDbType(DbType t)
-        {
-            switch (t)
-            {
-                case DbType.Int64: return SqlDbType.BigInt;
-                case DbType.Binary: return SqlDbType.VarBinary;
-                case DbType.Boolean: return SqlDbType.Bit;
-                case DbType.AnsiStringFixedLength: return SqlDbType.Char;
-                case DbType.AnsiString: return SqlDbType.VarChar;
-                case DbType.StringFixedLength: return SqlDbType.NChar;
-                case DbType.Date: return SqlDbType.Date;
-                case DbType.DateTime: return SqlDbType.DateTime;
-                case DbType.DateTime2: return SqlDbType.DateTime2;
-                case DbType.DateTimeOffset: return SqlDbType.DateTimeOffset;
-                case DbType.Decimal: case DbType.VarNumeric: return SqlDbType.Decimal;
-                case DbType.Currency: return SqlDbType.Money;
-                case DbType.Double: return SqlDbType.Float;
-                case DbType.Int32: return SqlDbType.Int;
-                case DbType.Single: return SqlDbType.Real;
-                case DbType.Int16: return SqlDbType.SmallInt;
-                case DbType.Byte: return SqlDbType.TinyInt;
-                case DbType.Guid: return SqlDbType.UniqueIdentifier;
-                case DbType.Time: return SqlDbType.Time;
-                case DbType.Xml: return SqlDbType.Xml;
-                case DbType.Object: return SqlDbType.Variant;
-                default: return SqlDbType.NVarChar;
-            }
-        }
-
-        private static DbType InferDbType(object value)
-        {
-            switch (value)
-            {
-                case null: return DbType.String;
-                case DBNull _: return DbType.String;
-                case long _: return DbType.Int64;
-                case int _: return DbType.Int32;
-                case short _: return DbType.Int16;
-                case byte _: return DbType.Byte;
-                case bool _: return DbType.Boolean;
-                case decimal _: return DbType.Decimal;
-                case double _: return DbType.Double;
-                case float _: return DbType.Single;
-                case DateTime _: return DbType.DateTime;
-                case DateTimeOffset _: return DbType.DateTimeOffset;
-                case TimeSpan _: return DbType.Time;
-                case Guid _: return DbType.Guid;
-                case byte[] _: return DbType.Binary;
-                case string _: return DbType.String;
-                default: return DbType.Object;
-            }
         }
     }
 
@@ -221,13 +95,6 @@ namespace Microsoft.Data.SqlClient
             Add(Cast(value));
             return _items.Count - 1;
         }
-
-        public SqlParameter Add(string parameterName, SqlDbType sqlDbType) => Add(new SqlParameter(parameterName, sqlDbType));
-
-        public SqlParameter Add(string parameterName, SqlDbType sqlDbType, int size) => Add(new SqlParameter(parameterName, sqlDbType, size));
-
-        public SqlParameter Add(string parameterName, SqlDbType sqlDbType, int size, string sourceColumn) =>
-            Add(new SqlParameter(parameterName, sqlDbType, size, sourceColumn));
 
         public SqlParameter AddWithValue(string parameterName, object value) => Add(new SqlParameter(parameterName, value));
 

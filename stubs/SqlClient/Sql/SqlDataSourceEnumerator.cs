@@ -40,17 +40,8 @@ namespace Microsoft.Data.Sql
             object version = DBNull.Value;
             try
             {
-                var csb = new NpgsqlConnectionStringBuilder
-                {
-                    Host = host,
-                    Port = port,
-                    Database = PgTranslation.DefaultDatabase,
-                    Username = PgTranslation.PgUser,
-                    Password = PgTranslation.PgPassword,
-                    Timeout = 5,
-                    Pooling = false,
-                };
-                using (var conn = new NpgsqlConnection(csb.ConnectionString))
+                var csb = new SqlConnectionStringBuilder { IntegratedSecurity = true, ConnectTimeout = 5, Pooling = false };
+                using (var conn = new NpgsqlConnection(PgTranslation.ToNpgsql(csb)))
                 {
                     conn.Open();
                     version = conn.ServerVersion;
@@ -58,8 +49,7 @@ namespace Microsoft.Data.Sql
             }
             catch (Exception ex) when (ex is NpgsqlException || ex is SocketException || ex is TimeoutException) { }
 
-            var name = PgTranslation.IsLocalName(host) ? Environment.MachineName : host;
-            if (port != 5432 && !PgTranslation.IsLocalName(host)) name += "," + port;
+            var name = PgTranslation.IsLocalName(host) ? Environment.MachineName : port != 5432 ? host + "," + port : host;
             table.Rows.Add(name, DBNull.Value, "No", version);
             return table;
         }
