@@ -44,9 +44,7 @@ Namespace Messaging
         Public Shared Event MessageShown As EventHandler
 
         Private ReadOnly _Message As MessageItem
-        Private ReadOnly _CloseResult As MessageFunctionType
         Private _Result As MessageFunctionType
-        Private _Chosen As Boolean
 
         Private Sub New(ByVal message As MessageItem)
             _Message = message
@@ -85,8 +83,7 @@ Namespace Messaging
                 Case Else
                     Answers.Add(MessageFunctionType.OK)
             End Select
-            _CloseResult = Answers(Answers.Count - 1)
-            _Result = _CloseResult
+            _Result = Answers(Answers.Count - 1)
 
             Dim ButtonsTop As Integer = ContentBottom + Spacing + 4
             Dim ButtonsWidth As Integer = Answers.Count * ButtonWidth + (Answers.Count - 1) * ButtonGap
@@ -144,13 +141,7 @@ Namespace Messaging
             Next
             If Not Offered Then Throw New ArgumentException("The message offers no " & answer.ToString() & " button.", "answer")
             _Result = answer
-            _Chosen = True
             Close()
-        End Sub
-
-        Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
-            If Not _Chosen Then _Result = _CloseResult
-            MyBase.OnFormClosing(e)
         End Sub
 
         Protected Overrides Sub OnShown(ByVal e As EventArgs)

@@ -24,7 +24,7 @@ Namespace Tools
         ''' references (loading them). Nothing when no assembly has it.
         ''' </summary>
         Public Shared Function GetTypeFromReferencedAssemblies(ByVal typeName As String) As Type
-            If String.IsNullOrEmpty(typeName) OrElse typeName.Trim().Length = 0 Then Return Nothing
+            If String.IsNullOrWhiteSpace(typeName) Then Return Nothing
             typeName = typeName.Trim()
 
             Dim Found As Type = Type.GetType(typeName, False, True)
@@ -45,7 +45,7 @@ Namespace Tools
         ''' assembly has it.
         ''' </summary>
         Public Shared Function GetTypeFromReferencedAssemblies(ByVal typeName As String, ByVal compilationSection As Object, ByVal typeResolver As Object) As Type
-            If String.IsNullOrEmpty(typeName) OrElse typeName.Trim().Length = 0 Then Return Nothing
+            If String.IsNullOrWhiteSpace(typeName) Then Return Nothing
             Dim Name As String = typeName.Trim()
 
             Dim Assemblies As New List(Of Assembly)
@@ -150,7 +150,6 @@ Namespace Tools
         Private Shared Function FillFromEnum(ByVal enumType As Type, ByVal sortDirection As SortOrder, ByVal addTopMost As Boolean, ByVal topMostDescription As String, ByVal topMostValue As Object, ByVal listControl As Object, ByVal itemsToOmit() As String, ByVal separatePascalCase As Boolean, ByVal treatNumberAsCap As Boolean, ByVal separateOccurences As Integer, ByVal valueDataType As Type) As DataTable
             If enumType Is Nothing Then Throw New ArgumentNullException("enumType")
             If Not enumType.IsEnum Then Throw New ArgumentException("The type '" & enumType.FullName & "' is not an enumeration.", "enumType")
-            If valueDataType Is Nothing Then valueDataType = GetType(Object)
             If valueDataType IsNot GetType(Int32) AndAlso valueDataType IsNot GetType(Int64) AndAlso valueDataType IsNot GetType(String) Then valueDataType = GetType(Object)
 
             Dim Table As New DataTable(enumType.Name)
@@ -184,7 +183,8 @@ Namespace Tools
             Next
             Table.AcceptChanges()
 
-            If listControl IsNot Nothing Then SetDataSource(listControl, Table)
+            Dim Target As UI.IListDataSource = TryCast(listControl, UI.IListDataSource)
+            If Target IsNot Nothing Then Target.SetDataSource(Table, DisplayColumn, ValueColumn)
             Return Table
         End Function
 
@@ -248,24 +248,6 @@ Namespace Tools
             Next
             Return Result.ToString().Trim()
         End Function
-
-        ''' <summary>
-        ''' Calls the list control's SetDataSource(DataSource, DisplayMember, ValueMember), which the
-        ''' list controls implement privately for their list data source interface.
-        ''' </summary>
-        Private Shared Sub SetDataSource(ByVal listControl As Object, ByVal table As DataTable)
-            Dim Signature() As Type = {GetType(Object), GetType(String), GetType(String)}
-            Dim Arguments() As Object = {table, DisplayColumn, ValueColumn}
-            For Each ListInterface As Type In listControl.GetType().GetInterfaces()
-                Dim Method As MethodInfo = ListInterface.GetMethod("SetDataSource", Signature)
-                If Method IsNot Nothing Then
-                    Method.Invoke(listControl, Arguments)
-                    Return
-                End If
-            Next
-            Dim PublicMethod As MethodInfo = listControl.GetType().GetMethod("SetDataSource", Signature)
-            If PublicMethod IsNot Nothing Then PublicMethod.Invoke(listControl, Arguments)
-        End Sub
 
 #End Region
 

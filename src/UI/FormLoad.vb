@@ -31,14 +31,10 @@ Namespace UI
     ''' Orders form-load objects by InitializationPriority, lowest first.
     ''' </summary>
     Public Class LoadPriorityComparer
-        Implements IComparer(Of IInitOnFormLoad), IComparer(Of IPreInitOnFormLoad)
+        Implements IComparer(Of IInitOnFormLoad)
 
         Public Function Compare(ByVal x As IInitOnFormLoad, ByVal y As IInitOnFormLoad) As Integer Implements IComparer(Of IInitOnFormLoad).Compare
             Return x.InitializationPriority.CompareTo(y.InitializationPriority)
-        End Function
-
-        Public Function Compare(ByVal x As IPreInitOnFormLoad, ByVal y As IPreInitOnFormLoad) As Integer Implements IComparer(Of IPreInitOnFormLoad).Compare
-            Return Compare(CType(x, IInitOnFormLoad), CType(y, IInitOnFormLoad))
         End Function
     End Class
 

@@ -80,11 +80,7 @@ Namespace Win32
         ''' Deletes the key with all its values and subkeys; nothing happens when it is missing.
         ''' </summary>
         Public Sub DeleteKey()
-            Dim Path As String = CheckedKey()
-            Using Existing As Microsoft.Win32.RegistryKey = Registry.CurrentUser.OpenSubKey(Path)
-                If Existing Is Nothing Then Return
-            End Using
-            Registry.CurrentUser.DeleteSubKeyTree(Path)
+            Registry.CurrentUser.DeleteSubKeyTree(CheckedKey(), False)
         End Sub
 
         ''' <summary>

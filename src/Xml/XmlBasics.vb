@@ -45,17 +45,10 @@ Namespace Xml
         ''' <param name="columns">The columns the table must have (see CreateXmlDataColumn).</param>
         ''' <param name="encrypted">Not acted on: the file is plain XML (see the class remarks).</param>
         Public Shared Function OpenXmlFile(ByVal version As String, ByVal tableName As String, ByVal path As String, ByVal columns As List(Of DataColumn), ByVal encrypted As Boolean) As DataSet
-            Dim Data As DataSet
-            If File.Exists(path) Then
-                Data = ReadFile(path)
-                Dim Changed As Boolean = ConformTable(Data, tableName, columns)
-                If Not String.Equals(CStr(Data.ExtendedProperties(VersionProperty)), version, StringComparison.Ordinal) OrElse Changed Then
-                    Data.ExtendedProperties(VersionProperty) = version
-                    WriteXmlFile(Data, path, encrypted)
-                End If
-            Else
-                Data = New DataSet()
-                ConformTable(Data, tableName, columns)
+            Dim Data As DataSet = If(File.Exists(path), ReadFile(path), New DataSet())
+            ' A new DataSet always changes: it gets the table.
+            Dim Changed As Boolean = ConformTable(Data, tableName, columns)
+            If Changed OrElse Not String.Equals(CStr(Data.ExtendedProperties(VersionProperty)), version, StringComparison.Ordinal) Then
                 Data.ExtendedProperties(VersionProperty) = version
                 WriteXmlFile(Data, path, encrypted)
             End If

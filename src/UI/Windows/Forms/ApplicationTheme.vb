@@ -69,13 +69,12 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Public Shared Function RenderGlassOverlay(ByVal bounds As Rectangle, ByVal ParamArray paths() As Object) As Image
             Dim Alpha As Integer = CInt(255 * GlassOpacityPercent / 100)
-            Return RenderOverlay(bounds, paths, Function(g)
+            Return RenderOverlay(bounds, paths, Sub(g)
                                                     Dim Upper As New Rectangle(0, 0, Math.Max(1, bounds.Width), Math.Max(1, bounds.Height \ 2))
                                                     Using Brush As New LinearGradientBrush(New Rectangle(0, 0, Upper.Width, Upper.Height + 1), Color.FromArgb(Alpha, Color.White), Color.FromArgb(Alpha \ 4, Color.White), LinearGradientMode.Vertical)
                                                         g.FillRectangle(Brush, Upper)
                                                     End Using
-                                                    Return True
-                                                End Function)
+                                                End Sub)
         End Function
 
         ''' <summary>
@@ -83,7 +82,7 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Public Shared Function RenderRefractedOverlay(ByVal bounds As Rectangle, ByVal ParamArray paths() As Object) As Image
             Dim Alpha As Integer = CInt(255 * RefractedLightOpacityPercent / 100)
-            Return RenderOverlay(bounds, paths, Function(g)
+            Return RenderOverlay(bounds, paths, Sub(g)
                                                     Using Path As New GraphicsPath
                                                         Path.AddEllipse(-bounds.Width \ 4, bounds.Height \ 2, Math.Max(2, bounds.Width * 3 \ 2), Math.Max(2, bounds.Height))
                                                         Using Brush As New PathGradientBrush(Path)
@@ -92,11 +91,10 @@ Namespace UI.Windows.Forms
                                                             g.FillPath(Brush, Path)
                                                         End Using
                                                     End Using
-                                                    Return True
-                                                End Function)
+                                                End Sub)
         End Function
 
-        Private Shared Function RenderOverlay(ByVal bounds As Rectangle, ByVal paths() As Object, ByVal paint As Func(Of Graphics, Boolean)) As Image
+        Private Shared Function RenderOverlay(ByVal bounds As Rectangle, ByVal paths() As Object, ByVal paint As Action(Of Graphics)) As Image
             Dim Result As New Bitmap(Math.Max(1, bounds.Width), Math.Max(1, bounds.Height))
             Using g As Graphics = Graphics.FromImage(Result)
                 g.SmoothingMode = SmoothingMode.AntiAlias

@@ -41,50 +41,37 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Public Shared Sub Create(ByVal handle As IntPtr, ByVal width As Integer, ByVal height As Integer)
             _CaretHandle = handle
-            If Not _Win32Missing Then
-                Try
-                    Win32CreateCaret(handle, IntPtr.Zero, width, height)
-                    Return
-                Catch ex As Exception When IsMissingApi(ex)
-                End Try
-            End If
-            CallDriver("CreateCaret", handle, width, height)
+            If Not TryWin32(Sub() Win32CreateCaret(handle, IntPtr.Zero, width, height)) Then CallDriver("CreateCaret", handle, width, height)
         End Sub
 
         ''' <summary>
         ''' Moves the caret to the point of the client area of its window.
         ''' </summary>
         Public Shared Sub SetPosition(ByVal x As Integer, ByVal y As Integer)
-            If Not _Win32Missing Then
-                Try
-                    Win32SetCaretPos(x, y)
-                    Return
-                Catch ex As Exception When IsMissingApi(ex)
-                End Try
-            End If
-            If _CaretHandle <> IntPtr.Zero Then CallDriver("SetCaretPos", _CaretHandle, x, y)
+            If Not TryWin32(Sub() Win32SetCaretPos(x, y)) AndAlso _CaretHandle <> IntPtr.Zero Then CallDriver("SetCaretPos", _CaretHandle, x, y)
         End Sub
 
         ''' <summary>
         ''' Shows (True) or hides (False) the caret of the window.
         ''' </summary>
         Public Shared Sub SetVisible(ByVal handle As IntPtr, ByVal visible As Boolean)
-            If Not _Win32Missing Then
-                Try
-                    If visible Then Win32ShowCaret(handle) Else Win32HideCaret(handle)
-                    Return
-                Catch ex As Exception When IsMissingApi(ex)
-                End Try
-            End If
-            CallDriver("CaretVisible", handle, visible)
+            If Not TryWin32(Sub()
+                                If visible Then Win32ShowCaret(handle) Else Win32HideCaret(handle)
+                            End Sub) Then CallDriver("CaretVisible", handle, visible)
         End Sub
 
-        Private Shared Function IsMissingApi(ByVal ex As Exception) As Boolean
-            If TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException Then
-                _Win32Missing = True
+        ''' <summary>
+        ''' Makes the user32 call; False, and user32 is not tried again, where it is missing.
+        ''' </summary>
+        Private Shared Function TryWin32(ByVal win32Call As Action) As Boolean
+            If _Win32Missing Then Return False
+            Try
+                win32Call()
                 Return True
-            End If
-            Return False
+            Catch ex As Exception When TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is EntryPointNotFoundException
+                _Win32Missing = True
+                Return False
+            End Try
         End Function
 
         Private Shared Sub CallDriver(ByVal name As String, ByVal ParamArray args() As Object)

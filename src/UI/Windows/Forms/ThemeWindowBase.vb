@@ -106,8 +106,10 @@ Namespace UI.Windows.Forms
                                   TextFormatFlags.VerticalCenter Or TextFormatFlags.Left Or TextFormatFlags.EndEllipsis Or TextFormatFlags.NoPrefix)
         End Sub
 
+        ''' <summary>
+        ''' Nothing to do: the theme change invalidates every watching control, this window too.
+        ''' </summary>
         Private Sub OnApplicationThemeChanged(ByVal properties As ApplicationThemeProperties) Implements IThemeChangedWatcher.OnApplicationThemeChanged
-            Invalidate()
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
