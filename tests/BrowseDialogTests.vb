@@ -41,6 +41,11 @@ Public Class BrowseDialogTests
     End Class
 
     Shared Sub New()
+        CreatePeopleTable()
+    End Sub
+
+    ''' <summary>Creates browse_people when it is missing (MaintenanceToolStripTests uses it too).</summary>
+    Friend Shared Sub CreatePeopleTable()
         DataAccessTests.Execute("CREATE TABLE IF NOT EXISTS browse_people (person_pk serial PRIMARY KEY, person_name text NOT NULL, person_city text NOT NULL, person_age integer NOT NULL)")
     End Sub
 

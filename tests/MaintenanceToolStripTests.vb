@@ -5,6 +5,10 @@ Imports VelmeNex.StrataFrame.UI.Windows.Forms
 ''' </summary>
 Public Class MaintenanceToolStripTests
 
+    Shared Sub New()
+        BrowseDialogTests.CreatePeopleTable()
+    End Sub
+
     Private Shared Sub Click(ByVal strip As ToolStrip, ByVal name As String)
         strip.Items(name).PerformClick()
         System.Windows.Forms.Application.DoEvents()
