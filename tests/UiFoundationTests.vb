@@ -111,6 +111,21 @@ Public Class UiFoundationTests
     End Sub
 
     <Fact>
+    Public Sub AThemedContainersBusinessObjectAndBoundControlsInitializeWhenTheFormLoads()
+        Dim Form As New BaseForm
+        Dim Container As New ThemedContainer With {.ParentContainer = Form}
+        Dim People As New PersonBO With {.ParentContainer = Container}
+        AddHandler People.ParentFormLoading, Sub() People.CopyDataFrom(PersonBO.Filled(), Business.BusinessCloneDataType.ClearAndFillFromCompleteTable)
+        Dim NameBox As New Textbox With {.BindingField = "p_name", .BusinessObject = People}
+        Container.Controls.Add(NameBox)
+        Form.Controls.Add(Container)
+        WithShownForm(Form, Sub()
+                                Assert.Contains(People, Form.BusinessObjects)
+                                Assert.Equal("Ann", NameBox.Text)
+                            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DetailWindowRowsTakeTheirValuesThroughDataBinding()
         Dim Table As New DataTable
         Table.Columns.Add("name", GetType(String))

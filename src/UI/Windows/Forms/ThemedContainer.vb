@@ -2675,11 +2675,13 @@ Namespace UI.Windows.Forms
     '''  Do not call this procedure in your code.  All initializing of the form is done through this procedure.  
     ''' Any tasks that need to be performed during the form_load operation can be placed here</remarks>
     Protected Overridable Sub InitializeObject() Implements IInitOnFormLoad.InitializeObject
-      ' Runs localization only on the first call. Later calls do nothing.
+      ' Runs localization and forwards the objects registered here to the form only on the first
+      ' call. Later calls do nothing.
       If Not _IsInitialized Then
 
         _IsInitialized = True
         Localization.SetLocalizationOnControl(Me)
+        AddObjectsToParentForm()
       End If
 
     End Sub
