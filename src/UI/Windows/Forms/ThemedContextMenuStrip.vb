@@ -81,12 +81,13 @@ Namespace UI.Windows.Forms
     End Sub
 
     Private Sub SetRenderer()
-      ' The themed renderer is used only when this control opts in and a theme is active; setting
-      ' Renderer to Nothing makes the strip fall back to the standard Windows Forms renderer.
+      ' The themed renderer is used only when this control opts in and a theme is active; otherwise
+      ' the strip goes back to the default renderer. (Setting Renderer to Nothing does this in
+      ' .NET, but under Mono it leaves the strip with no renderer, and painting throws.)
       If (_ThemeSupport = ApplicationThemeSupport.ThemeSupport) AndAlso (ApplicationTheme.Theme <> ApplicationThemeName.None) Then
         Renderer = New ApplicationThemeToolstripRender
       Else
-        Renderer = Nothing
+        RenderMode = ToolStripRenderMode.ManagerRenderMode
       End If
 
       Invalidate()
@@ -121,7 +122,7 @@ Namespace UI.Windows.Forms
       ' With no active theme the standard look applies whatever ThemeSupport says; otherwise
       ' SetRenderer rechecks ThemeSupport, so an opted-out strip stays standard.
       If (ApplicationTheme.Theme = ApplicationThemeName.None) Then
-        Renderer = Nothing
+        RenderMode = ToolStripRenderMode.ManagerRenderMode
         Invalidate()
       Else
         SetRenderer()

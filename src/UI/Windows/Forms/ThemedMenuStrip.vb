@@ -58,16 +58,16 @@ Namespace UI.Windows.Forms
 
 
             ' The theme renderer is used only when the strip follows the theme and a theme is
-            ' active. Any other combination clears the renderer.
+            ' active. Any other combination goes back to the default renderer.
             If _ThemeSupport = ApplicationThemeSupport.LikeTheme AndAlso ApplicationTheme.Theme <> ApplicationThemeName.Disabled Then
 
                 Me.Renderer = New ApplicationThemeToolstripRender
 
             Else
 
-                ' Clearing Renderer returns the strip to the default renderer chosen by its
-                ' RenderMode.
-                Me.Renderer = Nothing
+                ' Back to the default renderer. (Setting Renderer to Nothing does this in .NET, but
+                ' under Mono it leaves the strip with no renderer, and painting throws.)
+                Me.RenderMode = ToolStripRenderMode.ManagerRenderMode
 
             End If
 
@@ -104,7 +104,7 @@ Namespace UI.Windows.Forms
                 'This will bring the control up to the BCL standard of having to style controls in code,
                 'instead of in the designer.
 
-                Me.Renderer = Nothing
+                Me.RenderMode = ToolStripRenderMode.ManagerRenderMode
                 Me.Invalidate()
 
             Else

@@ -20,11 +20,12 @@ Namespace UI.Windows.Forms
 
         Private Sub SetRenderer()
             ' The theme renderer is used only for PropertyDefault with an active theme. Every
-            ' other case sets Renderer to Nothing.
+            ' other case goes back to the default renderer (not Renderer = Nothing, which under
+            ' Mono leaves the strip with no renderer, and painting throws).
             If _ThemeSupport = ApplicationThemeSupport.PropertyDefault AndAlso ApplicationTheme.Theme <> ApplicationThemeName.None Then
                 Renderer = New ApplicationThemeToolstripRender()
             Else
-                Renderer = Nothing
+                RenderMode = ToolStripRenderMode.ManagerRenderMode
             End If
 
             Invalidate()
@@ -40,13 +41,13 @@ Namespace UI.Windows.Forms
         End Sub
 
         ''' <summary>
-        ''' With no active theme the renderer is cleared here directly; otherwise SetRenderer
+        ''' With no active theme the default renderer is set here directly; otherwise SetRenderer
         ''' decides.
         ''' </summary>
         Public Sub OnApplicationThemeChanged(ByVal properties As ApplicationThemeProperties) Implements IThemeChangedWatcher.OnApplicationThemeChanged
             'No theme is active -- toss.
             If ApplicationTheme.Theme = ApplicationThemeName.None Then
-                Renderer = Nothing
+                RenderMode = ToolStripRenderMode.ManagerRenderMode
                 Invalidate()
             Else
                 'Set the renderer.
