@@ -26,7 +26,6 @@ Public Class ListsPage
     Public Sub New(ByVal form As BaseForm)
         Name = "ListsPage"
         Dock = DockStyle.Fill
-        Product.ParentContainer = form
         ' The page joins the form only when it is first shown: it binds in the form's context from the start.
         BindingContext = form.BindingContext
         Product.FillAll()
