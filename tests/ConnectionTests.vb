@@ -235,6 +235,22 @@ Public Class ConnectionTests
         Assert.False(Source.IntegratedSecurity)
     End Sub
 
+    <Fact>
+    Public Sub FinishingTheWizardOnASavedSetMakesItTheActiveOne()
+        Dim First As Integer = SaveSet("First", "localhost", "postgres")
+        SaveSet("Second", "localhost", "template1")
+        Dim Wizard As New ConnectionWizard(ConnectionManager.RequiredDataSources, First)
+        UiFoundationTests.WithShownForm(Wizard,
+            Sub()
+                Click(Wizard, "cmdNext")
+                Click(Wizard, "cmdNext")
+                Click(Wizard, "cmdFinish")
+                Assert.Equal(DialogResult.OK, Wizard.DialogResult)
+            End Sub)
+        Assert.True(ConnectionManager.SetDataSources(False))
+        Assert.Equal("postgres", New SqlConnectionStringBuilder(DataSourceManager.GetDataSource(Key).ConnectionString).InitialCatalog)
+    End Sub
+
 #End Region
 
 #Region " D2 SharedSettingsWizard "

@@ -375,6 +375,7 @@ Public Class ConnectionWizard
         ' Nothing is written when not saving. The dialog still returns OK, and the gathered rows
         ' stay in ApplicationData and ConnectionData.
         If _PersistData Then
+            Me.ApplicationData.app_activeconnection = True
             Me.ApplicationData.SaveToXML(True)
             Me.ConnectionData.SaveToXML()
         End If
