@@ -178,7 +178,8 @@ Public Class BusinessLayerTests
         Dim Ip As New IPControl With {.BindingField = "p_ip"}
 #Enable Warning BC40000
         Dim Photo As New PictureBox With {.BindingField = "p_photo"}
-        Dim Bound As Control() = {Name, Masked, Active, Level, Group, Caption, Link, Box, Ip, Photo}
+        Dim Colorized As New ColorizedTextBox With {.BindingField = "p_name"}
+        Dim Bound As Control() = {Name, Masked, Active, Level, Group, Caption, Link, Box, Ip, Photo, Colorized}
         ' Bound on a page that is shown only after the form loads.
         Dim Pages As New PanelManager With {.Dock = DockStyle.Fill}
         Dim Page As New PanelManagerPage With {.AutoScroll = True}
@@ -187,7 +188,8 @@ Public Class BusinessLayerTests
         Form.Controls.Add(Pages)
         For Each Ctl As Control In Bound
             Ctl.Top = Page.Controls.Count * 30
-            Page.Controls.Add(Ctl)
+            ' The IP control is bound on the form itself, while the business object has no row.
+            If Ctl Is Ip Then Form.Controls.Add(Ctl) Else Page.Controls.Add(Ctl)
             DirectCast(Ctl, IBusinessBindable).BusinessObject = Bo
         Next
         UiFoundationTests.WithShownForm(Form,

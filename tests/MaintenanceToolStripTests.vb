@@ -57,6 +57,9 @@ Public Class MaintenanceToolStripTests
         Dim Form As StandardForm = NewForm(City, Strip)
         Strip.AutoManageIsDirtyChangedEvent = True
         Dim Bo As BrowseDialogTests.PersonBO = DirectCast(Form.PrimaryBusinessObject, BrowseDialogTests.PersonBO)
+        ' Another business object of the form, over the same rows: Delete leaves it alone.
+        Dim Other As New BrowseDialogTests.PersonBO With {.ParentContainer = Form}
+        Other.FillByCity(City)
         UiFoundationTests.WithShownForm(Form, Sub()
                                                    Assert.Equal("New,Edit,Delete,Next,Last", Enabled(Strip))
                                                    Click(Strip, "cmdNext")

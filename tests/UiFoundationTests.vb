@@ -127,20 +127,17 @@ Public Class UiFoundationTests
 
     <Fact>
     Public Sub DetailWindowRowsTakeTheirValuesThroughDataBinding()
-        Dim Table As New DataTable
-        Table.Columns.Add("name", GetType(String))
-        Table.Rows.Add("first")
-        Table.Rows.Add("second")
+        Dim People As PersonBO = PersonBO.Filled()
         Dim Details As New ThemedDetailWindow
         Details.Items.Add(New DetailWindowItem("Name", "") With {.Name = "NameRow"})
         Details.Items.Add(New DetailWindowItem("Fixed", "unchanged") With {.Name = "FixedRow"})
-        Details.zDataBindings.Add("NameRow", Table, "name")
+        Details.zDataBindings.Add("NameRow", People, "p_name")
         Dim Form As New Form
         Form.Controls.Add(Details)
         WithShownForm(Form, Sub()
-                                Assert.Equal("first", Details.Items("NameRow").Value)
-                                Form.BindingContext(Table).Position = 1
-                                Assert.Equal("second", Details.Items("NameRow").Value)
+                                Assert.Equal("Ann", Details.Items("NameRow").Value)
+                                People.MoveNext()
+                                Assert.Equal("Bob", Details.Items("NameRow").Value)
                                 Assert.Equal("unchanged", Details.Items("FixedRow").Value)
                             End Sub)
     End Sub

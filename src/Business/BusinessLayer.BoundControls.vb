@@ -7,6 +7,7 @@ Namespace Business
 
         Private _WritingFromControl As Boolean = False
         Private _ReadingIntoControls As Boolean = False
+        Private _PushingInto As Control
 
         ''' <summary>
         ''' Follows a bound control where a Binding does not on every runtime: some controls (the
@@ -39,13 +40,13 @@ Namespace Business
 
         ''' <summary>
         ''' Writes the bound property of the control to the field when the binding updates on each
-        ''' change; not while the business object itself shows its values in the controls, and not
-        ''' again while such a write is under way.
+        ''' change; not while the business object itself or the binding shows the field's value in
+        ''' the control, and not again while such a write is under way.
         ''' </summary>
         Private Sub BoundControl_PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
             Dim Bindable As IBusinessBindable = TryCast(sender, IBusinessBindable)
             Dim Ctl As Control = TryCast(sender, Control)
-            If Bindable Is Nothing OrElse Ctl Is Nothing OrElse _WritingFromControl OrElse _ReadingIntoControls Then Return
+            If Bindable Is Nothing OrElse Ctl Is Nothing OrElse _WritingFromControl OrElse _ReadingIntoControls OrElse Ctl Is _PushingInto Then Return
             If Not String.Equals(e.PropertyName, Bindable.BindingProperty, StringComparison.OrdinalIgnoreCase) Then Return
             Dim Existing As Binding = FindBinding(Ctl)
             If Existing Is Nothing OrElse Not Existing.IsBinding OrElse Existing.DataSourceUpdateMode <> DataSourceUpdateMode.OnPropertyChanged Then Return

@@ -77,6 +77,7 @@ Namespace Business
         Private _RequiredFields As New RequiredFieldsCollection
         Private _ParentContainer As IContainerControl
         Private ReadOnly _BoundControls As New List(Of Object)
+        Private _Properties As PropertyDescriptorCollection
         Private ReadOnly _CopiedBoundControls As New List(Of Object)
         Private ReadOnly _BrokenRules As New Dictionary(Of DataRow, List(Of BrokenRule))
         Private ReadOnly _PushedEvents As New Stack(Of List(Of KeyValuePair(Of FieldInfo, [Delegate])))
@@ -210,7 +211,7 @@ Namespace Business
 
         Public Property PrimaryKeyIsAutoIncremented As Boolean = True
         Public Property CheckCurrentRowBeforeNavigate As Boolean = True
-        Public Property IncludeInFormDelete As Boolean = True
+        Public Property IncludeInFormDelete As Boolean = False
         Public Property UpdateConcurrencyType As ConcurrencyTypeOptions = ConcurrencyTypeOptions.CheckForChanged
         Public Property DeleteConcurrencyType As ConcurrencyTypeOptions = ConcurrencyTypeOptions.NoneSpecified
         Public Property SynchronizingObject As ISynchronizeInvoke
@@ -645,6 +646,9 @@ Namespace Business
                 Dim NewBinding As New Binding(Bindable.BindingProperty, Me, Bindable.BindingField, True, Bindable.BindingUpdateMode)
                 NewBinding.FormatString = Bindable.BindingFormat
                 NewBinding.ControlUpdateMode = Bindable.ControlSourceUpdateMode
+                ' A value that the binding pushes from the field into the control is no edit.
+                AddHandler NewBinding.Format, Sub() _PushingInto = Ctl
+                AddHandler NewBinding.BindingComplete, Sub(sender, e) If e.BindingCompleteContext = BindingCompleteContext.ControlUpdate Then _PushingInto = Nothing
                 Ctl.DataBindings.Add(NewBinding)
                 WatchBoundControl(control, True)
             End If
@@ -658,7 +662,11 @@ Namespace Business
             If Ctl Is Nothing Then Return
             WatchBoundControl(control, False)
             Dim Existing As Binding = FindBinding(Ctl)
-            If Existing IsNot Nothing Then Ctl.DataBindings.Remove(Existing)
+            If Existing Is Nothing Then Return
+            Ctl.DataBindings.Remove(Existing)
+            ' Mono leaves a removed binding listening to the field's changes.
+            Dim Field As CurrentRowFieldDescriptor = TryCast(GetProperties().Find(Existing.BindingMemberInfo.BindingField, True), CurrentRowFieldDescriptor)
+            If Field IsNot Nothing Then Field.RemoveValueChangedHandlersOf(Me, Existing)
         End Sub
 
         Private Function FindBinding(ByVal ctl As Control) As Binding
@@ -676,9 +684,20 @@ Namespace Business
         End Sub
 
         ''' <summary>
-        ''' Shows the current row's values in every bound control, or in the one control given.
+        ''' Shows the current row's values in every bound control (and in the standard bindings to
+        ''' this object's fields), or in the one control given.
         ''' </summary>
         Public Sub Refresh(Optional ByVal control As Object = Nothing)
+            If control Is Nothing Then
+                _ReadingIntoControls = True
+                Try
+                    For Each Field As CurrentRowFieldDescriptor In GetProperties().OfType(Of CurrentRowFieldDescriptor)()
+                        Field.RaiseValueChanged(Me)
+                    Next
+                Finally
+                    _ReadingIntoControls = False
+                End Try
+            End If
             For Each Item As Object In If(control Is Nothing, _BoundControls.ToArray(), New Object() {control})
                 BindControl(Item)
                 Dim Ctl As Control = TryCast(Item, Control)
@@ -809,10 +828,12 @@ Namespace Business
         End Function
 
         ''' <summary>
-        ''' The fields (through the subclass's descriptors) and the object's own properties. A
-        ''' field reads as its type's empty value while there is no current row or it is null.
+        ''' The fields (through the subclass's descriptors) and the object's own properties, made
+        ''' once so that a binding hears the value changes of the descriptor it holds. A field
+        ''' reads as its type's empty value while there is no current row or it is null.
         ''' </summary>
         Public Function GetProperties() As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
+            If _Properties IsNot Nothing Then Return _Properties
             Dim Result As New List(Of PropertyDescriptor)
             If PropertyDescriptors IsNot Nothing Then
                 For Each Descriptor As PropertyDescriptor In PropertyDescriptors.Values
@@ -822,7 +843,8 @@ Namespace Business
             For Each Descriptor As PropertyDescriptor In TypeDescriptor.GetProperties(Me, True)
                 If Not Result.Any(Function(d) d.Name = Descriptor.Name) Then Result.Add(Descriptor)
             Next
-            Return New PropertyDescriptorCollection(Result.ToArray())
+            _Properties = New PropertyDescriptorCollection(Result.ToArray())
+            Return _Properties
         End Function
 
         Private Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
@@ -857,12 +879,20 @@ Namespace Business
             Return TypeDescriptor.GetEditor(Me, editorBaseType, True)
         End Function
 
+        ''' <summary>
+        ''' The object's own events and a "(field)Changed" event of each field, which is how a
+        ''' standard binding under Mono hears of a value change.
+        ''' </summary>
         Private Function GetEvents() As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-            Return TypeDescriptor.GetEvents(Me, True)
+            Dim Events As List(Of EventDescriptor) = TypeDescriptor.GetEvents(Me, True).Cast(Of EventDescriptor)().ToList()
+            For Each Field As CurrentRowFieldDescriptor In GetProperties().OfType(Of CurrentRowFieldDescriptor)()
+                Events.Add(New FieldChangedEventDescriptor(Field))
+            Next
+            Return New EventDescriptorCollection(Events.ToArray())
         End Function
 
         Private Function GetEvents(ByVal attributes() As Attribute) As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-            Return TypeDescriptor.GetEvents(Me, attributes, True)
+            Return GetEvents()
         End Function
 
         Private Function GetPropertyOwner(ByVal pd As PropertyDescriptor) As Object Implements ICustomTypeDescriptor.GetPropertyOwner
@@ -887,6 +917,7 @@ Namespace Business
             Public Overrides Function GetValue(ByVal component As Object) As Object
                 Dim Row As DataRow = DirectCast(component, BusinessLayer).CurrentRow
                 If Row Is Nothing OrElse (Row.Table.Columns.Contains(Name) AndAlso Row.IsNull(Name)) Then
+                    If PropertyType Is GetType(String) Then Return ""
                     Return If(PropertyType.IsValueType, Activator.CreateInstance(PropertyType), Nothing)
                 End If
                 Return _Inner.GetValue(component)
@@ -899,6 +930,18 @@ Namespace Business
                 If DirectCast(component, BusinessLayer)._ReadingIntoControls OrElse Object.Equals(GetValue(component), value) Then Return
                 _Inner.SetValue(component, value)
                 OnValueChanged(component, EventArgs.Empty)
+            End Sub
+
+            Friend Sub RaiseValueChanged(ByVal component As Object)
+                OnValueChanged(component, EventArgs.Empty)
+            End Sub
+
+            Friend Sub RemoveValueChangedHandlersOf(ByVal component As Object, ByVal target As Object)
+                Dim Handlers As EventHandler = GetValueChangedHandler(component)
+                If Handlers Is Nothing Then Return
+                For Each Handler As EventHandler In Handlers.GetInvocationList()
+                    If Handler.Target Is target Then RemoveValueChanged(component, Handler)
+                Next
             End Sub
 
             Public Overrides ReadOnly Property ComponentType As Type
@@ -916,6 +959,47 @@ Namespace Business
             Public Overrides ReadOnly Property PropertyType As Type
                 Get
                     Return _Inner.PropertyType
+                End Get
+            End Property
+        End Class
+
+        ''' <summary>
+        ''' The "(field)Changed" event of a field: its handlers hear the field descriptor's value
+        ''' changes.
+        ''' </summary>
+        Private Class FieldChangedEventDescriptor
+            Inherits EventDescriptor
+
+            Private ReadOnly _Field As PropertyDescriptor
+
+            Public Sub New(ByVal field As PropertyDescriptor)
+                MyBase.New(field.Name & "Changed", Nothing)
+                _Field = field
+            End Sub
+
+            Public Overrides Sub AddEventHandler(ByVal component As Object, ByVal value As [Delegate])
+                _Field.AddValueChanged(component, DirectCast(value, EventHandler))
+            End Sub
+
+            Public Overrides Sub RemoveEventHandler(ByVal component As Object, ByVal value As [Delegate])
+                _Field.RemoveValueChanged(component, DirectCast(value, EventHandler))
+            End Sub
+
+            Public Overrides ReadOnly Property ComponentType As Type
+                Get
+                    Return _Field.ComponentType
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property EventType As Type
+                Get
+                    Return GetType(EventHandler)
+                End Get
+            End Property
+
+            Public Overrides ReadOnly Property IsMulticast As Boolean
+                Get
+                    Return True
                 End Get
             End Property
         End Class
