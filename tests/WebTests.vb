@@ -299,32 +299,51 @@ Public Class WebTests
         Dim Customers As New ExampleWeb.CustomersBO
         Customers.FillAll()
         Customers.Edit()
-        Dim Credit As New Web.TextBox With {.BusinessObjectName = "Customers", .BindingField = "credit", .Text = "abc"}
+        Dim Credit As New Web.TextBox With {.ID = "txtCredit", .BusinessObjectName = "Customers", .BindingField = "credit", .Text = "abc"}
         Customers.BindDataFromWebControl(Credit, Credit)
         Assert.Equal(1200D, Customers.Item("credit"))
+        Assert.False(Customers.CheckRulesOnRow())
         Customers.BindDataToWebControlPrimary(Credit)
         Assert.True(Credit.InError)
         Assert.Equal("'abc' is not a valid value.", Credit.ErrorMessage)
         Assert.Equal("1200", Credit.Text)
+        ' Posting the value shown again is valid: the rule goes.
+        Customers.BindDataFromWebControl(Credit, Credit)
+        Assert.True(Customers.CheckRulesOnRow())
         ' A control that only shows the field is not where the rule is mended.
         Dim Shown As New Web.Label With {.BusinessObjectName = "Customers", .BindingField = "credit", .BindingDirection = BindingDirections.BoToUi}
         Customers.BindDataToWebControlPrimary(Shown)
         Assert.False(Shown.InError)
     End Sub
 
-    ''' <summary>A control that still shows its field writes nothing back; a changed one does.</summary>
+    ''' <summary>A control that still shows what it was shown writes nothing back; a changed one does.</summary>
     <Fact>
     Public Sub AControlThatStillShowsItsFieldLeavesTheRowUnchanged()
         Dim Customers As New ExampleWeb.CustomersBO
         Customers.FillAll()
-        Dim Shown As New Web.Label With {.BusinessObjectName = "Customers", .BindingField = "credit", .BindingFormat = "{0:C}"}
+        Dim Shown As New Web.Label With {.ID = "lblCredit", .BusinessObjectName = "Customers", .BindingField = "credit", .BindingFormat = "{0:C}"}
         Customers.BindDataToWebControlPrimary(Shown)
         Customers.BindDataFromWebControl(Shown, Shown)
         Assert.Equal(DataRowState.Unchanged, Customers.CurrentRow.RowState)
-        Dim Edited As New Web.TextBox With {.BusinessObjectName = "Customers", .BindingField = "credit", .Text = "1,250.5"}
+        Dim Edited As New Web.TextBox With {.ID = "txtCredit", .BusinessObjectName = "Customers", .BindingField = "credit", .Text = "1,250.5"}
         Customers.BindDataFromWebControl(Edited, Edited)
+        Customers.BindDataFromWebControl(Shown, Shown)
         Assert.Equal(1250.5D, Customers.Item("credit"))
         Assert.Equal(DataRowState.Modified, Customers.CurrentRow.RowState)
+    End Sub
+
+    ''' <summary>A write that moves the current row in the sorted object leaves it current.</summary>
+    <Fact>
+    Public Sub AWriteThatResortsTheObjectKeepsTheCurrentRecord()
+        Dim Customers As New ExampleWeb.CustomersBO
+        Customers.FillAll()
+        Customers.Sort = "name"
+        Dim Id As Object = Customers.Item("id")
+        Customers.Item("name") = "Zz " & CStr(Customers.Item("name"))
+        Customers.Item("credit") = 1D
+        Assert.Equal(Id, Customers.Item("id"))
+        Assert.Equal(1D, Customers.Item("credit"))
+        Assert.Equal(Customers.Count - 1, Customers.CurrentRowIndex)
     End Sub
 
     ''' <summary>Bound controls are editable only while the object edits, unless they ignore it.</summary>

@@ -36,24 +36,31 @@ Namespace Business
         Public Sub BindDataToWebControl(ByVal control As Object, ByVal binding As IWebBinding)
             Dim Target As PropertyDescriptor = ControlProperty(control, binding.BindingProperty)
             Target.SetValue(control, ToControlValue(WebFieldValue(binding.BindingField), binding.BindingFormat, Target.PropertyType))
+            _ShownInWebControls(WebBindingKey(control, binding)) = Target.GetValue(control)
         End Sub
 
         ''' <summary>
         ''' Writes the control's BindingProperty into the current row's BindingField, converted to
-        ''' the field's type. Nothing is written when the control still shows the field's value (so
-        ''' an unchanged postback leaves the row unchanged). A text that does not convert to the
-        ''' field's type leaves the field as it is and adds a broken rule on it.
+        ''' the field's type. Nothing is written when the control still shows the value it was last
+        ''' shown (or, never shown, the field's value): only a value that the user changed in it. A
+        ''' text that does not convert to the field's type leaves the field as it is and adds a
+        ''' broken rule on it, which stays until the control posts a valid value.
         ''' </summary>
         Public Sub BindDataFromWebControl(ByVal control As Object, ByVal binding As IWebBinding)
             If CurrentRow Is Nothing Then Return
+            Dim Key As String = WebBindingKey(control, binding)
+            BrokenRules.RemoveAll(Function(r) String.Equals(r.InvalidValueOf, Key))
             Dim Source As PropertyDescriptor = ControlProperty(control, binding.BindingProperty)
             Dim Shown As Object = Source.GetValue(control)
-            If Object.Equals(Shown, ToControlValue(WebFieldValue(binding.BindingField), binding.BindingFormat, Source.PropertyType)) Then Return
+            Dim LastShown As Object = Nothing
+            If Not _ShownInWebControls.TryGetValue(Key, LastShown) Then LastShown = ToControlValue(WebFieldValue(binding.BindingField), binding.BindingFormat, Source.PropertyType)
+            If Object.Equals(Shown, LastShown) Then Return
             Dim Value As Object
             Try
                 Value = FromControlValue(Shown, binding.BindingFormat, WebFieldType(binding.BindingField))
             Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException OrElse TypeOf ex Is ArgumentException
                 AddBrokenRule(binding.BindingField, String.Format(Localization.RetrieveTextValue("BusinessLayer_InvalidValue", "'{0}' is not a valid value."), Shown))
+                BrokenRules.Last().InvalidValueOf = Key
                 Return
             End Try
             Dim Descriptor As PropertyDescriptor = GetPropertyDescriptor(binding.BindingField)
@@ -65,6 +72,16 @@ Namespace Business
                 CurrentRow(binding.BindingField) = Value
             End If
         End Sub
+
+        ''' <summary>
+        ''' The value that each binding of a web control (by the control's UniqueID, the field and
+        ''' the property) was last shown.
+        ''' </summary>
+        Private ReadOnly _ShownInWebControls As New Dictionary(Of String, Object)
+
+        Private Shared Function WebBindingKey(ByVal control As Object, ByVal binding As IWebBinding) As String
+            Return DirectCast(control, System.Web.UI.Control).UniqueID & "|" & binding.BindingField & "|" & binding.BindingProperty
+        End Function
 
         Private Shared Function ControlProperty(ByVal control As Object, ByVal propertyName As String) As PropertyDescriptor
             Dim Found As PropertyDescriptor = TypeDescriptor.GetProperties(control).Find(propertyName, True)

@@ -42,6 +42,11 @@ Namespace Business
         End Sub
         Public ReadOnly Property FieldName As String
         Public ReadOnly Property Description As String
+        ''' <summary>
+        ''' The web control whose posted value did not convert; such a rule stays until that
+        ''' control posts a valid value.
+        ''' </summary>
+        Friend Property InvalidValueOf As String
     End Class
 
     ''' <summary>
@@ -235,6 +240,7 @@ Namespace Business
                     AddHandler _CurrentDataTable.RowDeleted, AddressOf DataChanged
                     AddHandler _CurrentDataTable.TableCleared, AddressOf DataChanged
                     _View = New DataView(_CurrentDataTable)
+                    AddHandler _View.ListChanged, AddressOf ViewListChanged
                 End If
                 Return _CurrentDataTable
             End Get
@@ -463,6 +469,20 @@ Namespace Business
             Refresh()
         End Sub
 
+        ''' <summary>
+        ''' A row that a write moves in a sorted view: the current row stays current.
+        ''' </summary>
+        Private Sub ViewListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
+            If e.ListChangedType <> ListChangedType.ItemMoved OrElse _RowIndex < 0 Then Return
+            If e.OldIndex = _RowIndex Then
+                _RowIndex = e.NewIndex
+            ElseIf e.OldIndex < _RowIndex AndAlso e.NewIndex >= _RowIndex Then
+                _RowIndex -= 1
+            ElseIf e.OldIndex > _RowIndex AndAlso e.NewIndex <= _RowIndex Then
+                _RowIndex += 1
+            End If
+        End Sub
+
 #End Region
 
 #Region " Editing "
@@ -580,13 +600,14 @@ Namespace Business
 
         ''' <summary>
         ''' Checks the current row: every required field must hold a value, then the handlers of
-        ''' CheckRulesOnCurrentRow add their broken rules. True when the row breaks no rule.
+        ''' CheckRulesOnCurrentRow add their broken rules; a posted value that did not convert stays
+        ''' a broken rule. True when the row breaks no rule.
         ''' BusinessRulesChecked reports the counts when raiseCheckedEvent is True.
         ''' </summary>
         Public Function CheckRulesOnRow(Optional ByVal raiseCheckedEvent As Boolean = False) As Boolean
             Dim Row As DataRow = CurrentRow
             If Row Is Nothing Then Return True
-            _BrokenRules.Remove(Row)
+            If _BrokenRules.ContainsKey(Row) Then _BrokenRules(Row).RemoveAll(Function(r) r.InvalidValueOf Is Nothing)
             For Each Required As RequiredField In RequiredFields
                 Dim Value As Object = Row(Required.FieldName)
                 If Value Is Nothing OrElse IsDBNull(Value) OrElse (TypeOf Value Is String AndAlso CStr(Value).Trim().Length = 0) Then
