@@ -216,6 +216,8 @@ Public Class BusinessLayerTests
                 Assert.Equal(5, Bo("p_level"))
                 Ip.IPText = "192.168.1.9"
                 Assert.Equal("192.168.1.9", Bo("p_ip"))
+                Ip.IPText = "192.168.1.10"
+                Assert.Equal("192.168.1.10", Bo("p_ip"))
                 Assert.True(Bo.MoveNext())
                 Assert.Equal({"Bob", "Bob", "Bob", "Bob", "10.0.0.2"}, {Name.Text, Masked.Text, Caption.Text, Box.Text, Ip.IPText})
                 Assert.False(Active.Checked)

@@ -667,7 +667,9 @@ Namespace Business
                 Dim NewBinding As New Binding(Bindable.BindingProperty, Me, Bindable.BindingField, True, Bindable.BindingUpdateMode)
                 NewBinding.FormatString = Bindable.BindingFormat
                 NewBinding.ControlUpdateMode = Bindable.ControlSourceUpdateMode
-                ' A value that the binding pushes from the field into the control is no edit.
+                ' A value that the binding pushes from the field into the control is no edit. (Mono's
+                ' constructor drops formattingEnabled, without which it raises no BindingComplete.)
+                NewBinding.FormattingEnabled = True
                 AddHandler NewBinding.Format, Sub() _PushingInto = Ctl
                 AddHandler NewBinding.BindingComplete, Sub(sender, e) If e.BindingCompleteContext = BindingCompleteContext.ControlUpdate Then _PushingInto = Nothing
                 Ctl.DataBindings.Add(NewBinding)
