@@ -232,6 +232,28 @@ Public Class BusinessLayerTests
     End Sub
 
     <Fact>
+    Public Sub AnEditInARichTextboxReachesTheFieldAndIsNotPushedBackIntoIt()
+        Dim Bo As PersonBO = PersonBO.Filled()
+        Bo.CurrentDataTable.Rows(0)("p_ip") = "{\rtf1\ansi First\par}"
+        Bo.CurrentDataTable.AcceptChanges()
+        Dim Form As New BaseForm With {.PrimaryBusinessObject = Bo}
+        Dim Rich As New RichTextbox With {.BindingField = "p_ip"}
+        Form.Controls.Add(Rich)
+        Rich.BusinessObject = Bo
+        UiFoundationTests.WithShownForm(Form,
+            Sub()
+                Assert.False(Bo.IsDirty)
+                Bo.Edit()
+                Dim Before As String = Rich.Text
+                Rich.Select(Rich.TextLength, 0)
+                Rich.SelectedText = "A"
+                Rich.SelectedText = "B"
+                Assert.Equal(Before & "AB", Rich.Text)
+                Assert.Contains("AB", CStr(Bo("p_ip")))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ChildFormDialogLetsTheChildFormEditTheParentsBusinessObject()
         Dim Parent As New PersonParentForm
         Dim Dialog As New ChildFormDialog With {.ChildForm = GetType(PersonChildForm).FullName, .ParentForm = Parent}

@@ -5,7 +5,7 @@ Namespace Business
 
     Partial Public Class BusinessLayer
 
-        Private _WritingFromControl As Boolean = False
+        Private _WritingFromControl As Control
         Private _ReadingIntoControls As Boolean = False
         Private _PushingInto As Control
 
@@ -46,27 +46,28 @@ Namespace Business
         Private Sub BoundControl_PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
             Dim Bindable As IBusinessBindable = TryCast(sender, IBusinessBindable)
             Dim Ctl As Control = TryCast(sender, Control)
-            If Bindable Is Nothing OrElse Ctl Is Nothing OrElse _WritingFromControl OrElse _ReadingIntoControls OrElse Ctl Is _PushingInto Then Return
+            If Bindable Is Nothing OrElse Ctl Is Nothing OrElse _WritingFromControl IsNot Nothing OrElse _ReadingIntoControls OrElse Ctl Is _PushingInto Then Return
             If Not String.Equals(e.PropertyName, Bindable.BindingProperty, StringComparison.OrdinalIgnoreCase) Then Return
             Dim Existing As Binding = FindBinding(Ctl)
             If Existing Is Nothing OrElse Not Existing.IsBinding OrElse Existing.DataSourceUpdateMode <> DataSourceUpdateMode.OnPropertyChanged Then Return
-            _WritingFromControl = True
+            _WritingFromControl = Ctl
             Try
                 Existing.WriteValue()
             Finally
-                _WritingFromControl = False
+                _WritingFromControl = Nothing
             End Try
         End Sub
 
         ''' <summary>
         ''' A field of the current row changed (through a control, a child form's control bound to
-        ''' this object, or code): the controls bound to that field show the new value.
+        ''' this object, or code): the controls bound to that field show the new value, but for the
+        ''' control that writes it.
         ''' </summary>
         Private Sub CurrentRowColumnChanged(ByVal sender As Object, ByVal e As DataColumnChangeEventArgs)
             If e.Row IsNot CurrentRow OrElse _ReadingIntoControls Then Return
             For Each Item As Object In _BoundControls.ToArray()
                 Dim Bindable As IBusinessBindable = TryCast(Item, IBusinessBindable)
-                If Bindable IsNot Nothing AndAlso String.Equals(Bindable.BindingField, e.Column.ColumnName, StringComparison.OrdinalIgnoreCase) Then Refresh(Item)
+                If Bindable IsNot Nothing AndAlso Item IsNot _WritingFromControl AndAlso String.Equals(Bindable.BindingField, e.Column.ColumnName, StringComparison.OrdinalIgnoreCase) Then Refresh(Item)
             Next
         End Sub
 

@@ -952,11 +952,21 @@ Namespace Business
                 ' or afterwards) writes back what it read: an unchanged row stays unchanged.
                 If DirectCast(component, BusinessLayer)._ReadingIntoControls OrElse Object.Equals(GetValue(component), value) Then Return
                 _Inner.SetValue(component, value)
-                OnValueChanged(component, EventArgs.Empty)
+                RaiseValueChanged(component)
             End Sub
 
+            ''' <summary>
+            ''' Tells the bindings to the field of its value; not the binding of a control that
+            ''' writes the value itself, which shows it already.
+            ''' </summary>
             Friend Sub RaiseValueChanged(ByVal component As Object)
-                OnValueChanged(component, EventArgs.Empty)
+                Dim Writing As Control = DirectCast(component, BusinessLayer)._WritingFromControl
+                Dim Handlers As EventHandler = GetValueChangedHandler(component)
+                If Handlers Is Nothing Then Return
+                For Each Handler As EventHandler In Handlers.GetInvocationList()
+                    Dim Target As Binding = TryCast(Handler.Target, Binding)
+                    If Writing Is Nothing OrElse Target Is Nothing OrElse Target.Control IsNot Writing Then Handler(component, EventArgs.Empty)
+                Next
             End Sub
 
             Friend Sub RemoveValueChangedHandlersOf(ByVal component As Object, ByVal target As Object)
