@@ -688,7 +688,7 @@ Namespace Business
             If Existing Is Nothing Then Return
             Ctl.DataBindings.Remove(Existing)
             ' Mono leaves a removed binding listening to the field's changes.
-            Dim Field As CurrentRowFieldDescriptor = TryCast(GetProperties().Find(Existing.BindingMemberInfo.BindingField, True), CurrentRowFieldDescriptor)
+            Dim Field As CurrentRowFieldDescriptor = TryCast(GetPropertyDescriptor(Existing.BindingMemberInfo.BindingField), CurrentRowFieldDescriptor)
             If Field IsNot Nothing Then Field.RemoveValueChangedHandlersOf(Me, Existing)
         End Sub
 
