@@ -130,7 +130,7 @@ Namespace Application
 #End Region
 #Region "Subs"
         Private Shared Sub LoadLocalizationFromAssembly(ByVal LoadedAssembly As System.Reflection.Assembly)
-            If Not _IgnoreLoadLocalization AndAlso LoadedAssembly.GetType IsNot GetType(System.Reflection.Emit.AssemblyBuilder) Then
+            If Not _IgnoreLoadLocalization AndAlso Not LoadedAssembly.IsDynamic Then
                 For Each ManifestResourceName In LoadedAssembly.GetManifestResourceNames
                     ' Names must contain "Messages_" (case-sensitive) and end in ".xml" (any
                     ' case). For example, "App.Messages_fr.XML" matches and "App.messages_fr.xml"
