@@ -128,7 +128,7 @@ Public Class SQLServerSchema
             End If
 
         Catch ex As SqlException
-            _Conn = Nothing
+            Disconnect()
             _ErrorOccurred = True
 
             _ErrorMessage = ex.Message.Trim
