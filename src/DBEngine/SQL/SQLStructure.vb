@@ -36,9 +36,14 @@ Public Class SQLStructure
         If UserName.Trim.Length = 0 Then
             ConnStr = "server=" & SQLServername.Trim & ";Integrated Security=SSPI;Persist Security Info=False"
         Else
-            ConnStr = "server=" & SQLServername.Trim & ";uid=" & UserName.Trim & ";pwd=" & Password.Trim & ";"
+            Dim csb As New SqlConnectionStringBuilder()
+            csb.DataSource = SQLServername.Trim
+            csb.UserID = UserName.Trim
+            csb.Password = Password
+            ConnStr = csb.ConnectionString
         End If
 
+        If oSQLConn IsNot Nothing Then oSQLConn.Dispose()
         oSQLConn = New SqlConnection(ConnStr)
         Try
             oSQLConn.Open()
