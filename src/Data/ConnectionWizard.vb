@@ -139,6 +139,7 @@ Public Class ConnectionWizard
             ' A fresh GUID per data source ties its progress item to its page through
             ' ProgressIndicatorItemKey.
             ItemID = System.Guid.NewGuid.ToString
+            NewPage = Nothing
 
             ' Create the status item
             NewItem = New ProgressIndicatorItem
@@ -219,8 +220,8 @@ Public Class ConnectionWizard
 
             End Select
 
-            NewPage.ProgressIndicatorItemKey = ItemID
             If Not NewPage Is Nothing Then
+                NewPage.ProgressIndicatorItemKey = ItemID
 
                 Me.ConnectionWizardControl.PageCollection.Add(NewPage)
 
