@@ -182,7 +182,7 @@ Public Class GenericOLEDBConnectionPage
 
     End Sub
 
-    Private Sub cmdBrowseSharedFolder_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub cmdBrowseSharedFolder_Click(sender As System.Object, e As System.EventArgs) Handles cmdBrowseSharedFolder.Click
 
         If OpenSharedFile.ShowDialog = DialogResult.OK Then
             'insert the file name into the shared settings field
