@@ -77,6 +77,11 @@ Public Class GenericOLEDBConnectionPage
       ' Rules are checked first. The shared-settings fields are only written when navigation goes
       ' ahead.
       Me.CheckRulesBeforeNavigate(e)
+      If Not e.CancelNavigation AndAlso ConnectionData.cs_sharedsettings Then
+         If Not LoadSharedSettings(True) Then
+            e.CancelNavigation = True
+         End If
+      End If
       If Not e.CancelNavigation Then
          SetSharedSettingsInfo()
       End If
