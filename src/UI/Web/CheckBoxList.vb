@@ -152,7 +152,7 @@ Namespace UI.Web
           ' Order matters. The view is re-sorted only if Sorted is already True and DataSource is
           ' assigned when this setter runs; setting Sorted afterwards does not apply the
           ' direction.
-          If _Sorted AndAlso CType(DataSource, DataView) IsNot Nothing Then
+          If _Sorted AndAlso TryCast(DataSource, DataView) IsNot Nothing Then
             Select Case Value
               Case Global.System.Windows.Forms.SortOrder.Ascending
                 ' The sort expression is built from DataTextField. For DataTextField "Name",
