@@ -235,7 +235,7 @@ Namespace UI.Web
           ' Order matters. The sort is applied only when Sorted is already True and DataSource is
           ' assigned at the moment SortDirection is set; turning Sorted on later does not reapply
           ' it.
-          If _Sorted AndAlso CType(DataSource, DataView) IsNot Nothing Then
+          If _Sorted AndAlso TryCast(DataSource, DataView) IsNot Nothing Then
             Select Case Value
               Case Global.System.Windows.Forms.SortOrder.Ascending
                 ' The sort expression comes from DataTextField. With DataTextField "Name",
