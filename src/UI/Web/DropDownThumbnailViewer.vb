@@ -582,6 +582,7 @@ Namespace UI.Web
     End Sub
 
     Public Overrides Sub RenderControl(ByVal writer As System.Web.UI.HtmlTextWriter)
+        If Me.Visible = False Then Exit Sub
         CreateRenderCode(writer)
     End Sub
 #End Region
@@ -618,10 +619,9 @@ Namespace UI.Web
         writer.Write("<table>")
         For Each Item In Me._Items
 
-            ' Remove the '~/' from the beginning of the path.  This is used for the design UI
-            If Item.ThumbNailImageURL.StartsWith("~/") = True Then Item.ThumbNailImageURL = Item.ThumbNailImageURL.Substring(2)
-            ' FullImageURL is not rendered by this control but is normalized in the same way as
-            ' the thumbnail path.
+            ' Resolve the '~/' at the beginning of the thumbnail path.  This is used for the design UI
+            If Item.ThumbNailImageURL.StartsWith("~/") = True Then Item.ThumbNailImageURL = ResolveUrl(Item.ThumbNailImageURL)
+            ' FullImageURL is not rendered by this control; only its leading '~/' is removed.
             If Item.FullImageURL.StartsWith("~/") = True Then Item.FullImageURL = Item.FullImageURL.Substring(2)
 
             ' Gives each item a unique element ID within this control, such as Thumbs1_ViewLink0,
@@ -712,8 +712,8 @@ Namespace UI.Web
         writer.Write("<table><tr>")
         For Each Item In Me._Items
 
-            ' Remove the '~/' from the beginning of the path.  This is used for the design UI
-            If Item.ThumbNailImageURL.StartsWith("~/") = True Then Item.ThumbNailImageURL = Item.ThumbNailImageURL.Substring(2)
+            ' Resolve (thumbnail) or remove (full image) the '~/' at the beginning of the paths.  This is used for the design UI
+            If Item.ThumbNailImageURL.StartsWith("~/") = True Then Item.ThumbNailImageURL = ResolveUrl(Item.ThumbNailImageURL)
             If Item.FullImageURL.StartsWith("~/") = True Then Item.FullImageURL = Item.FullImageURL.Substring(2)
 
             sViewLinkID = Me.ID & "_ViewLink" & nItemCounter.ToString
@@ -738,7 +738,7 @@ Namespace UI.Web
             ' In the horizontal layout the title, not the view text, is the clickable element
             ' carrying the link ID. The view text further down is plain.
             writer.Write("<span id='" & sViewLinkID & "' class='" & Item.TitleCssClass & "'")
-            writer.Write(" onclick='")
+            writer.Write(" onclick=""")
             If Item.LinkOverride.Length > 0 Then
                 writer.Write(Item.LinkOverride)
             ElseIf Me._DefaultLinkBehavior = ThumbnailDefaultLinkBehavior.WrapInJavascriptFunction Then
@@ -749,9 +749,9 @@ Namespace UI.Web
             Else
                 writer.Write(Me._DefaultLinkURL)
             End If
-            writer.Write("' style='cursor: pointer'")
+            writer.Write(""" style='cursor: pointer'")
             writer.Write(" onmouseover=""javascript:document.getElementById('" & sViewLinkID & "').className = '" & Item.ViewImageTextHoverCssClass & "';""")
-            writer.Write(" onmouseout=""javascript:document.getElementById('" & sViewLinkID & "').className = '" & Item.ViewImageTextCssClass & "';"">" & Item.Title)
+            writer.Write(" onmouseout=""javascript:document.getElementById('" & sViewLinkID & "').className = '" & Item.TitleCssClass & "';"">" & Item.Title)
             writer.Write("</span>")
 
             ' Write the description
@@ -779,9 +779,9 @@ Namespace UI.Web
 
 #Region " Show/Hide Link "
     Private Sub RenderShowHideLink(ByVal writer As System.Web.UI.HtmlTextWriter)
-        ' Remove the '~/' from the beginning of the path.  This is used for the design UI
-        If _ShowImageURL.StartsWith("~/") = True Then _ShowImageURL = _ShowImageURL.Substring(2)
-        If _HideImageURL.StartsWith("~/") = True Then _HideImageURL = _HideImageURL.Substring(2)
+        ' Resolve the '~/' at the beginning of the path.  This is used for the design UI
+        If _ShowImageURL.StartsWith("~/") = True Then _ShowImageURL = ResolveUrl(_ShowImageURL)
+        If _HideImageURL.StartsWith("~/") = True Then _HideImageURL = ResolveUrl(_HideImageURL)
 
         ' Write the link
         writer.Write("<DIV ID='")
@@ -887,12 +887,9 @@ Namespace UI.Web
             ' The legacy alpha filter takes the opacity as a whole percentage, so ShadowOpacity is
             ' written unchanged here, unlike the fractional value on the next line.
             writer.WriteStyleAttribute("filter", "alpha(opacity=" & _ShadowOpacity.ToString & ")")
-            ' CSS opacity needs a fraction, so the percentage is divided by 100 and rounded to one
-            ' decimal place. Substring(1) drops the leading "0", which holds only while the
-            ' rounded value is below 1; the description gives the range 0 to 99. For example, 25
-            ' gives 0.25, which rounds (to even) to 0.2, which is written as ".2". A value of 0
-            ' gives an empty string.
-            writer.WriteStyleAttribute("opacity", Math.Round(CDec(_ShadowOpacity / 100), 1).ToString.Substring(1))
+            ' CSS opacity needs a fraction, so the percentage is divided by 100 and written with
+            ' the invariant culture. For example, 25 gives "0.25" and 0 gives "0".
+            writer.WriteStyleAttribute("opacity", (_ShadowOpacity / 100).ToString("0.##", System.Globalization.CultureInfo.InvariantCulture))
             If _DisplayStyle = ThumbnailDisplayStyle.Absolute Then writer.WriteStyleAttribute("position", "absolute")
             writer.Write("'>")
         Else
@@ -942,7 +939,7 @@ Namespace UI.Web
         sb.AppendLine("document.getElementById(ShadowID).style.display = 'none';")
 
         sb.AppendLine("// Change the image")
-        sb.AppendLine("document.getElementById(LinkImageID).src = ShowImageURL;")
+        sb.AppendLine("if(document.getElementById(LinkImageID)) document.getElementById(LinkImageID).src = ShowImageURL;")
         sb.AppendLine("}")
         sb.AppendLine("else")
         sb.AppendLine("{")
@@ -981,7 +978,7 @@ Namespace UI.Web
         sb.AppendLine("document.getElementById(DropDownID).style.display = '';")
 
         sb.AppendLine("// Change the image")
-        sb.AppendLine("document.getElementById(LinkImageID).src = HideImageURL;")
+        sb.AppendLine("if(document.getElementById(LinkImageID)) document.getElementById(LinkImageID).src = HideImageURL;")
         sb.AppendLine("}")
         sb.AppendLine("}")
 
