@@ -46,7 +46,7 @@ Namespace UI.Web
         ''' </summary>
         Private _PropertyToLocalize As String = "Text"
 
-        Private Function ShouldSearializeAdditionalBindings() As Boolean
+        Private Function ShouldSerializeAdditionalBindings() As Boolean
             Return (_AdditionalBindings IsNot Nothing AndAlso _AdditionalBindings.Count > 0)
         End Function
 
