@@ -34,7 +34,7 @@ Namespace UI.Web
         ''' Load only checks that this value is non-empty. SetLocalization itself acts on the
         ''' property name "Text" and on no other.
         ''' </summary>
-        Private _PropertyToLocalize As String = "ImageUrl"
+        Private _PropertyToLocalize As String = "Text"
 
         Public Property BindingField() As String Implements IWebBusinessBindable.BindingField
             Get
