@@ -238,7 +238,7 @@ Namespace UI.Web
                 ' The sort expression uses DataTextField, so that field must be set first. Items
                 ' already bound keep their order until the next DataBind.
                 If Not DesignMode AndAlso _Sorted Then
-                    If CType(Me.DataSource, DataView) IsNot Nothing Then
+                    If TypeOf Me.DataSource Is DataView Then
                         Select Case value
                             Case SortOrder.Ascending
                                 CType(Me.DataSource, DataView).Sort = Me.DataTextField
