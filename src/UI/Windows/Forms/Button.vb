@@ -60,9 +60,9 @@ Public Class Button
             End Get
             Set(ByVal value As Business.BusinessLayerBase)
                 'Setting to null (Nothing/Is Nothing) on a property.
-                If value Is Nothing AndAlso _BusinessObject IsNot Nothing Then
-                    ' Only clearing the property to Nothing detaches the control from the current
-                    ' object. Assigning a non-Nothing value skips this step.
+                If _BusinessObject IsNot Nothing AndAlso _BusinessObject IsNot value Then
+                    ' Clearing the property or assigning a different object detaches the control
+                    ' from the current object. Assigning the same object skips this step.
                     _BusinessObject.RemoveFromListOfBoundControls(Me)
                 End If
 
