@@ -166,13 +166,18 @@ Public Class CalendarControl
             Dim foundWeek As Integer = 1
 
             Dim count As Integer = 0
-            ' Counts cells in list order until it reaches a Selected one. Every seventh cell
-            ' passed starts a new week. Example: the cell at index 9 is in week 2.
+            ' Looks for the selected cell and takes its week from its date. If none is found,
+            ' every seventh cell passed starts a new week. Example: the cell at index 9 is in week 2.
             For Each item As DateButtonItem In _DateButtons
                 count = count + 1
-                ' A selected cell under the mouse is in SelectedHover, not Selected, so it does
-                ' not stop the count.
-                If item.State = AppointmentButtonState.Selected Then
+                ' A selected cell under the mouse is in SelectedHover, or in Down while pressed.
+                If item.State = AppointmentButtonState.Selected _
+                OrElse item.State = AppointmentButtonState.SelectedHover _
+                OrElse (item.State = AppointmentButtonState.Down _
+                        AndAlso item.ButtonDate = _CurrentDate _
+                        AndAlso item.ButtonType <> DateButtonType.NextMonthArrow _
+                        AndAlso item.ButtonType <> DateButtonType.PreviousMonthArrow) Then
+                    foundWeek = ((item.ButtonDate.Date - Me.GetFirstSundayOfCalendarDisplay()).Days \ 7) + 1
                     Exit For
                 End If
                 If count Mod 7 = 0 Then
@@ -458,7 +463,8 @@ Public Class CalendarControl
                     If (buttonBackBrush IsNot Nothing) Then
 
                         'Paint the background aspect of the button.
-                        dc.FillPath(buttonBackBrush, UIBasics.CreateRoundedRectangle(dateButton.Bounds, UIRectanglePart.Full))
+                        Dim buttonPath As GraphicsPath = UIBasics.CreateRoundedRectangle(dateButton.Bounds, UIRectanglePart.Full)
+                        dc.FillPath(buttonBackBrush, buttonPath)
 
                         Dim upperCirclePaint As New RectangleF(dateButton.Bounds.Left, _
                                                                dateButton.Bounds.Top, _
@@ -473,8 +479,9 @@ Public Class CalendarControl
 
                         'Create the pen.
                         buttonBorderDraw = New Pen(ap.ThemedLinkMenuItemBorderColor, 1)
-                        dc.DrawPath(buttonBorderDraw, UIBasics.CreateRoundedRectangle(dateButton.Bounds, UIRectanglePart.Full))
+                        dc.DrawPath(buttonBorderDraw, buttonPath)
                         buttonBorderDraw.Dispose()
+                        buttonPath.Dispose()
 
                         'Draw the gloss or refraction.
                         buttonGlossDraw = Nothing
@@ -951,6 +958,8 @@ Public Class CalendarControl
         Dim counter As Integer
         Dim currentItem As DateButtonItem
         For counter = 0 To _DateButtons.Count - 1
+            ' A click may rebuild the list with fewer buttons.
+            If counter >= _DateButtons.Count Then Exit For
             currentItem = _DateButtons(counter)
             changedButtons.AddRange(Me.ManageMouseDateButton(counter, currentItem, position, mouseUpFired))
         Next
@@ -1007,6 +1016,11 @@ Public Class CalendarControl
                     ' outside branch and changes no date.
                     If mouseUpFired Then
                         If buttonItem.State = AppointmentButtonState.Down Then
+
+                            ' The pressed cell shows as selected even when the setter below changes nothing.
+                            buttonItem.State = AppointmentButtonState.Selected
+                            _DateButtons(index) = buttonItem
+                            changedButtons.Add(buttonItem.Bounds)
 
                             'Change the date/CurrentDate from the rendered item.
                             Me.CurrentDate = buttonItem.ButtonDate
@@ -1195,7 +1209,7 @@ Public Class CalendarControl
         Else
             _ap = ApplicationTheme.ThemeProperties
         End If
-        ' Registers for theme changes. OnApplicationThemeChanged only repaints.
+        ' Registers for theme changes. OnApplicationThemeChanged takes the new theme and repaints.
         ApplicationTheme.AddControlToThemeChangedCollection(Me)
 
     End Sub
@@ -1204,14 +1218,17 @@ Public Class CalendarControl
             _IsMouseDown = True
             ManageMouse(e.Location, False)
         End If
+        MyBase.OnMouseDown(e)
     End Sub
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
         ' This point lies to the right of every button, so any hover state is cleared when the
         ' mouse leaves.
         ManageMouse(New Point(Me.Width + 1, 0), False)
+        MyBase.OnMouseLeave(e)
     End Sub
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
         ManageMouse(e.Location, False)
+        MyBase.OnMouseMove(e)
     End Sub
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
         ' A release counts only after a left-button press inside the control. Presses with other
@@ -1220,6 +1237,7 @@ Public Class CalendarControl
             _IsMouseDown = False
             ManageMouse(e.Location, True)
         End If
+        MyBase.OnMouseUp(e)
     End Sub
     ''' <summary>
     ''' Left empty because the canvas covers the whole client area. Erasing first would only cause
@@ -1306,6 +1324,11 @@ Public Class CalendarControl
 #Region " IThemeChanged Members "
     Public Sub OnApplicationThemeChanged(ByVal properties As ApplicationThemeProperties) _
                 Implements IThemeChangedWatcher.OnApplicationThemeChanged
+        If properties Is Nothing Then
+            _ap = New CoolBreezeTheme
+        Else
+            _ap = properties
+        End If
         Me.Invalidate()
     End Sub
 #End Region
