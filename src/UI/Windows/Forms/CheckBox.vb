@@ -82,9 +82,9 @@ Public Class CheckBox
             End Get
             Set(ByVal value As Business.BusinessLayerBase)
                 'Setting to null (Nothing/Is Nothing) on a property.
-                If value Is Nothing AndAlso _BusinessObject IsNot Nothing Then
-                    ' Only clearing the property to Nothing detaches the control from the current
-                    ' object. Assigning a non-Nothing value skips this step.
+                If _BusinessObject IsNot Nothing AndAlso value IsNot _BusinessObject Then
+                    ' Clearing the property or assigning a different object detaches the control
+                    ' from the current object.
                     _BusinessObject.RemoveFromListOfBoundControls(Me)
                 End If
 
