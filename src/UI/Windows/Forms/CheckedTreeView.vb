@@ -408,8 +408,8 @@ Namespace UI.Windows.Forms
         ''' <remarks></remarks>
         Private _ChangingNode As Boolean = False
         Protected Overrides Sub OnBeforeCollapse(ByVal e As TreeViewCancelEventArgs)
-            ' Stays True until the next mouse up, so clicks that arrive before then are not
-            ' treated as box clicks.
+            ' Stays True until the next mouse down or mouse up, so clicks that arrive before then
+            ' are not treated as box clicks.
             Me._ChangingNode = True
             MyBase.OnBeforeCollapse(e)
         End Sub
@@ -445,8 +445,14 @@ Namespace UI.Windows.Forms
             End If
             MyBase.OnMouseDoubleClick(e)
         End Sub
+        Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+            ' A new press starts a fresh click, so a guard left by a code or keyboard expand or
+            ' collapse is cleared here.
+            Me._ChangingNode = False
+            MyBase.OnMouseDown(e)
+        End Sub
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
-            ' This is the only place the expand and collapse guard is cleared.
+            ' The expand and collapse guard is cleared here and on mouse down.
             Me._ChangingNode = False
             MyBase.OnMouseUp(e)
         End Sub
