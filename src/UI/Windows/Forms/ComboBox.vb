@@ -347,9 +347,9 @@ Partial Public Class ComboBox
 
         End Get
         Set(ByVal Value As BusinessLayerBase)
-            ' The control is removed from the old object's bound-control list only when the new
-            ' value is Nothing.
-            If Value Is Nothing AndAlso Not _BusinessObject Is Nothing Then
+            ' The control is removed from the old object's bound-control list whenever the new
+            ' value is a different object or Nothing.
+            If Not _BusinessObject Is Nothing AndAlso Not _BusinessObject Is Value Then
                 _BusinessObject.RemoveFromListOfBoundControls(CType(Me, IBusinessBindable))
             End If
             ' Registration with the business object happens only at runtime, so the designer does
@@ -556,7 +556,7 @@ Partial Public Class ComboBox
         ' This runs after the base handlers, so a handler that cancels validation also prevents
         ' the auto-selection.
         If _AutoSelectFirstItemOnValidateForNoSelection AndAlso Not e.Cancel Then
-            If Me.SelectedIndex < 0 Then Me.SelectedIndex = 0
+            If Me.SelectedIndex < 0 AndAlso Me.Items.Count > 0 Then Me.SelectedIndex = 0
         End If
     End Sub
 
@@ -582,11 +582,11 @@ Partial Public Class ComboBox
 #Region " IInitOnFormLoad Implementation "
 
     ' PopulateOnFormLoad
-    Private Function ShouldSerializePopulateOnFormLoad() As Boolean
+    Private Function ShouldSerializePopulateOnLoad() As Boolean
         Return Not (_PopulateOnLoad = PopulateOnLoadOptions.Yes)
     End Function
 
-    Private Sub ResetPopulateOnFormLoad()
+    Private Sub ResetPopulateOnLoad()
         _PopulateOnLoad = PopulateOnLoadOptions.Yes
     End Sub
 
@@ -730,7 +730,7 @@ Partial Public Class ComboBox
 
             ' Create items
             Dim Text As String
-            ' These brushes are created for every drawn item and not disposed in this method.
+            ' These brushes are created for every drawn item and disposed after drawing.
             Dim BrushBackgroundColor As New SolidBrush(e.BackColor)
             Dim BrushForegroundColor As New SolidBrush(e.ForeColor)
 
@@ -751,6 +751,8 @@ Partial Public Class ComboBox
             ' Populate
             e.Graphics.FillRectangle(BrushBackgroundColor, e.Bounds)
             e.Graphics.DrawString(Text, e.Font, BrushForegroundColor, e.Bounds)
+            BrushBackgroundColor.Dispose()
+            BrushForegroundColor.Dispose()
 
         End If
 
