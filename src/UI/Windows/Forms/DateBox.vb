@@ -116,6 +116,8 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
             ' The shared event holds a reference to every subscribed DateBox. This removal is what
             ' lets a disposed box be collected.
             RemoveHandler DateFormatOverrideChanged, AddressOf DateBox_DateFormatOverrideChanged
+            If _Popup IsNot Nothing Then _Popup.Dispose()
+            If _CalendarControl IsNot Nothing Then _CalendarControl.Dispose()
         End If
     End Sub
 
@@ -142,6 +144,8 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
         MyBase.OnHandleCreated(e)
 
         'Allows for the lazy loading of some functionality for the pop-up and calendar control
+        If _Popup IsNot Nothing Then _Popup.Dispose()
+        If _CalendarControl IsNot Nothing Then _CalendarControl.Dispose()
         _CalendarControl = New CalendarControl
         _CalendarControl.AllowSelectedDateToBeReselected = True
         _Popup = New Popup(CType(_CalendarControl, Control))
@@ -200,6 +204,11 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
 
     End Sub
 
+    Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
+        MyBase.OnKeyUp(e)
+        _AllowFocusChange = True
+    End Sub
+
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
 
         ' While the calendar is open, focus goes to the popup. Nothing here runs then: the year is
@@ -241,8 +250,10 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
                 End If
                 ' The text is measured at click time with the current font and text, because
                 ' SetIndexFromMousePosition reads _TextMeasurements.
-                _TextMeasurements = New TextSelectionCollection(CType(CreateGraphics, IDeviceContext), Font, _TextValue, New Size(TextArea.Width, TextArea.Height), _ActiveTextFormatFlags)
-                SetIndexFromMousePosition(e)
+                Using oGraphics As Graphics = CreateGraphics()
+                    _TextMeasurements = New TextSelectionCollection(CType(oGraphics, IDeviceContext), Font, _TextValue, New Size(TextArea.Width, TextArea.Height), _ActiveTextFormatFlags)
+                    SetIndexFromMousePosition(e)
+                End Using
 
             End If
         End If
@@ -252,10 +263,12 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
     Protected Overrides Sub OnMouseLeave(ByVal e As System.EventArgs)
         ' The point (0,0) lies in the text area for any box wider than the button. Leaving
         ' therefore resets the button to Normal, or keeps it Pressed while the calendar is open.
+        MyBase.OnMouseLeave(e)
         ManageDropDownMouse(New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0), False, False)
     End Sub
 
     Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
+        MyBase.OnMouseMove(e)
         ManageDropDownMouse(e, False, False)
     End Sub
 
@@ -312,6 +325,12 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
         ' Ctrl or Alt. Cases are tested in order: a shortcut property set to F6 never fires, and
         ' one set to C, plus, minus, an arrow, Home, End or Enter takes that key over. Handled
         ' keys return False, so the character still reaches OnKeyPress.
+        If _ReadOnly AndAlso (keyData = Keys.F6 OrElse keyData = Me.LastOfMonthKey OrElse keyData = Me.LastOfYearKey OrElse _
+            keyData = Me.StartOfMonthKey OrElse keyData = Me.StartOfYearKey OrElse keyData = Me.TodayKey OrElse _
+            keyData = Keys.Add OrElse keyData = Keys.Subtract) Then
+            Return MyBase.ProcessCmdKey(msg, keyData)
+        End If
+
         Select Case keyData
             Case Keys.F6
                 _TextIndex = 0
@@ -355,9 +374,9 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
 
             Case Keys.Left, Keys.Back
                 MoveTextIndex(TextDirection.LeftOneCharacter)
-                ' Left, Back and Right set a one-shot flag. It cancels the next Validating, which
-                ' keeps focus in the box if the key also moves focus. Backspace only moves the
-                ' caret; it does not clear a digit.
+                ' Left, Back and Right set a one-shot flag. It cancels a Validating raised before
+                ' the key is released, which keeps focus in the box if the key also moves focus.
+                ' Backspace only moves the caret; it does not clear a digit.
                 CheckFocusPrevention()
                 Invalidate()
 
@@ -440,8 +459,8 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
         'If Enter key quit
         If KeyData = Keys.Enter Then Return False
 
-        ' ReadOnly is checked only here, for typed digits. The shortcut keys in ProcessCmdKey set
-        ' Value without looking at it.
+        ' ReadOnly is checked here for typed digits. ProcessCmdKey checks it for the shortcut keys
+        ' before they set Value.
         blnAllow = _ReadOnly = False
         ' Only a single character 0 to 9 parses. Letters are dropped here, including those of
         ' shortcut keys, which still arrive as key presses after ProcessCmdKey.
@@ -513,6 +532,10 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
                         If Int32.TryParse(sCurrentDay, iTestDay) Then
                             If iTestDay > iDaysInMonth Then
                                 CurrentDay = iDaysInMonth
+                                If CurrentDayTextIndex = 1 Then
+                                    blnAllow = False
+                                    MoveTextIndexToNextSegment()
+                                End If
                             End If
                         End If
                     End If
@@ -709,8 +732,8 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
 
     Private Sub HandleCalendarDateChanged( _
 ByVal sender As Object, ByVal e As DateChangedEventArgs)
-        ' Close the dropdown and set the control value to the picked date.
-        Value = e.CalendarDate
+        ' Close the dropdown and, unless read-only, set the control value to the picked date.
+        If Not _ReadOnly Then Value = e.CalendarDate
         CloseDropDown()
     End Sub
 
@@ -1062,6 +1085,8 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
         dc.DrawRectangle(oPen, DropDownArea)
 
         oBackgroundBrushDrop.Dispose()
+        oTopBrush.Dispose()
+        oBottomBrush.Dispose()
         oPen.Dispose()
     End Sub
 
@@ -1095,6 +1120,7 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
             TextRenderer.DrawText(dc, TextValue, Font, TextArea, oColor, _ActiveTextFormatFlags)
         End If  ' If Me.Focused
 
+        sfFormat.Dispose()
         Return
     End Sub
 
@@ -1152,8 +1178,8 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
             iWidth += oSelectionItem.Width
         Next
 
-        If iNewIndex = 0 AndAlso e.X > iWidth Then
-            iNewIndex = 0
+        If iNewIndex = 0 AndAlso e.X > iWidth AndAlso iWidth > TextArea.Left Then
+            iNewIndex = _TextValue.Length
         End If
 
         _TextIndex = iNewIndex
@@ -1344,9 +1370,9 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
             Return _BusinessObject
         End Get
         Set(ByVal Value As BusinessLayerBase)
-            ' Setting Nothing unregisters from the current object, and in the designer a new
-            ' object is not registered.
-            If Value Is Nothing AndAlso _BusinessObject IsNot Nothing Then _
+            ' Setting Nothing or another object unregisters from the current object, and in the
+            ' designer a new object is not registered.
+            If _BusinessObject IsNot Nothing AndAlso Value IsNot _BusinessObject Then _
                     _BusinessObject.RemoveFromListOfBoundControls(Me)
             If Not Me.DesignMode AndAlso Not Value Is Nothing Then _
                     Value.AddToListOfBoundControls(Me)
