@@ -141,14 +141,14 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Sub RedrawControls()
-            ' This reads the field, not SynchronizingObject, so the design-time lookup of the root
-            ' form only applies once that property has been read or set. While the field is
-            ' Nothing, changes repaint nothing.
-            If _SyncObject IsNot Nothing Then
+            ' This reads SynchronizingObject, so the design-time lookup of the root form applies.
+            ' While it is Nothing, changes repaint nothing.
+            Dim syncObject As System.ComponentModel.ISynchronizeInvoke = SynchronizingObject
+            If syncObject IsNot Nothing Then
                 Try
-                    ' If the object is not a Form, the cast throws and is swallowed, so nothing is
+                    ' If the object is not a Control, the cast throws and is swallowed, so nothing is
                     ' repainted.
-                    InvalidateControl(DirectCast(_SyncObject, Form))
+                    InvalidateControl(DirectCast(syncObject, Control))
                 Catch ex As Exception
 
                 End Try
