@@ -68,7 +68,7 @@ Namespace UI.Windows.Forms
                 RaiseEvent ContentsChanged()
             End Set
         End Property
-        <DefaultValue("")> _
+        <DefaultValue("Description:")> _
         <Description("Gets or sets the text that will appear on the left side of the detail item.")> _
         Public Property Description() As String
             Get
