@@ -29,7 +29,9 @@ Namespace UI.Windows.Forms
         Return CType(Me.InnerList.Item(Index), DetailWindowItem)
       End Get
       Set(ByVal Value As DetailWindowItem)
+        RemoveItemHandler(CType(Me.InnerList.Item(Index), DetailWindowItem))
         Me.InnerList.Item(Index) = Value
+        AddItemHandler(Value)
         RaiseEvent CollectionContentsChanged()
       End Set
     End Property
@@ -71,7 +73,9 @@ Namespace UI.Windows.Forms
         If ItemWasFound Then
           ' The position is kept, and Value is stored even if its own Name differs from the name
           ' used to find the slot.
+          RemoveItemHandler(CType(Me.InnerList.Item(Index), DetailWindowItem))
           Me.InnerList.Item(Index) = Value
+          AddItemHandler(Value)
           RaiseEvent CollectionContentsChanged()
         Else
           Throw New IndexOutOfRangeException("The given item [" & Name & "] could not be found within the collection.")
@@ -95,8 +99,22 @@ Namespace UI.Windows.Forms
     ''' -----------------------------------------------------------------------------
     Private Function GetUniqueName() As String
       ' The suffix is the count before the item is stored. With 2 items, the next blank-named item
-      ' becomes "DetailWindowItem2". Existing names are not checked.
-      Return "DetailWindowItem" & Me.InnerList.Count.ToString
+      ' becomes "DetailWindowItem2". If that name is taken, the suffix is raised until it is free.
+      Dim Suffix As Integer = Me.InnerList.Count
+      Dim Candidate As String
+      Dim Taken As Boolean
+      Do
+        Candidate = "DetailWindowItem" & Suffix.ToString
+        Taken = False
+        For Each TmpItem As DetailWindowItem In Me.InnerList
+          If String.Equals(TmpItem.Name, Candidate, StringComparison.OrdinalIgnoreCase) Then
+            Taken = True
+            Exit For
+          End If
+        Next
+        Suffix += 1
+      Loop While Taken
+      Return Candidate
     End Function
     ''' -----------------------------------------------------------------------------
     ''' <summary>
@@ -236,8 +254,20 @@ Namespace UI.Windows.Forms
     ''' </summary>
     ''' -----------------------------------------------------------------------------
     Public Sub RemoveAt(Index As Integer)
+      Dim RemovedItem As DetailWindowItem = CType(Me.InnerList.Item(Index), DetailWindowItem)
       Me.InnerList.RemoveAt(Index)
+      RemoveItemHandler(RemovedItem)
       RaiseEvent CollectionContentsChanged()
+    End Sub
+    ''' -----------------------------------------------------------------------------
+    ''' <summary>
+    '''   Removes the event handlers from all items before the collection is cleared.
+    ''' </summary>
+    ''' -----------------------------------------------------------------------------
+    Protected Overrides Sub OnClear()
+      For Each Item As DetailWindowItem In Me.InnerList
+        RemoveItemHandler(Item)
+      Next
     End Sub
     Public Event CollectionContentsChanged()
   End Class
