@@ -320,6 +320,13 @@ Namespace UI.Windows.Forms
             'Remove all of the calendars before clearing the collection
             RemoveCalendars()
 
+            'Release the old calendars
+            For Each oCalendar In _Items
+
+                oCalendar.Dispose()
+
+            Next
+
             'Remove all of the existing calendars
             _Items.Clear()
 
