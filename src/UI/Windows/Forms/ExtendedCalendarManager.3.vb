@@ -104,6 +104,9 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Private Sub CreateCalendars()
             RemoveCalendars()
+            For Each OldCalendar As CalendarControl In _Items
+                OldCalendar.Dispose()
+            Next
             _Items.Clear()
 
             For i As Integer = 0 To _MonthsToDisplay - 1
