@@ -208,6 +208,10 @@ Namespace UI.Windows.Forms
                 Next
             End If
 
+            For Each c As CalendarControl In _Items
+                c.Dispose()
+            Next
+
         End Sub
         Private Sub RemoveHandlers()
 
@@ -262,8 +266,8 @@ Namespace UI.Windows.Forms
 
                 Try
                     ' Each calendar's DateChanged subscription holds a reference back to this
-                    ' manager, and this drops those references.
-                    RemoveHandlers()
+                    ' manager, and this drops those references and releases the calendars.
+                    RemoveCalendars()
                 Catch ex As Exception
                 End Try
 
