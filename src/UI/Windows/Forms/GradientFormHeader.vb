@@ -223,11 +223,15 @@ Namespace UI.Windows.Forms
         Private Function ShouldSerializeTitleFont() As Boolean
             ' Font.Equals compares family, size, style and unit. A new font matching the default
             ' counts as unchanged and is not serialized.
-            Return Not _TitleFont.Equals(New Font("Microsoft Sans Serif", 10, FontStyle.Bold, GraphicsUnit.Point))
+            Using DefaultFont As New Font("Microsoft Sans Serif", 10, FontStyle.Bold, GraphicsUnit.Point)
+                Return Not _TitleFont.Equals(DefaultFont)
+            End Using
         End Function
 
         Private Function ShouldSerializeDetailFont() As Boolean
-            Return Not _DetailFont.Equals(New Font("Microsoft Sans Serif", 8, FontStyle.Regular, GraphicsUnit.Point))
+            Using DefaultFont As New Font("Microsoft Sans Serif", 8, FontStyle.Regular, GraphicsUnit.Point)
+                Return Not _DetailFont.Equals(DefaultFont)
+            End Using
         End Function
 
         Protected Function ShouldSerializeTitleColor() As Boolean
@@ -769,9 +773,9 @@ Namespace UI.Windows.Forms
 
             If Not ParentForm Is Nothing Then
                 ' This records the gap between the control's right edge and the form's right edge.
-                ' Example: form Right 800 and control Right 780 give 20. The first resize uses it
+                ' Example: form Width 800 and control Right 780 give 20. The first resize uses it
                 ' to keep that gap.
-                _RightSpacing = ParentForm.Right - Right
+                _RightSpacing = ParentForm.Width - Right
                 _ParentForm = ParentForm
 
                 AddHandler _ParentForm.Resize, AddressOf ParentForm_Resize
@@ -850,7 +854,7 @@ Namespace UI.Windows.Forms
             'Perform any adjustments to self if not in design mode and the anchor setting includes AnchorStyles.Right
             If Not _Initialized AndAlso Not DesignMode AndAlso (Anchor And AnchorStyles.Right) = AnchorStyles.Right Then
                 If Not ParentForm Is Nothing Then
-                    If ParentForm.Right - Right <> _RightSpacing Then
+                    If ParentForm.Width - Right <> _RightSpacing Then
                         ' Example: form width 800, Left 0 and a recorded gap of 20 give a width of
                         ' 780.
                         Width = ParentForm.Width - Left - _RightSpacing
@@ -1114,9 +1118,9 @@ Namespace UI.Windows.Forms
             ' The target height shrinks by the line width, so the stretched watermark ends above
             ' the separator line and does not cover it. With Height 60 and LineWidth 2 the
             ' watermark is 58 px high.
-            If _SeparatorLine Then
+            If _DrawSeparatorLine Then
                 'Prevent the separator line if drawn.
-                watermarkHeight = watermarkHeight - _LineWidth
+                watermarkHeight = watermarkHeight - _DrawLineWidth
             End If
 
             g.SmoothingMode = SmoothingMode.AntiAlias
@@ -1132,9 +1136,12 @@ Namespace UI.Windows.Forms
             path.AddLine(300, 60, 30, 60)
             path.CloseAllFigures()
 
-            g.FillPath(New SolidBrush(Color.FromArgb(_WatermarkBackLayerAlphaOpacity, _DrawWatermarkBackLayerColor)), path)
+            Using backBrush As New SolidBrush(Color.FromArgb(_WatermarkBackLayerAlphaOpacity, _DrawWatermarkBackLayerColor))
+                g.FillPath(backBrush, path)
+            End Using
 
             'Front layer
+            path.Dispose()
             path = New Drawing2D.GraphicsPath()
             ' The front layer spans the full width from x 0. It is filled after the back layer, so
             ' it lies over it where the two overlap.
@@ -1143,7 +1150,9 @@ Namespace UI.Windows.Forms
             path.AddLine(300, 60, 0, 60)
             path.CloseAllFigures()
 
-            g.FillPath(New SolidBrush(Color.FromArgb(_WatermarkFrontLayerAlphaOpacity, _DrawWatermarkFrontLayerColor)), path)
+            Using frontBrush As New SolidBrush(Color.FromArgb(_WatermarkFrontLayerAlphaOpacity, _DrawWatermarkFrontLayerColor))
+                g.FillPath(frontBrush, path)
+            End Using
 
             ' Rotate180FlipX is a vertical mirror. The waves then grow from the top edge instead
             ' of the bottom, and their left-to-right shape is unchanged.
