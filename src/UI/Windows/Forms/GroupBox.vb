@@ -69,15 +69,13 @@ Namespace UI.Windows.Forms
                 Return _BusinessObject
             End Get
             Set(ByVal Value As VelmeNex.StrataFrame.Business.BusinessLayerBase)
-                ' Assigning Nothing unregisters from the object held so far. Registration with a
-                ' new object happens before the field is replaced, and never at design time.
-                If Value Is Nothing Then
-                    If Not _BusinessObject Is Nothing Then
-                        _BusinessObject.RemoveFromListOfBoundControls(Me)
-                    End If
-                Else
-                    If Not Me.DesignMode Then Value.AddToListOfBoundControls(Me)
+                ' Assigning Nothing or another object unregisters from the object held so far.
+                ' Registration with a new object happens before the field is replaced, and never
+                ' at design time.
+                If Not _BusinessObject Is Nothing AndAlso Value IsNot _BusinessObject Then
+                    _BusinessObject.RemoveFromListOfBoundControls(Me)
                 End If
+                If Value IsNot Nothing AndAlso Not Me.DesignMode Then Value.AddToListOfBoundControls(Me)
 
                 _BusinessObject = Value
             End Set
@@ -95,7 +93,7 @@ Namespace UI.Windows.Forms
         End Property
 
         <System.ComponentModel.Category("StrataFrame: Framework")> _
-        <System.ComponentModel.DefaultValue(False)> _
+        <System.ComponentModel.DefaultValue(True)> _
         <System.ComponentModel.Description("If True, the control will ignore that auto manage editing state of the b" & _
             "usiness object.  The control will not be automatically enabled/disabled by the b" & _
             "usiness object.")> _
