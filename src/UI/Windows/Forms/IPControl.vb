@@ -244,9 +244,11 @@ Namespace UI.Windows.Forms
           Exit Select
 
         Case Else
-          MyBase.ProcessCmdKey(msg, keyData)
+          Return MyBase.ProcessCmdKey(msg, keyData)
 
       End Select
+
+      Return True
 
     End Function
 
@@ -260,7 +262,7 @@ Namespace UI.Windows.Forms
           Return True
 
         Case Else
-          MyBase.ProcessDialogKey(keyData)
+          Return MyBase.ProcessDialogKey(keyData)
 
       End Select
 
@@ -280,6 +282,8 @@ Namespace UI.Windows.Forms
           Exit For
         End If
       Next
+
+      MyBase.OnMouseClick(e)
 
     End Sub
 
@@ -322,7 +326,9 @@ Namespace UI.Windows.Forms
 
     Private Sub CalcOctetsSizeAndPos()
       For i As Integer = 0 To 3
-        _OctetSizes(i) = Me.CreateGraphics.MeasureString(_Octets(i), Me.Font, New SizeF(1000, 1000))
+        Using mg As Graphics = Me.CreateGraphics
+          _OctetSizes(i) = mg.MeasureString(_Octets(i), Me.Font, New SizeF(1000, 1000))
+        End Using
 
         ' Each octet is centred in its quarter of the width, and its text bottom sits 3 pixels
         ' above the control's bottom. For example, width 126 and octet 1 at 20 wide gives 126 *
@@ -412,7 +418,7 @@ Namespace UI.Windows.Forms
         If (_Octets(_CursorInOctet).Length = _CursorLocInOctet) AndAlso (_CursorInOctet < 3) Then
           IncreaseCursorPosition(False)
 
-        Else
+        ElseIf _CursorLocInOctet < _Octets(_CursorInOctet).Length Then
           _Octets(_CursorInOctet) = _Octets(_CursorInOctet).Remove(_CursorLocInOctet, 1)
           SetCursorPosition(_CursorInOctet, _CursorLocInOctet)
 
@@ -580,6 +586,8 @@ Namespace UI.Windows.Forms
         _CursorXvalue = Convert.ToSingle(_OctetPoints(octetNumber).X + (length * 0.85))
 
       End If
+
+      g.Dispose()
 
       SetCaretPos(Convert.ToInt32(_CursorXvalue), 1)
 
@@ -787,9 +795,9 @@ Namespace UI.Windows.Forms
 
       Set(ByVal Value As VelmeNex.StrataFrame.Business.BusinessLayerBase)
         'If we are being removed from the business object then clean up. 
-        If Value Is Nothing AndAlso _BusinessObject IsNot Nothing Then
-          ' Unregistering only happens when the object is cleared. Registering with a new object
-          ' is skipped in design mode.
+        If _BusinessObject IsNot Nothing AndAlso Value IsNot _BusinessObject Then
+          ' Unregistering happens when the object is cleared or replaced. Registering with a new
+          ' object is skipped in design mode.
           _BusinessObject.RemoveFromListOfBoundControls(Me)
 
         End If
