@@ -67,9 +67,9 @@ Namespace UI.Windows.Forms
         Return Me._BusinessObject
       End Get
       Set(ByVal Value As VelmeNex.StrataFrame.Business.BusinessLayerBase)
-        ' Unregistering runs only when the value is cleared to Nothing, and it runs in design mode
-        ' as well.
-        If Value Is Nothing AndAlso (Not Me._BusinessObject Is Nothing) Then
+        ' Unregistering runs when the value is cleared to Nothing or set to another object, and it
+        ' runs in design mode as well.
+        If Me._BusinessObject IsNot Nothing AndAlso Value IsNot Me._BusinessObject Then
           Me._BusinessObject.RemoveFromListOfBoundControls(Me)
         End If
 
@@ -93,7 +93,7 @@ Namespace UI.Windows.Forms
     End Property
 
     <System.ComponentModel.Category("StrataFrame: Framework")>
-    <System.ComponentModel.DefaultValue(False)>
+    <System.ComponentModel.DefaultValue(True)>
     <System.ComponentModel.Description("If True, the control will ignore that auto manage editing state of the business object.  The control will not be automatically enabled/disabled by the business object.")>
     Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
       Get
