@@ -67,8 +67,9 @@ Namespace UI.Windows.Forms
         Return Me._BusinessObject
       End Get
       Set(ByVal Value As VelmeNex.StrataFrame.Business.BusinessLayerBase)
-        ' Unregistering happens only when clearing to Nothing, and it has no design-mode check.
-        If Value Is Nothing AndAlso (Not Me._BusinessObject Is Nothing) Then
+        ' Unregistering happens when clearing to Nothing or setting another object, and it has no
+        ' design-mode check.
+        If Me._BusinessObject IsNot Nothing AndAlso Value IsNot Me._BusinessObject Then
           Me._BusinessObject.RemoveFromListOfBoundControls(Me)
         End If
 
@@ -92,7 +93,7 @@ Namespace UI.Windows.Forms
     End Property
 
     <System.ComponentModel.Category("StrataFrame: Framework")>
-    <System.ComponentModel.DefaultValue(False)>
+    <System.ComponentModel.DefaultValue(True)>
     <System.ComponentModel.Description("If True, the control will ignore that auto manage editing state of the business object.  The control will not be automatically enabled/disabled by the business object.")>
     Public Property IgnoreManageUIReadOnlyState() As Boolean Implements IBusinessBindable.IgnoreManageUIReadOnlyState
       Get
