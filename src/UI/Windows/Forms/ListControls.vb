@@ -295,10 +295,10 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal value As BusinessLayerBase)
 
-                ' Setting Nothing removes this control from the current object's list of bound
-                ' controls. Registration happens only at run time, so the designer never adds
-                ' controls to a business object.
-                If value Is Nothing AndAlso _BusinessObject IsNot Nothing Then
+                ' Setting Nothing or another object removes this control from the current object's
+                ' list of bound controls. Registration happens only at run time, so the designer
+                ' never adds controls to a business object.
+                If _BusinessObject IsNot Nothing AndAlso value IsNot _BusinessObject Then
                     _BusinessObject.RemoveFromListOfBoundControls(Me)
                 End If
 
@@ -385,13 +385,13 @@ Namespace UI.Windows.Forms
         ''' <summary>
         ''' Populate is the default here and in the field initializer.
         ''' </summary>
-        Private Function ShouldSerializePopulateOnFormLoad() As Boolean
+        Private Function ShouldSerializePopulateOnLoad() As Boolean
 
             Return (_PopulateOnLoad <> PopulateOnLoadOptions.Populate)
 
         End Function
 
-        Private Sub ResetPopulateOnFormLoad()
+        Private Sub ResetPopulateOnLoad()
 
             _PopulateOnLoad = PopulateOnLoadOptions.Populate
 
@@ -557,6 +557,7 @@ Namespace UI.Windows.Forms
                 ' This keeps the passing SelectedValue changes during the swap from being written
                 ' into the bound business field.
                 bindings = SaveBindings(lstControl)
+                Try
 
                 Select Case CType(lstControl, IListControl).PopulationType
 
@@ -570,11 +571,13 @@ Namespace UI.Windows.Forms
 
                 End Select
 
+                Finally
                 ' Restoring happens before EndUpdate, so the restored binding reads the new
                 ' SelectedValue while the list is still held from repainting.
                 RestoreBindings(lstControl, bindings)
                 lstControl.ResumeLayout()
                 lstControl.GetType().GetMethod("EndUpdate", New Type() {}).Invoke(lstControl, Nothing)
+                End Try
 
             End If
 
