@@ -287,6 +287,7 @@ Namespace UI.Windows.Forms
             Return Me._BusinessObject
         End Get
         Set(ByVal Value As BusinessLayer)
+            Me.RemoveBusinessObjectHandlers()
             Me._BusinessObject = Value
             ' Handlers are attached only at run time. The parent's Navigated event is hooked only
             ' if ParentBusinessObject is already set at this point.
@@ -733,6 +734,7 @@ Namespace UI.Windows.Forms
         If Me._PopulationDataSourceSettings IsNot Nothing Then
             MyBase.SuspendLayout()
             MyBase.BeginUpdate()
+            Try
 
             ' Only the items are cleared. Groups stay and are found again by name in
             ' CreateListViewItem.
@@ -754,8 +756,10 @@ Namespace UI.Windows.Forms
                 MyBase.Items.Add(Item)
             Next
 
-            MyBase.EndUpdate()
-            MyBase.ResumeLayout()
+            Finally
+                MyBase.EndUpdate()
+                MyBase.ResumeLayout()
+            End Try
         End If
 
         Me.RaiseAfterRequeryEvent()
@@ -1180,10 +1184,10 @@ Namespace UI.Windows.Forms
 
     Dim _PopulateOnLoad As PopulateOnLoadOptions = PopulateOnLoadOptions.UseFormSetting
 
-    Private Function ShouldSerializePopulateOnFormLoad() As Boolean
+    Private Function ShouldSerializePopulateOnLoad() As Boolean
         Return (Me._PopulateOnLoad <> PopulateOnLoadOptions.UseFormSetting)
     End Function
-    Private Sub ResetPopulateOnFormLoad()
+    Private Sub ResetPopulateOnLoad()
         Me._PopulateOnLoad = PopulateOnLoadOptions.UseFormSetting
     End Sub
 
