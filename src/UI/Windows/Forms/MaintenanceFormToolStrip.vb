@@ -110,83 +110,83 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Function ShouldSerializeBrowseButtonTooltip() As Boolean
-            Return Not _BrowseButtonTooltip.Equals(Localization.RetrieveTextValue("UI_BrowseTooltip", "Browse record"))
+            Return Not _BrowseButtonTooltip.Equals(Localization.RetrieveTextValue("UI_BrowseTooltip", "Browse for a record"))
         End Function
 
         Private Sub ResetBrowseButtonTooltip()
-            _BrowseButtonTooltip = Localization.RetrieveTextValue("UI_BrowseTooltip", "Browse record")
+            _BrowseButtonTooltip = Localization.RetrieveTextValue("UI_BrowseTooltip", "Browse for a record")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeEditButtonTooltip() As Boolean
-            Return Not _EditButtonTooltip.Equals(Localization.RetrieveTextValue("UI_EditTooltip", "Edit record"))
+            Return Not _EditButtonTooltip.Equals(Localization.RetrieveTextValue("UI_EditTooltip", "Edit the current record"))
         End Function
 
         Private Sub ResetEditButtonTooltip()
-            _EditButtonTooltip = Localization.RetrieveTextValue("UI_EditTooltip", "Edit record")
+            _EditButtonTooltip = Localization.RetrieveTextValue("UI_EditTooltip", "Edit the current record")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeSaveButtonTooltip() As Boolean
-            Return Not _SaveButtonTooltip.Equals(Localization.RetrieveTextValue("UI_SaveTooltip", "Save record"))
+            Return Not _SaveButtonTooltip.Equals(Localization.RetrieveTextValue("UI_SaveTooltip", "Save changes"))
         End Function
 
         Private Sub ResetSaveButtonTooltip()
-            _SaveButtonTooltip = Localization.RetrieveTextValue("UI_SaveTooltip", "Save record")
+            _SaveButtonTooltip = Localization.RetrieveTextValue("UI_SaveTooltip", "Save changes")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeDeleteButtonTooltip() As Boolean
-            Return Not _DeleteButtonTooltip.Equals(Localization.RetrieveTextValue("UI_DeleteTooltip", "Delete record"))
+            Return Not _DeleteButtonTooltip.Equals(Localization.RetrieveTextValue("UI_DeleteTooltip", "Delete the current record"))
         End Function
 
         Private Sub ResetDeleteButtonTooltip()
-            _DeleteButtonTooltip = Localization.RetrieveTextValue("UI_DeleteTooltip", "Delete record")
+            _DeleteButtonTooltip = Localization.RetrieveTextValue("UI_DeleteTooltip", "Delete the current record")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeUndoButtonTooltip() As Boolean
-            Return Not _UndoButtonTooltip.Equals(Localization.RetrieveTextValue("UI_UndoTooltip", "Undo record"))
+            Return Not _UndoButtonTooltip.Equals(Localization.RetrieveTextValue("UI_UndoTooltip", "Undo changes"))
         End Function
 
         Private Sub ResetUndoButtonTooltip()
-            _UndoButtonTooltip = Localization.RetrieveTextValue("UI_UndoTooltip", "Undo record")
+            _UndoButtonTooltip = Localization.RetrieveTextValue("UI_UndoTooltip", "Undo changes")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeNavigateFirstButtonTooltip() As Boolean
-            Return Not _NavigateFirstButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigateFirstTooltip", "NavigateFirst record"))
+            Return Not _NavigateFirstButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigateFirstTooltip", "Move to the first record"))
         End Function
 
         Private Sub ResetNavigateFirstButtonTooltip()
-            _NavigateFirstButtonTooltip = Localization.RetrieveTextValue("UI_NavigateFirstTooltip", "NavigateFirst record")
+            _NavigateFirstButtonTooltip = Localization.RetrieveTextValue("UI_NavigateFirstTooltip", "Move to the first record")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeNavigateLastButtonTooltip() As Boolean
-            Return Not _NavigateLastButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigateLastTooltip", "NavigateLast record"))
+            Return Not _NavigateLastButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigateLastTooltip", "Move to the last record"))
         End Function
 
         Private Sub ResetNavigateLastButtonTooltip()
-            _NavigateLastButtonTooltip = Localization.RetrieveTextValue("UI_NavigateLastTooltip", "NavigateLast record")
+            _NavigateLastButtonTooltip = Localization.RetrieveTextValue("UI_NavigateLastTooltip", "Move to the last record")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeNavigateNextButtonTooltip() As Boolean
-            Return Not _NavigateNextButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigateNextTooltip", "NavigateNext record"))
+            Return Not _NavigateNextButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigateNextTooltip", "Move to the next record"))
         End Function
 
         Private Sub ResetNavigateNextButtonTooltip()
-            _NavigateNextButtonTooltip = Localization.RetrieveTextValue("UI_NavigateNextTooltip", "NavigateNext record")
+            _NavigateNextButtonTooltip = Localization.RetrieveTextValue("UI_NavigateNextTooltip", "Move to the next record")
             SetObjectVisibility()
         End Sub
 
         Private Function ShouldSerializeNavigatePriorButtonTooltip() As Boolean
-            Return Not _NavigatePriorButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigatePriorTooltip", "NavigatePrior record"))
+            Return Not _NavigatePriorButtonTooltip.Equals(Localization.RetrieveTextValue("UI_NavigatePriorTooltip", "Move to the previos record"))
         End Function
 
         Private Sub ResetNavigatePriorButtonTooltip()
-            _NavigatePriorButtonTooltip = Localization.RetrieveTextValue("UI_NavigatePriorTooltip", "NavigatePrior record")
+            _NavigatePriorButtonTooltip = Localization.RetrieveTextValue("UI_NavigatePriorTooltip", "Move to the previos record")
             SetObjectVisibility()
         End Sub
 
@@ -443,7 +443,9 @@ Namespace UI.Windows.Forms
                 End Try
 
                 'Bind the object to the parent Form's ObjectsToInitOnLoad collection
-                _ParentContainer.AddObjectToInitOnLoad(Me)
+                If _ParentContainer IsNot Nothing Then
+                    _ParentContainer.AddObjectToInitOnLoad(Me)
+                End If
             End Set
         End Property
 
