@@ -45,10 +45,10 @@ Partial Public Class PanelManager
             Return _CurrentPageIndex
         End Get
         Set(ByVal Value As Integer)
-            ' The field is set before SetActivePage runs, so the previous-page arguments built
-            ' there already see the new index.
-            _CurrentPageIndex = Value
+            ' The field is set after SetActivePage runs, so the previous-page arguments built
+            ' there still see the old index.
             SetActivePage(Value)
+            _CurrentPageIndex = Value
         End Set
     End Property
 
@@ -146,6 +146,7 @@ Partial Public Class PanelManager
 
             MyFont.Dispose()
             TextBrush.Dispose()
+            Format.Dispose()
 
         End If
 
