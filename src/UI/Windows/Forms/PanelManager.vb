@@ -68,6 +68,9 @@ Namespace UI.Windows.Forms
         ' The index is stored before SetActivePage runs, so the event args built there already
         ' refer to the new page. A negative value is stored, but SetActivePage changes no pages
         ' for it.
+        If Not Me.CurrentPage Is Nothing Then
+          Me.RemovePageHandlers(Me.CurrentPage)
+        End If
         _CurrentPageIndex = value
         Me.SetActivePage(value)
       End Set
@@ -153,6 +156,7 @@ Namespace UI.Windows.Forms
 
         DisplayFont.Dispose()
         DisplayBrush.Dispose()
+        DisplayFormat.Dispose()
 
       End If
     End Sub
