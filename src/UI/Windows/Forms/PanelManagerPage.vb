@@ -211,6 +211,7 @@ Namespace UI.Windows.Forms
 
         TempFont.Dispose()
         TempBrush.Dispose()
+        TempFormat.Dispose()
       End If
     End Sub
 #End Region
