@@ -32,9 +32,9 @@ Namespace UI.Windows.Forms
     Public Function Contains(ByVal PageName As String) As Boolean
       Dim Found As Boolean = False
       For Each TmpItem As PanelManagerPage In Me.InnerList
-        ' This comparison is case-sensitive, unlike the name indexer, so Contains("page1") can be
-        ' False while Item("page1") finds "Page1".
-        Found = TmpItem.Name.Equals(PageName)
+        ' This comparison ignores case, like the name indexer, so Contains("page1") is
+        ' True whenever Item("page1") finds "Page1".
+        Found = TmpItem.Name.Equals(PageName, StringComparison.OrdinalIgnoreCase)
         If Found Then Exit For
       Next
       Return Found
@@ -83,9 +83,8 @@ Namespace UI.Windows.Forms
       Me.InnerList.AddRange(Items)
     End Sub
     Public Function GetValues() As PanelManagerPage()
-      Const FixedOffset As Integer = 1
-      ' The array is one slot longer than Count. For example, 3 pages give 4 slots and the last
-      ' stays Nothing.
+      Const FixedOffset As Integer = 0
+      ' The array has exactly Count slots. For example, 3 pages give 3 slots.
       Dim VariableControls((Me.InnerList.Count + FixedOffset) - 1) As PanelManagerPage
       Me.InnerList.CopyTo(0, VariableControls, 0, Me.InnerList.Count)
       Return VariableControls
