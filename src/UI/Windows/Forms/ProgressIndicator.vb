@@ -393,6 +393,7 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal Value As System.Drawing.Color)
                 _CompletedForeColor = Value
+                Me.Invalidate()
             End Set
         End Property
 
@@ -407,6 +408,7 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal Value As System.Drawing.Color)
                 _ErrorForeColor = Value
+                Me.Invalidate()
             End Set
         End Property
 
@@ -871,7 +873,9 @@ Namespace UI.Windows.Forms
         Private Function ShouldSerializeCompletedFont() As Boolean
             ' Font.Equals compares the font's attributes rather than the instance, so a new Font
             ' with the default values matches an unchanged font.
-            Return Not _CompletedFont.Equals(New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel))
+            Using defaultFont As New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel)
+                Return Not _CompletedFont.Equals(defaultFont)
+            End Using
         End Function
 
         Private Sub ResetCompletedFont()
@@ -880,7 +884,9 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Function ShouldSerializeErrorFont() As Boolean
-            Return Not _ErrorFont.Equals(New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel))
+            Using defaultFont As New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel)
+                Return Not _ErrorFont.Equals(defaultFont)
+            End Using
         End Function
 
         Private Sub ResetErrorFont()
@@ -889,7 +895,9 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Function ShouldSerializeNormalFont() As Boolean
-            Return Not _NormalFont.Equals(New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel))
+            Using defaultFont As New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel)
+                Return Not _NormalFont.Equals(defaultFont)
+            End Using
         End Function
 
         Private Sub ResetNormalFont()
@@ -898,7 +906,9 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Function ShouldSerializeActiveFont() As Boolean
-            Return Not _ActiveFont.Equals(New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel))
+            Using defaultFont As New System.Drawing.Font("Arial", 11.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel)
+                Return Not _ActiveFont.Equals(defaultFont)
+            End Using
         End Function
 
         Private Sub ResetActiveFont()
@@ -907,7 +917,9 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Function ShouldSerializeHeaderFont() As Boolean
-            Return Not _HeaderFont.Equals(New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel))
+            Using defaultFont As New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel)
+                Return Not _HeaderFont.Equals(defaultFont)
+            End Using
         End Function
 
         Private Sub ResetHeaderFont()
@@ -1080,6 +1092,7 @@ Namespace UI.Windows.Forms
             Dim CompletedTextBrush As System.Drawing.SolidBrush = New System.Drawing.SolidBrush(_CompletedForeColor)
             Dim CurrentImageRect As Rectangle
             Dim ShadowBrush As System.Drawing.SolidBrush
+            Dim ItemDrawn As Boolean = False
 
             ' The Metallic color scheme gets a darker shadow, alpha 100 instead of 50.
             If System.Windows.Forms.VisualStyles.VisualStyleInformation.ColorScheme.Equals("Metallic") Then
@@ -1143,19 +1156,19 @@ Namespace UI.Windows.Forms
 
                     End Select
 
-                    ' The description box is drawn from the Item branch, so a list with only
-                    ' headers shows none.
-                    If _ShowDescription Then
-                        DrawDescription(DrawObj)
-                    End If
-
                     ' Item rows advance by the returned rectangle's height, which includes the
                     ' extra lines of a wrapped title.
                     CurrentTop = CurrentTop + (CurrentImageRect.Height + _YOffset)
+                    ItemDrawn = True
 
                 End If
 
             Next
+
+            ' The description box is drawn once, after all rows, and only if an item row was drawn.
+            If _ShowDescription AndAlso ItemDrawn Then
+                DrawDescription(DrawObj)
+            End If
 
             ActiveTextBrush.Dispose()
             NormalTextBrush.Dispose()
@@ -1353,19 +1366,19 @@ Namespace UI.Windows.Forms
 
                     Case ProgressIndicatorItemStatus.Active
 
-                        _RadioHot.DrawBackground(DrawObj, CurrentPosition)
+                        If _RadioHot IsNot Nothing Then _RadioHot.DrawBackground(DrawObj, CurrentPosition) Else ControlPaint.DrawRadioButton(DrawObj, CurrentPosition, ButtonState.Checked)
 
                     Case ProgressIndicatorItemStatus.Completed
 
-                        _RadioSelected.DrawBackground(DrawObj, CurrentPosition)
+                        If _RadioSelected IsNot Nothing Then _RadioSelected.DrawBackground(DrawObj, CurrentPosition) Else ControlPaint.DrawRadioButton(DrawObj, CurrentPosition, ButtonState.Checked)
 
                     Case ProgressIndicatorItemStatus.Error
 
-                        _RadioError.DrawBackground(DrawObj, CurrentPosition)
+                        If _RadioError IsNot Nothing Then _RadioError.DrawBackground(DrawObj, CurrentPosition) Else ControlPaint.DrawRadioButton(DrawObj, CurrentPosition, ButtonState.Checked Or ButtonState.Inactive)
 
                     Case ProgressIndicatorItemStatus.Waiting
 
-                        _RadioNormal.DrawBackground(DrawObj, CurrentPosition)
+                        If _RadioNormal IsNot Nothing Then _RadioNormal.DrawBackground(DrawObj, CurrentPosition) Else ControlPaint.DrawRadioButton(DrawObj, CurrentPosition, ButtonState.Normal)
 
                 End Select
 
@@ -1427,12 +1440,15 @@ Namespace UI.Windows.Forms
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
 
+            Dim paintBuffer As System.Drawing.Bitmap = Nothing
+            Dim tempGraphics As System.Drawing.Graphics = Nothing
+
             Try
 
                 ' All drawing goes to an off-screen bitmap first, so the screen receives one
                 ' finished image per paint.
-                Dim paintBuffer As System.Drawing.Bitmap = New System.Drawing.Bitmap(Me.Width, Me.Height)
-                Dim tempGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(paintBuffer)
+                paintBuffer = New System.Drawing.Bitmap(Me.Width, Me.Height)
+                tempGraphics = System.Drawing.Graphics.FromImage(paintBuffer)
                 Dim GradBrush As System.Drawing.Drawing2D.LinearGradientBrush
 
                 ' Radio positions are rebuilt on every paint. Clearing must come before DrawItems
@@ -1467,11 +1483,11 @@ Namespace UI.Windows.Forms
                 ' DrawItems during this same paint.
                 If _StageImageType = ProgressIndicatorImageType.RadioButtons Then DrawRadioImage(e.Graphics)
 
-                paintBuffer.Dispose()
-                tempGraphics.Dispose()
-
             Catch ex As Exception
 
+            Finally
+                If tempGraphics IsNot Nothing Then tempGraphics.Dispose()
+                If paintBuffer IsNot Nothing Then paintBuffer.Dispose()
             End Try
 
         End Sub
