@@ -114,8 +114,8 @@ Namespace UI.Windows.Forms
     Public Function Contains(ByVal Key As String) As Boolean
       Dim Found As Boolean = False
       For Each TmpItem As ProgressIndicatorItem In Me.InnerList
-        ' This comparison is case-sensitive. An item whose Key is Nothing throws here.
-        Found = TmpItem.Key.Equals(Key)
+        ' This comparison ignores case, like the Key indexer. An item whose Key is Nothing throws here.
+        Found = TmpItem.Key.Equals(Key, StringComparison.OrdinalIgnoreCase)
         If Found Then Exit For
       Next
       Return Found
@@ -133,8 +133,7 @@ Namespace UI.Windows.Forms
         Dim ItemFound As ProgressIndicatorItem
         ItemFound = Nothing
         For Each TmpItem As ProgressIndicatorItem In Me.InnerList
-          ' The lookup ignores case and returns Nothing when absent, so it can find an item that
-          ' Contains(Key) reports as missing.
+          ' The lookup ignores case, like Contains(Key), and returns Nothing when absent.
           If (TmpItem.Key.Equals(Key, StringComparison.OrdinalIgnoreCase)) Then
             ItemFound = TmpItem
             Exit For
@@ -165,9 +164,8 @@ Namespace UI.Windows.Forms
       Me.InnerList.AddRange(Items)
     End Sub
     Public Function GetValues() As ProgressIndicatorItem()
-      Const FixedOffset As Integer = 1
-      ' Count + 1 slots. For example, 2 items give an array of length 3 whose last element is
-      ' Nothing.
+      Const FixedOffset As Integer = 0
+      ' Count slots, one per item. For example, 2 items give an array of length 2.
       Dim VariableControls((Me.InnerList.Count + FixedOffset) - 1) As ProgressIndicatorItem
       Me.InnerList.CopyTo(0, VariableControls, 0, Me.InnerList.Count)
       Return VariableControls
