@@ -145,9 +145,9 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal Value As Business.BusinessLayerBase)
 
-                ' Clearing the property unregisters this control from the previous business
+                ' Assigning the property unregisters this control from the previous business
                 ' object. A non-null value is registered as a bound control only at runtime.
-                If Value Is Nothing AndAlso _BusinessObject IsNot Nothing Then
+                If _BusinessObject IsNot Nothing Then
                     _BusinessObject.RemoveFromListOfBoundControls(Me)
                 End If
 
