@@ -985,6 +985,7 @@ Namespace UI.Windows.Forms
             End If
 
             curFont = Nothing
+            fntFamily.Dispose()
             Return fs
 
         End Function
@@ -1042,6 +1043,7 @@ Namespace UI.Windows.Forms
             End If
 
             curFont = Nothing
+            fntFamily.Dispose()
             ' Size is in points, the Font default unit, so choosing "14" in cboSize gives 14-point
             ' text.
             Return New Font(FontName, Size, fs)
@@ -1055,10 +1057,14 @@ Namespace UI.Windows.Forms
         ''' <remarks></remarks>
         Private Sub InsertImageIntoRTF(ByVal rtfControl As System.Windows.Forms.RichTextBox, ByVal imgPath As String)
 
-            ' FromFile keeps the image file open while the bitmap exists. The picture travels
-            ' through the clipboard, so whatever the user had copied is replaced even when
-            ' CanPaste refuses the bitmap format and nothing is inserted.
-            Dim bmp As Bitmap = CType(System.Drawing.Bitmap.FromFile(imgPath), Bitmap)
+            ' FromFile keeps the image file open while the image exists, so it is copied into bmp
+            ' and released at once. bmp is not disposed, since the clipboard may keep it. The
+            ' picture travels through the clipboard, so whatever the user had copied is replaced
+            ' even when CanPaste refuses the bitmap format and nothing is inserted.
+            Dim bmp As Bitmap
+            Using img As Image = System.Drawing.Bitmap.FromFile(imgPath)
+                bmp = New Bitmap(img)
+            End Using
             Dim frmt As DataFormats.Format = DataFormats.GetFormat(DataFormats.Bitmap)
 
             Clipboard.SetImage(bmp)
