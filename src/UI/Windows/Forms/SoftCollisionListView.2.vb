@@ -105,6 +105,9 @@ Partial Public Class SoftCollisionListView
 
         Next
 
+        MyFont.Dispose()
+        MyBrush.Dispose()
+
     End Sub
 
 #End Region
