@@ -74,6 +74,8 @@ Namespace UI.Windows.Forms
           RadioButtonRenderer.DrawRadioButton(Canvas, New Point(DestX, DestY), System.Windows.Forms.VisualStyles.RadioButtonState.UncheckedNormal)
         End If
       Next
+      TextBrush.Dispose()
+      TextFont.Dispose()
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
