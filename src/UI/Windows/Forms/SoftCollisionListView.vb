@@ -122,6 +122,9 @@ Namespace UI.Windows.Forms
 
             Next
 
+            ForecolorBrush.Dispose()
+            GenericFont.Dispose()
+
         End Sub
 
         Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
