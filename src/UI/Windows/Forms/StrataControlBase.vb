@@ -53,7 +53,9 @@ Namespace UI.Windows.Forms
             CleanUpBufferManager()
             ' The buffer is allocated at the current client size, so it must be rebuilt whenever
             ' the size changes.
-            _buffer = _bufferManager.Allocate(Me.CreateGraphics, Me.ClientRectangle)
+            Using targetGraphics As Graphics = Me.CreateGraphics()
+                _buffer = _bufferManager.Allocate(targetGraphics, Me.ClientRectangle)
+            End Using
         End Sub
 
 #End Region
