@@ -49,7 +49,10 @@ Namespace UI.Windows.Forms
                 _bufferManager.MaximumBuffer = New Size(Me.Width + 1, Me.Height + 1)
 
                 'Now that we have a resized buffer, allocate
-                _buffer = _bufferManager.Allocate(Me.CreateGraphics(), Me.ClientRectangle)
+                CleanUpBufferManager()
+                Using g As Graphics = Me.CreateGraphics()
+                    _buffer = _bufferManager.Allocate(g, Me.ClientRectangle)
+                End Using
             End If
 
         End Sub
@@ -123,9 +126,11 @@ Namespace UI.Windows.Forms
 
             ' Before the handle exists the buffer is not rebuilt; OnCreateControl builds it
             ' instead.
-            If Not Me.IsHandleCreated Then Exit Sub
+            If Me.IsHandleCreated Then
 
-            CreateBufferedRenderingManager()
+                CreateBufferedRenderingManager()
+
+            End If
 
             MyBase.OnSizeChanged(e)
 
