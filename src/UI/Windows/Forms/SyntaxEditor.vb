@@ -385,7 +385,10 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Private Sub SetSelectionTabs(ByVal charsPerTab As Integer)
             ' set the tab positions to the requested number of characters
-            Dim spaceWidth As SizeF = Me.CreateGraphics.MeasureString("W", Me.Font)
+            Dim spaceWidth As SizeF
+            Using g As Graphics = Me.CreateGraphics
+                spaceWidth = g.MeasureString("W", Me.Font)
+            End Using
             ' The tab width is half the width of "W" times (charsPerTab + 1), rounded up. For
             ' example, "W" measuring 10 px with 4 chars per tab gives Ceiling(5 * 5) = 25 px.
             Dim charWidth As Integer = CInt(Math.Ceiling(spaceWidth.Width / 2 * (charsPerTab + 1)))
@@ -901,13 +904,14 @@ Namespace UI.Windows.Forms
                 ' remove all \r characters as they are often added by the RTB itself and are considered to be "additions" to the text
                 ' that just make it look like the text has been modified when it really hasn't.  With a syntax editor, we always want to
                 ' assume that \n and \r\n are the same.
+                If value Is Nothing Then value = ""
                 value = value.Replace(ControlChars.Cr, "")
 
                 ' only change the value if it is actually different
                 If Not value.Equals(MyBase.Text) Then
                     ' The Cr characters are removed before the comparison, so text differing only
                     ' in line endings is treated as unchanged and keeps its formatting and caret.
-                    ' Because Replace is called on value, it must not be Nothing. ColorizeText
+                    ' A value of Nothing is treated as empty text. ColorizeText
                     ' turns painting back on when it finishes.
                     _AllowPaint = False
                     MyBase.Text = value
