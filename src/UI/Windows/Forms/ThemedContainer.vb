@@ -227,13 +227,13 @@ Namespace UI.Windows.Forms
         Return _ParentContainer
       End Get
       Set(ByVal value As IContainerControl)
-        ' The value must not be Nothing, because the last line of this setter calls a method on
-        ' it.
         _ParentContainer = value
         ' The pre-init objects are forwarded to ParentForm, not to the container that was just
         ' assigned.
         AddPreInitObjectsToParent()
-        _ParentContainer.AddObjectToPreInitOnLoad(Me)
+        If _ParentContainer IsNot Nothing Then
+          _ParentContainer.AddObjectToPreInitOnLoad(Me)
+        End If
       End Set
     End Property
 
@@ -1138,6 +1138,7 @@ Namespace UI.Windows.Forms
       Dim TitleGradient As New Drawing2D.LinearGradientBrush(New Rectangle(0, _TitleHeight, Me.Width, Me.Height - (_TitleHeight - 1)), _DrawBodyBackgroundPrimaryColor, _DrawBodyBackgroundSecondaryColor, _DrawBodyGradientDirection)
       DrawObj.FillRectangle(Brushes.Transparent, New Rectangle(0, _TitleHeight, Me.Width, Me.Height - _TitleHeight))
       DrawObj.FillRectangle(TitleGradient, New Rectangle(0, _TitleHeight, Me.Width, Me.Height - _TitleHeight))
+      TitleGradient.Dispose()
 
       If _BodyWatermarkImage IsNot Nothing AndAlso _BodyWatermarkOpacityPercent > 0 Then
         DrawWatermark(DrawObj)
@@ -1354,14 +1355,22 @@ Namespace UI.Windows.Forms
       Select Case _MinimizeButtonStyle
         Case MinimizeButtonType.Custom
           ' The custom image can change _MinimizeButtonPosition to the image size.
-          DrawObj.DrawImage(GetCustomMinimizeButton, _MinimizeButtonPosition)
+          Using ButtonImage As Image = GetCustomMinimizeButton()
+            DrawObj.DrawImage(ButtonImage, _MinimizeButtonPosition)
+          End Using
         Case MinimizeButtonType.Triangle
-          DrawObj.DrawImage(GetDoubleChevron(False, False, False), _MinimizeButtonPosition)
+          Using ButtonImage As Image = GetDoubleChevron(False, False, False)
+            DrawObj.DrawImage(ButtonImage, _MinimizeButtonPosition)
+          End Using
         Case MinimizeButtonType.TriangleWithBorder
-          DrawObj.DrawImage(GetDoubleChevron(True, False, False), _MinimizeButtonPosition)
+          Using ButtonImage As Image = GetDoubleChevron(True, False, False)
+            DrawObj.DrawImage(ButtonImage, _MinimizeButtonPosition)
+          End Using
         Case MinimizeButtonType.ThreeDTriangle
           ' The 3D style flips its background while hot and not pressed.
-          DrawObj.DrawImage(GetDoubleChevron(True, True, Not _MouseDownOnMinimizeButton AndAlso _MouseOverMinimizeButton), _MinimizeButtonPosition)
+          Using ButtonImage As Image = GetDoubleChevron(True, True, Not _MouseDownOnMinimizeButton AndAlso _MouseOverMinimizeButton)
+            DrawObj.DrawImage(ButtonImage, _MinimizeButtonPosition)
+          End Using
         Case MinimizeButtonType.WINDOWSMinimizeButton
           ' When visual styles are not running, nothing is drawn for these styles, but the hit
           ' rectangle still exists.
@@ -1411,6 +1420,7 @@ Namespace UI.Windows.Forms
       If FlipBackground Then ButtonBitmap.RotateFlip(RotateFlipType.RotateNoneFlipY)
 
       DrawObj.DrawImage(DrawImage, New Rectangle(DrawPosLeft, DrawPosTop, DrawImage.Width, DrawImage.Height))
+      DrawImage.Dispose()
       DrawObj.Dispose()
       DrawPen.Dispose()
       Return ButtonBitmap
@@ -1488,6 +1498,7 @@ Namespace UI.Windows.Forms
       ButtonTop += CInt(ChevronImage.Height / 2)
 
       DrawObj.DrawImage(ChevronImage, ButtonLeft, ButtonTop, ChevronImage.Width, ChevronImage.Height)
+      ChevronImage.Dispose()
 
       DrawObj.Dispose()
       DrawPen.Dispose()
@@ -1683,13 +1694,21 @@ Namespace UI.Windows.Forms
       ' buttons are only recorded and are drawn at the end of DrawControl.
       Select Case _CloseButtonStyle
         Case CloseButtonType.CustomPicture
-          DrawObj.DrawImage(GetCustomCloseButton, _CloseButtonPosition)
+          Using ButtonImage As Image = GetCustomCloseButton()
+            DrawObj.DrawImage(ButtonImage, _CloseButtonPosition)
+          End Using
         Case CloseButtonType.StandardCross
-          DrawObj.DrawImage(GetStandardCrossButton(False, False, False), _CloseButtonPosition)
+          Using ButtonImage As Image = GetStandardCrossButton(False, False, False)
+            DrawObj.DrawImage(ButtonImage, _CloseButtonPosition)
+          End Using
         Case CloseButtonType.CrossWithBorder
-          DrawObj.DrawImage(GetStandardCrossButton(True, False, False), _CloseButtonPosition)
+          Using ButtonImage As Image = GetStandardCrossButton(True, False, False)
+            DrawObj.DrawImage(ButtonImage, _CloseButtonPosition)
+          End Using
         Case CloseButtonType.ThreeDCross
-          DrawObj.DrawImage(GetStandardCrossButton(True, True, Not _MouseDownOnCloseButton AndAlso _MouseOverCloseButton), _CloseButtonPosition)
+          Using ButtonImage As Image = GetStandardCrossButton(True, True, Not _MouseDownOnCloseButton AndAlso _MouseOverCloseButton)
+            DrawObj.DrawImage(ButtonImage, _CloseButtonPosition)
+          End Using
         ' When visual styles are not running, nothing is drawn, but clicks on the area are still
         ' handled.
         Case CloseButtonType.WindowsCloseButton
@@ -2000,6 +2019,9 @@ Namespace UI.Windows.Forms
           sFormat.Alignment = StringAlignment.Far
           XPos = (Me.Width - (TitleSpace.Width + _TitleXOffset))
           If _TitleImage IsNot Nothing Then
+            ' The text box starts at the left offset instead, so it ends 2 pixels before the image.
+            TitleInMain.X = _TitleXOffset
+            TitleInShadow.X = _TitleXOffset
             XImagePos = Me.Width - (_TitleImage.Width + _TitleXOffset)
             XPos = XImagePos - (TitleSpace.Width)
           End If
@@ -2032,6 +2054,7 @@ Namespace UI.Windows.Forms
       TitleBackground.Dispose()
       DrawBrush.Dispose()
       ShadowBrush.Dispose()
+      sFormat.Dispose()
 
     End Sub
 
@@ -2317,6 +2340,8 @@ Namespace UI.Windows.Forms
           ' Minimizes the first ancestor whose type derives from Form. An ancestor whose type is
           ' exactly Form is not matched by IsSubclassOf.
           Case MinimizeButtonBehaviorType.MinimizeWindow
+            ' The body itself is not changed here, so its state is set back.
+            _BodyVisible = Not _BodyVisible
             Dim Parent As Control = Me.Parent
             While Parent IsNot Nothing
               If Parent.GetType.IsSubclassOf(GetType(Form)) Then
@@ -2426,6 +2451,7 @@ Namespace UI.Windows.Forms
       End If
       ' Assigning Looper inside the loop changes the loop counter itself. Clamping it to ChangeTo
       ' makes the last step land exactly on the target, and the next increment then ends the loop.
+      Try
       For Looper = Me.Height To ChangeTo Step ChangeAmount
         Threading.Thread.Sleep(10)
         If _BodyVisible Then
@@ -2453,6 +2479,11 @@ Namespace UI.Windows.Forms
       Else
         RaiseBodyHidden()
       End If
+      Catch ex As ObjectDisposedException
+        ' The control was disposed during the animation, so there is nothing left to update.
+      Catch ex As InvalidOperationException When Me.IsDisposed OrElse Not Me.IsHandleCreated
+        ' The window handle is gone, so there is nothing left to update.
+      End Try
 
       ' Clearing the pause flag here, after the events, keeps further minimize clicks ignored
       ' until the whole animation and its events have finished.
@@ -2555,14 +2586,17 @@ Namespace UI.Windows.Forms
     End Property
 
     ''' <summary>
-    ''' Handles only "Text", with an ordinal, case-sensitive match. Any other name returns False,
-    ''' including the default PropertyToLocalize of "Title".
+    ''' Handles "Text" and "Title", with an ordinal, case-sensitive match. Any other name returns
+    ''' False.
     ''' </summary>
     Public Function SetLocalization(ByVal PropertyName As String, ByVal LocalizedText As String) As Boolean Implements ILocalizable.SetLocalization
       Dim Handled As Boolean = False
       If PropertyName.Equals("Text") Then
         Handled = True
         CType(Me, System.Windows.Forms.UserControl).Text = LocalizedText
+      ElseIf PropertyName.Equals("Title") Then
+        Handled = True
+        Title = LocalizedText
       End If
       Return Handled
     End Function
