@@ -108,7 +108,7 @@ Namespace UI.Windows.Forms
     ''' in the Windows Forms Designer </summary>
     Private Sub ResetThemeSupport()
       _ThemeSupport = ApplicationThemeSupport.ThemeSupport
-      Invalidate()
+      SetRenderer()
     End Sub
 #End Region
 
