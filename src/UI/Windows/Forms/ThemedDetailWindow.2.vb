@@ -233,6 +233,7 @@ Public Class ThemedDetailWindow
         End Get
         Set(ByVal value As Color)
             _BorderColor = value
+            Invalidate()
         End Set
     End Property
 
@@ -479,7 +480,9 @@ Public Class ThemedDetailWindow
     Private Sub DrawBorder(ByRef DrawObj As Graphics)
 
         If _DrawBorder Then
-            DrawObj.DrawRectangle(New Pen(_DrawBorderColor, 1), New Rectangle(0, 0, Width - 1, Height - 1))
+            Using BorderPen As New Pen(_DrawBorderColor, 1)
+                DrawObj.DrawRectangle(BorderPen, New Rectangle(0, 0, Width - 1, Height - 1))
+            End Using
         End If
 
     End Sub
@@ -508,6 +511,7 @@ Public Class ThemedDetailWindow
 
         ' On Vista a lighter shadow is used: alpha 80 instead of 128.
         If _isVista Then
+            DescriptionTextShadowBrush.Dispose()
             DescriptionTextShadowBrush = New SolidBrush(Color.FromArgb(80, 0, 0, 0))
         End If
 
@@ -586,6 +590,7 @@ Public Class ThemedDetailWindow
             ' The bold label font is reused for the value only when ValueBold is set. Otherwise
             ' the value is drawn in the control's font.
             If Not Item.ValueBold Then
+                DescriptionFont.Dispose()
                 DescriptionFont = Me.Font
             End If
 
@@ -640,6 +645,8 @@ Public Class ThemedDetailWindow
 
             DescriptionTextBrush.Dispose()
             ValueTextBrush.Dispose()
+            BackgroundSpecifierBrush.Dispose()
+            If Item.ValueBold Then DescriptionFont.Dispose()
 
         Next
 
