@@ -317,6 +317,7 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal value As Color)
                 _BorderColor = value
+                Invalidate()
             End Set
         End Property
 
@@ -627,7 +628,9 @@ Namespace UI.Windows.Forms
             ' The rectangle is one pixel smaller than the control, so its right and bottom edges
             ' stay inside it.
             If _DrawBorder Then
-                DrawObj.DrawRectangle(New Pen(_DrawBorderColor, 1), New Rectangle(0, 0, Width - 1, Height - 1))
+                Using BorderPen As New Pen(_DrawBorderColor, 1)
+                    DrawObj.DrawRectangle(BorderPen, New Rectangle(0, 0, Width - 1, Height - 1))
+                End Using
             End If
         End Sub
 
@@ -671,6 +674,7 @@ Namespace UI.Windows.Forms
             ' The shadow is lighter, with alpha 80 instead of 128, when the operating system name
             ' contains "VISTA". That name is checked once, when the control is created.
             If _isVista Then
+                ShadowBrush.Dispose()
                 ShadowBrush = New SolidBrush(Color.FromArgb(80, 0, 0, 0))
             End If
 
@@ -759,6 +763,7 @@ Namespace UI.Windows.Forms
 
                 'Use the regular font for the value unless it should be bold
                 If Not Item.ValueBold Then
+                    CurfntNormal.Dispose()
                     CurfntNormal = Me.Font
                 End If
 
@@ -797,6 +802,10 @@ Namespace UI.Windows.Forms
                 'Release the resources for the next iteration
                 CurTextColor.Dispose()
                 ValTextColor.Dispose()
+                ValBackColor.Dispose()
+                If Not CurfntNormal Is Me.Font Then
+                    CurfntNormal.Dispose()
+                End If
             Next
 
             ' The height follows the rows only at run time, so painting in the designer never
