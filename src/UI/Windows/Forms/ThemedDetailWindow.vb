@@ -229,6 +229,7 @@ Partial Public Class ThemedDetailWindow
         End Get
         Set(ByVal Value As Color)
             _BorderColor = Value
+            Invalidate()
         End Set
     End Property
 
@@ -460,6 +461,7 @@ Partial Public Class ThemedDetailWindow
         If _DrawBorder Then
             Dim BorderPen As Pen = New Pen(_DrawBorderColor, 1)
             DrawObj.DrawRectangle(BorderPen, New Rectangle(0, 0, Width - 1, Height - 1))
+            BorderPen.Dispose()
         End If
 
     End Sub
@@ -488,7 +490,7 @@ Partial Public Class ThemedDetailWindow
         Dim DrawSizeF As SizeF
 
         ' On Vista the description shadow uses a lighter alpha of 80 instead of 128.
-        If _isVista Then DescriptionColumnBackBrush = New SolidBrush(Color.FromArgb(80, 0, 0, 0))
+        If _isVista Then DescriptionColumnBackBrush.Dispose() : DescriptionColumnBackBrush = New SolidBrush(Color.FromArgb(80, 0, 0, 0))
 
         ' Setup the description columns face...
         DrawObj.FillRectangle(DescriptionColumnFace, New Rectangle(0, 0, _DescriptionColumnWidth, Height))
@@ -577,7 +579,7 @@ Partial Public Class ThemedDetailWindow
             'Draw color text...
             DrawObj.DrawString(DetailWindowItemValue.Description, FontBold, DescriptionColumnForeBrush, ValueXPointStart, ValueYPointStart)
 
-            If Not DetailWindowItemValue.ValueBold Then FontBold = Font
+            If Not DetailWindowItemValue.ValueBold Then FontBold.Dispose() : FontBold = Font
 
             ' Fill in the back color for the value area...
             DrawObj.FillRectangle(ValueBackBrush, _DescriptionColumnWidth + 1, LineYEnd + 1, Width - _DescriptionColumnWidth - 2, CInt(NextDrawYStart + CurrentItemHeight + 2) - (LineYEnd + 1))
@@ -622,6 +624,8 @@ Partial Public Class ThemedDetailWindow
 
             DescriptionColumnForeBrush.Dispose()
             ValueForeBrush.Dispose()
+            ValueBackBrush.Dispose()
+            If FontBold IsNot Font Then FontBold.Dispose()
 
         Next
 
