@@ -632,8 +632,9 @@ Namespace UI.Windows.Forms
 		Private Function ShouldSerializeTitleFont() As Boolean
 			' Must match the field initialiser and ResetTitleFont. Font.Equals compares by value,
 			' so any difference in name, size, style or unit makes the font serialize.
-			Dim DefaultFont As New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.Pixel)
-			Return If(_TitleFont.Equals(DefaultFont), False, True)
+			Using DefaultFont As New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.Pixel)
+				Return If(_TitleFont.Equals(DefaultFont), False, True)
+			End Using
 		End Function
 
 		Private Sub ResetTitleFont()
@@ -764,6 +765,7 @@ Namespace UI.Windows.Forms
 			_DrawTitleXOffset = _TitleXOffset
 			_DrawTitleYOffset = _TitleYOffset
 			_DrawBackgroundOpacity = _BackgroundOpacity
+			_DrawBaseBackgroundColor = _BaseBackgroundColor
 		End Sub
 
 		'Sets all the drawing variables based on the theme and theming level of the control.
@@ -963,6 +965,7 @@ Namespace UI.Windows.Forms
 			End If
 			DrawObj.DrawString(_Title, _DrawTitleFont, TextBrush, TitleX, _DrawTitleYOffset)
 			TextBrush.Dispose()
+			ShadowBrush.Dispose()
 
 		End Sub
 
@@ -1022,6 +1025,7 @@ Namespace UI.Windows.Forms
 			HeadingBrush.Dispose()
 			TextBrush.Dispose()
 			ShadowBrush.Dispose()
+			BorderPen.Dispose()
 		End Sub
 
 		Private Sub RenderEffects(ByVal DrawObj As Graphics)
@@ -1058,7 +1062,7 @@ Namespace UI.Windows.Forms
 			' For glass, the upper half of the heading is passed as the main plane and the lower
 			' half as the second part. With a height of 20 and a curve of 10, the plane covers
 			' 0-10 and the part covers 10-20.
-			If _CornerStyle = ThemedGroupBoxCornerType.Rounded Then
+			If _DrawCornerStyle = ThemedGroupBoxCornerType.Rounded Then
 
 				'Create Plane For Glass
 				Path.AddArc(New RectangleF(Bounds.Left, Bounds.Top, _CornerCurve, _CornerCurve), 180, 90)             'Top Left Corner 
@@ -1088,7 +1092,7 @@ Namespace UI.Windows.Forms
 			Dim Temp As Image
 			' Unlike glass, both halves go into a single path for the refracted overlay when the
 			' corners are rounded.
-			If _CornerStyle = ThemedGroupBoxCornerType.Rounded Then
+			If _DrawCornerStyle = ThemedGroupBoxCornerType.Rounded Then
 
 				'Create Plane For Light
 				'Build Area for region.
@@ -1204,6 +1208,7 @@ Namespace UI.Windows.Forms
 
 				Select Case _DrawCornerStyle
 					Case ThemedGroupBoxCornerType.Rounded
+						BorderPath.Dispose()
 						If _DrawTitleStyle <> ThemedGroupBoxTitleType.TitleBarInGroupBox OrElse _Title.Length = 0 Then
 							'Create Plane For Glass
 							BorderPath = GetStandardBorderPath(BackArea)
@@ -1234,7 +1239,7 @@ Namespace UI.Windows.Forms
 
 				' The fill comes before the heading and the border so that both are painted over
 				' it.
-				If _FillBody = True Then DrawObj.FillPath(FillBrush, BorderPath)
+				If _DrawFillBody = True Then DrawObj.FillPath(FillBrush, BorderPath)
 				If _DrawTitleStyle = ThemedGroupBoxTitleType.HeadingInGroupBox Then DrawHeadingTitle(DrawObj)
 
 
@@ -1289,7 +1294,9 @@ Namespace UI.Windows.Forms
 			Dim Result As New Padding(_BorderWidth + 1)
 			Dim Size As SizeF
 			If (_Title.Length > 0) Then
-				Size = Me.CreateGraphics.MeasureString(_Title, _TitleFont)
+				Using MeasureGraphics As Graphics = Me.CreateGraphics
+					Size = MeasureGraphics.MeasureString(_Title, _TitleFont)
+				End Using
 				Result.Top = Result.Top + CType(Size.Height, Integer)
 			End If
 			Return Result
