@@ -251,13 +251,15 @@ Public Class ThemedLinkMenu
     ''' </summary>
     Protected Overrides Sub OnStrataPaint(ByVal e As PaintEventArgs)
         If Me.IsHandleCreated = True Then
+            Dim bitmapBuffer As Bitmap = Nothing
+            Dim DrawObj As Graphics = Nothing
             Try
                 ' Block if updating
                 If _IsUpdating Then Return
 
                 ' Initiate everything
-                Dim bitmapBuffer As Bitmap = New Bitmap(Me.Width, Me.Height)
-                Dim DrawObj As Graphics = Graphics.FromImage(bitmapBuffer)
+                bitmapBuffer = New Bitmap(Me.Width, Me.Height)
+                DrawObj = Graphics.FromImage(bitmapBuffer)
 
                 ' Set theme properties before drawing
                 SetThemeProperties()
@@ -292,10 +294,11 @@ Public Class ThemedLinkMenu
                 ' holds only because the bitmap is exactly the control's size.
                 e.Graphics.FillRectangle(BufferBrush, e.ClipRectangle)
                 BufferBrush.Dispose()
-                bitmapBuffer.Dispose()
-                DrawObj.Dispose()
             Catch ex As Exception
 
+            Finally
+                If DrawObj IsNot Nothing Then DrawObj.Dispose()
+                If bitmapBuffer IsNot Nothing Then bitmapBuffer.Dispose()
             End Try
         End If
     End Sub
@@ -497,6 +500,10 @@ Public Class ThemedLinkMenu
     Private Function ShouldSerializeSubItemBackgroundGradientBegin() As Boolean
         If _SubItemBackgroundGradientBegin <> SystemColors.InactiveCaptionText Then Return True
         Return False
+    End Function
+
+    Private Function ShouldSerializeSubItemBackgroundGradientEnd() As Boolean
+        Return _SubItemBackgroundGradientEnd <> SystemColors.GradientInactiveCaption
     End Function
 
     Private Sub ResetSubItemBackgroundGradientEnd()
@@ -1352,7 +1359,7 @@ Public Class ThemedLinkMenu
         OnOwnerDrawItemBackground(OwnerDrawEventArgs)
 
         ' Draw the item background when using the Office 2007 style
-        If _ItemRenderStyle = LinkMenuItemRenderStyle.Office2007 AndAlso OwnerDrawEventArgs.Handled = False Then DrawLinkItemBackGround(DrawObj, Item)
+        If _DrawItemRenderStyle = LinkMenuItemRenderStyle.Office2007 AndAlso OwnerDrawEventArgs.Handled = False Then DrawLinkItemBackGround(DrawObj, Item)
 
         ' Draw the text item
         DrawObj.DrawString(Item.Title, DefaultFont, RenderBrush, startingPoint.X, startingPoint.Y)
@@ -1948,8 +1955,7 @@ Public Class ThemedLinkMenu
     End Property
 
     <System.ComponentModel.Category(LM_ITEMS), _
-     System.ComponentModel.Description("The ending gradient color used when rendering a sub-item background area.  This property is only respected when the SubItemBackgroundArea property is set to True.."), _
-     System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden) _
+     System.ComponentModel.Description("The ending gradient color used when rendering a sub-item background area.  This property is only respected when the SubItemBackgroundArea property is set to True..") _
     > Public Property SubItemBackgroundGradientEnd() As Color
         Get
             Return _SubItemBackgroundGradientEnd
