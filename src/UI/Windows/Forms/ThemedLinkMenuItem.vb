@@ -267,15 +267,15 @@ Namespace UI.Windows.Forms
 			Return (MyBase.InnerList.Contains(Item))
 		End Function
 		''' <summary>
-		''' This check is case-sensitive, unlike the string indexer below. An item whose Key is
-		''' Nothing throws when it is reached.
+		''' This check ignores case, like the string indexer below. An item whose Key is Nothing
+		''' throws when it is reached.
 		''' </summary>
 		Public Function Contains(Key As String) As Boolean
 			Dim search As IEnumerator
 			Dim state As Boolean = False
 			search = MyBase.InnerList.GetEnumerator()
 			While search.MoveNext
-				state = (CType(search.Current, ThemedLinkMenuItem)).Key.Equals(Key)
+				state = (CType(search.Current, ThemedLinkMenuItem)).Key.Equals(Key, StringComparison.OrdinalIgnoreCase)
 				If state = True Then Exit While
 			End While
 			Return (state)
@@ -331,7 +331,7 @@ Namespace UI.Windows.Forms
 			MyBase.InnerList.AddRange(Items)
 		End Sub
 		Public Function GetValues() As ThemedLinkMenuItem()
-			Dim state As ThemedLinkMenuItem() = New ThemedLinkMenuItem(MyBase.InnerList.Count) {}
+			Dim state As ThemedLinkMenuItem() = New ThemedLinkMenuItem(MyBase.InnerList.Count - 1) {}
 			MyBase.InnerList.CopyTo(0, state, 0, MyBase.InnerList.Count)
 			Return (state)
 		End Function
@@ -365,8 +365,8 @@ Namespace UI.Windows.Forms
 				item = CType(itm.Current, ThemedLinkMenuItem)
 				If item.GroupKey.Equals(GroupKey, StringComparison.OrdinalIgnoreCase) = True Then
 					Select Case Action
-						Case ThemedLinkMenuItemGroupAction.Enable : item.Enabled = False
-						Case ThemedLinkMenuItemGroupAction.Disable : item.Enabled = True
+						Case ThemedLinkMenuItemGroupAction.Enable : item.Enabled = True
+						Case ThemedLinkMenuItemGroupAction.Disable : item.Enabled = False
 						Case ThemedLinkMenuItemGroupAction.Hide : item.Visible = False
 						Case ThemedLinkMenuItemGroupAction.Show : item.Visible = True
 					End Select
