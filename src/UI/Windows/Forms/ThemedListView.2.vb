@@ -226,6 +226,8 @@ Namespace UI.Windows.Forms
                 End If
 
                 e.Graphics.DrawImage(Buffer, New Point(0, 0))
+                Canvas.Dispose()
+                Buffer.Dispose()
 
                 ' Extras draw on the screen Graphics after the buffer is copied, so they land on
                 ' top of the finished image. They use the cell bounds DrawBody recorded in this
@@ -258,10 +260,12 @@ Namespace UI.Windows.Forms
         ''' <summary>
         ''' Counts the rows that fit under the header and the 4 px bottom border. CInt rounds, so a
         ''' partial row can count. Example: Height 200, header 22 and rows of 30 give 174 / 30 =
-        ''' 5.8, so 6. The horizontal scrollbar is not subtracted.
+        ''' 5.8, so 6. The horizontal scrollbar is subtracted when the columns need it.
         ''' </summary>
         Protected Function GetVisibleHeight() As Integer
-            Return CInt((Me.Height - _HeaderHeight - 4) / _RowHeight)
+            Dim VisibleHeight As Integer = Me.Height - _HeaderHeight - 4
+            If GetScrollableWidth() > GetVisibleWidth() Then VisibleHeight -= SCROLL_BAR_WIDTH
+            Return CInt(VisibleHeight / _RowHeight)
         End Function
 
         ''' <summary>
@@ -352,8 +356,8 @@ Namespace UI.Windows.Forms
                 For i = i To SortedColumns.Length - 1
                     showField(i) = False
 
-                    If (StartX < Me.Right AndAlso StartX > Me.Left) OrElse _
-                       ((StartX + SortedColumns(i).Width) < Me.Right AndAlso (StartX + SortedColumns(i).Width) > Me.Left) Then
+                    If (StartX < Me.Width AndAlso StartX > 0) OrElse _
+                       ((StartX + SortedColumns(i).Width) < Me.Width AndAlso (StartX + SortedColumns(i).Width) > 0) Then
 
                         showField(i) = True
 
@@ -402,6 +406,7 @@ Namespace UI.Windows.Forms
                 Next
 
                 ' Setup graphics
+                _ShadowBrush.Dispose()
                 If VisualStyleInformation.ColorScheme.Equals("Metallic") Then
                     ' Metallic gets black text over a lighter shadow; other schemes get white text
                     ' over a darker shadow. This overwrites the shared _ShadowBrush that
@@ -464,6 +469,8 @@ Namespace UI.Windows.Forms
 
                     End If
                 Next
+                Brush.Dispose()
+                textFont.Dispose()
             Else
 
                 ' With no columns, one header spans the full width, outside any Try.
@@ -530,6 +537,7 @@ Namespace UI.Windows.Forms
             Try
                 Col = GetDisplayColumns()(0)
 
+                _ShadowBrush.Dispose()
                 If VisualStyleInformation.ColorScheme.Equals("Metallic") Then
                     Brush = New SolidBrush(Color.Black)
                     _ShadowBrush = New SolidBrush(Color.FromArgb(50, 0, 0, 0))
@@ -552,7 +560,7 @@ Namespace UI.Windows.Forms
                 'semi-set
                 textLeft = 4
                 textTop = _HeaderHeight
-                textWidth = _ListView.Columns(0).Width
+                textWidth = Col.Width
                 ' The column stops above the bottom border and, when shown, the horizontal
                 ' scrollbar.
                 textHeight = Me.Height - _HeaderHeight - 4
@@ -739,6 +747,7 @@ Namespace UI.Windows.Forms
                     SelectionBrush = New LinearGradientBrush(New Point(0, y + 3), New Point(0, y + _RowHeight - 5), r_start, r_end)
                     SelectionBrush.InterpolationColors = ColorBlend
                     Canvas.FillRectangle(SelectionBrush, New Rectangle(x, y + 3, w, h - 5))
+                    SelectionBrush.Dispose()
 
                     Canvas.DrawLine(SelectionPen, x, y + 3, x, y + h - 3)
                     Canvas.DrawLine(SelectionPen, x, y + 3, x + w, y + 3)
@@ -798,6 +807,8 @@ Namespace UI.Windows.Forms
             Next
 
             Canvas.ResetClip()
+            SelectionPen.Dispose()
+            ForeBrush.Dispose()
         End Sub
 
         Protected Overridable Sub DrawExtras(ByVal Canvas As Graphics, ByVal DrawnCells As ThemedListViewDrawnCellCollection)
@@ -845,6 +856,10 @@ Namespace UI.Windows.Forms
 
             Next
 
+            For Each sepBitmap As Bitmap In ColumnWidthCache.Values
+                sepBitmap.Dispose()
+            Next
+
             'LastY currently stores the absolute location of the last 
             'horizontal gridline row, not the relative location.
             ' Subtract _HeaderHeight to get the relative Y location of LastY.
@@ -878,6 +893,7 @@ Namespace UI.Windows.Forms
                 x += col.Width
             Next
 
+            VerticalSep.Dispose()
             Canvas.ResetClip()
         End Sub
 
@@ -902,6 +918,9 @@ Namespace UI.Windows.Forms
                 LinGrad, _
                 New Rectangle(1, 0, SepWidth - 2, 1))
 
+            LinGrad.Dispose()
+            Canvas.Dispose()
+
             Return BM
         End Function
 
@@ -924,6 +943,9 @@ Namespace UI.Windows.Forms
             Canvas.FillRectangle( _
                 LinGrad, _
                 New Rectangle(0, 1, 1, SepHeight - 2))
+
+            LinGrad.Dispose()
+            Canvas.Dispose()
 
             Return BM
         End Function
@@ -1060,7 +1082,9 @@ Namespace UI.Windows.Forms
                                         drawRect.Left, drawRect.Bottom - BorderWidth - 1)
 
                 End Select
+                DrawBrush.Dispose()
             End If
+            gPath.Dispose()
         End Sub
 
 #End Region
@@ -1070,9 +1094,9 @@ Namespace UI.Windows.Forms
         ''' <summary>
         ''' Vertical units are rows, horizontal units are pixels. The bar's top reachable Value is
         ''' Maximum - LargeChange + 1. For example, 20 items and 6 visible rows give Maximum 19 and
-        ''' LargeChange 5, so the top Value is 15. Whether each bar is needed is decided from the
-        ''' full visible size; the other bar only shortens it. Properties are assigned only when
-        ''' they differ, since this runs on every paint.
+        ''' LargeChange 5, so the top Value is 15. The horizontal bar's need is decided from the
+        ''' full visible width, the vertical bar's from the height left above a needed horizontal
+        ''' bar. Properties are assigned only when they differ, since this runs on every paint.
         ''' </summary>
         Protected Sub SetScroll()
             Dim ScrollableHeight As Integer = GetScrollableHeight()
