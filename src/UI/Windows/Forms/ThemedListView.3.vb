@@ -193,7 +193,9 @@ Namespace UI.Windows.Forms
                         Canvas.DrawLine(SystemPens.ActiveCaption, BorderRect.Left, BorderRect.Top, BorderRect.Left, BorderRect.Bottom - BorderWidth - 1)
 
                 End Select
+                OldGradientBrush.Dispose()
             End If
+            OldGraphicsPath.Dispose()
 
         End Sub
 
@@ -223,6 +225,8 @@ Namespace UI.Windows.Forms
                 If _HScrollbar.Visible AndAlso _VScrollbar.Visible Then DrawBottomCorner(Canvas)
 
                 e.Graphics.DrawImage(image, New Point(0, 0))
+                Canvas.Dispose()
+                image.Dispose()
 
                 ' DrawExtras gets the screen Graphics, not the bitmap, so overrides draw over the
                 ' finished frame. They receive the cells DrawBody recorded during this same paint.
@@ -338,7 +342,7 @@ Namespace UI.Windows.Forms
                 For i = rendered To DisplayColumns.Length - 1
                     RenderColumns(i) = False
 
-                    If (x < Me.Right AndAlso x > Me.Left) OrElse (x + DisplayColumns(i).Width < Me.Right AndAlso x + DisplayColumns(i).Width > Me.Left) Then
+                    If (x < Me.Width AndAlso x > 0) OrElse (x + DisplayColumns(i).Width < Me.Width AndAlso x + DisplayColumns(i).Width > 0) Then
                         RenderColumns(i) = True
 
                         If x + DisplayColumns(i).Width > Me.Width Then
@@ -383,6 +387,7 @@ Namespace UI.Windows.Forms
 
                 ' On this colour scheme the text is black with a lighter shadow. Elsewhere it is
                 ' white with a darker shadow.
+                If _ShadowBrush IsNot Nothing Then _ShadowBrush.Dispose()
                 If VisualStyles.VisualStyleInformation.ColorScheme.Equals("Metallic") Then
                     StringBrush = New SolidBrush(Color.Black)
                     _ShadowBrush = New SolidBrush(Color.FromArgb(50, 0, 0, 0))
@@ -439,6 +444,8 @@ Namespace UI.Windows.Forms
 
                     End If
                 Next
+                StringBrush.Dispose()
+                F.Dispose()
             Else
                 ' With no columns, one blank header spans the full width.
                 x = 0
@@ -486,6 +493,7 @@ Namespace UI.Windows.Forms
 
                 ' Here ShadowBrush holds the text colour, and _ShadowBrush holds the offset shadow
                 ' drawn beneath it.
+                If _ShadowBrush IsNot Nothing Then _ShadowBrush.Dispose()
                 If VisualStyles.VisualStyleInformation.ColorScheme.Equals("Metallic") Then
                     ShadowBrush = New SolidBrush(Color.Black)
                     _ShadowBrush = New SolidBrush(Color.FromArgb(50, 0, 0, 0))
@@ -510,7 +518,7 @@ Namespace UI.Windows.Forms
 
                 x = 4
                 y = Me._HeaderHeight
-                w = _ListView.Columns(0).Width
+                w = Column.Width
                 h = Me.Height - Me._HeaderHeight - 4
 
                 ' The strip stops above the horizontal scroll bar.
@@ -629,7 +637,7 @@ Namespace UI.Windows.Forms
                 h -= SCROLL_BAR_WIDTH
             End If
 
-            If Me._FirstColumnSpecial Then
+            If Me._FirstColumnSpecial AndAlso DisplayColumns.Length > 0 Then
                 x += DisplayColumns(0).Width
                 w -= DisplayColumns(0).Width
             End If
@@ -700,6 +708,7 @@ Namespace UI.Windows.Forms
                             GradientBrush = New LinearGradientBrush(New Point(0, y + 3), New Point(0, y + _RowHeight - 5), SiteBorder, SiteInterior)
                             GradientBrush.InterpolationColors = ColorBlender
                             Canvas.FillRectangle(GradientBrush, New Rectangle(x, y + 3, w, h - 5))
+                            GradientBrush.Dispose()
 
                             Canvas.DrawLine(BorderPen, x, y + 3, x, y + h - 3)
                             Canvas.DrawLine(BorderPen, x, y + 3, x + w, y + 3)
@@ -756,6 +765,9 @@ Namespace UI.Windows.Forms
 
             Next
             Canvas.ResetClip()
+            DefaultBrush.Dispose()
+            F.Dispose()
+            BorderPen.Dispose()
 
         End Sub
 
@@ -826,6 +838,10 @@ Namespace UI.Windows.Forms
             Next
 
             Canvas.ResetClip()
+            For Each Sep As Bitmap In dict.Values
+                Sep.Dispose()
+            Next
+            gridShadow.Dispose()
 
         End Sub
 
@@ -847,6 +863,8 @@ Namespace UI.Windows.Forms
             CellGrad.InterpolationColors = ShadowGrad
 
             GDIPlus.FillRectangle(CellGrad, New Rectangle(1, 0, SepWidth - 2, 1))
+            CellGrad.Dispose()
+            GDIPlus.Dispose()
 
             Return Separator
 
@@ -942,7 +960,7 @@ Namespace UI.Windows.Forms
                 Dim vheight As Integer = Me.Height - 4 - _HeaderHeight
                 If hneedsscroll Then vheight -= ThemedListView.SCROLL_BAR_WIDTH
                 Dim vwidth As Integer = ThemedListView.SCROLL_BAR_WIDTH
-                Dim vlargechange As Integer = vvisible - 1
+                Dim vlargechange As Integer = Math.Max(0, vvisible - 1)
 
                 ' Set values that differ
                 If _VScrollbar.Maximum <> vmax Then _VScrollbar.Maximum = vmax
