@@ -194,6 +194,8 @@ Namespace UI.Windows.Forms
                 End If
 
                 e.Graphics.DrawImage(Buffer, New Point(0, 0))
+                Canvas.Dispose()
+                Buffer.Dispose()
 
                 ' Extras go straight onto the screen graphics after the buffer, so they sit above
                 ' everything else. They receive the cells recorded by this paint's DrawBody.
@@ -225,7 +227,9 @@ Namespace UI.Windows.Forms
         Protected Function GetVisibleHeight() As Integer
             'Returns the total heigth of rows that can be shown
             'given the current heigth of the control
-            Return CInt((Height - _HeaderHeight - BORDER) / _RowHeight)
+            Dim VisibleHeight As Integer = Height - _HeaderHeight - BORDER
+            If GetScrollableWidth() > GetVisibleWidth() Then VisibleHeight -= SCROLL_BAR_WIDTH
+            Return VisibleHeight \ _RowHeight
         End Function
 
         Protected Function GetVisibleWidth() As Integer
@@ -310,7 +314,7 @@ Namespace UI.Windows.Forms
                 For CurrentColumnIndex = CurrentHeaderIndex To Columns.Length - 1
                     Showing(CurrentColumnIndex) = False
 
-                    If ColumnOffset < Right AndAlso ColumnOffset > Left OrElse (ColumnOffset + Columns(CurrentColumnIndex).Width < Right AndAlso ColumnOffset + Columns(CurrentColumnIndex).Width > Left) Then
+                    If ColumnOffset < Width AndAlso ColumnOffset > 0 OrElse (ColumnOffset + Columns(CurrentColumnIndex).Width < Width AndAlso ColumnOffset + Columns(CurrentColumnIndex).Width > 0) Then
                         Showing(CurrentColumnIndex) = True
 
                         If ColumnOffset + Columns(CurrentColumnIndex).Width > Width Then
@@ -347,6 +351,7 @@ Namespace UI.Windows.Forms
                 ' This also replaces the shared _ShadowBrush that DrawFirstColumn uses. The
                 ' Metallic scheme gets dark text and a lighter shadow; other schemes get white
                 ' text and a darker shadow.
+                _ShadowBrush.Dispose()
                 If VisualStyles.VisualStyleInformation.ColorScheme.Equals("Metallic") Then
                     HeaderShadowBrush = New SolidBrush(Color.Black)
                     _ShadowBrush = New SolidBrush(Color.FromArgb(50, 0, 0, 0))
@@ -404,6 +409,8 @@ Namespace UI.Windows.Forms
                     End If
                 Next
 
+                HeaderFont.Dispose()
+                HeaderShadowBrush.Dispose()
                 Return
             End If
 
@@ -451,6 +458,7 @@ Namespace UI.Windows.Forms
             Try
                 Dim SColumn As ColumnHeader = GetDisplayColumns()(0)
 
+                _ShadowBrush.Dispose()
                 If VisualStyles.VisualStyleInformation.ColorScheme.Equals("Metallic") Then
                     SBrush = New SolidBrush(Color.Black)
                     _ShadowBrush = New SolidBrush(Color.FromArgb(50, 0, 0, 0))
@@ -470,7 +478,7 @@ Namespace UI.Windows.Forms
 
                 Dim SColumnLeft As Integer = 4
                 Dim SColumnTop As Integer = _HeaderHeight
-                Dim SColumnWidth As Integer = _ListView.Columns(0).Width
+                Dim SColumnWidth As Integer = SColumn.Width
                 Dim SColumnHeight As Integer = Height - _HeaderHeight - BORDER
 
                 If _HScrollbar.Visible Then SColumnHeight -= SCROLL_BAR_WIDTH
@@ -494,8 +502,8 @@ Namespace UI.Windows.Forms
                 SColumnTop = _HeaderHeight - (_VScrollbar.Value * _RowHeight)
 
                 For Each SItem In _Items
-                    Canvas.DrawString(SItem.SubItems(0).Text, SHeaderFont, _ShadowBrush, SColumnLeft + 1, SColumnTop + 1 + SRemaining)
-                    Canvas.DrawString(SItem.SubItems(0).Text, SHeaderFont, SBrush, SColumnLeft, SColumnTop + SRemaining)
+                    Canvas.DrawString(SItem.SubItems(SColumn.Index).Text, SHeaderFont, _ShadowBrush, SColumnLeft + 1, SColumnTop + 1 + SRemaining)
+                    Canvas.DrawString(SItem.SubItems(SColumn.Index).Text, SHeaderFont, SBrush, SColumnLeft, SColumnTop + SRemaining)
 
                     If _ListView.GridLines Then
                         ' Every separator in this column has the same width, so one bitmap is made
@@ -514,6 +522,7 @@ Namespace UI.Windows.Forms
                 ' The brushes are Nothing if the failure happened before they were made. The inner
                 ' Try keeps that from escaping Finally.
                 Try
+                    If SepBitmap IsNot Nothing Then SepBitmap.Dispose()
                     SBrush.Dispose()
                     SContentsBrush.Dispose()
                 Catch Ex As Exception
@@ -573,7 +582,7 @@ Namespace UI.Windows.Forms
             If _HScrollbar.Visible Then SelectionHeight -= SCROLL_BAR_WIDTH
 
 
-            If _FirstColumnSpecial Then
+            If _FirstColumnSpecial AndAlso Columns.Length > 0 Then
                 SelectionLeft += Columns(0).Width
                 SelectionWidth -= Columns(0).Width
             End If
@@ -648,6 +657,7 @@ Namespace UI.Windows.Forms
                     Canvas.DrawLine(BorderPen, SelectionLeft, SelectionTop + 3, SelectionLeft + SelectionWidth, SelectionTop + 3)
                     Canvas.DrawLine(BorderPen, SelectionLeft + SelectionWidth, SelectionTop + 3, SelectionLeft + SelectionWidth, SelectionTop + SelectionHeight - 3)
                     Canvas.DrawLine(BorderPen, SelectionLeft + SelectionWidth, SelectionTop + SelectionHeight - 3, SelectionLeft, SelectionTop + SelectionHeight - 3)
+                    SelectionGradient.Dispose()
                 Else
                     CellTextBrush.Color = _ListView.ForeColor
                 End If
@@ -691,6 +701,9 @@ Namespace UI.Windows.Forms
             Next
 
             Canvas.ResetClip()
+            CellTextBrush.Dispose()
+            SubItemFont.Dispose()
+            BorderPen.Dispose()
         End Sub
 
         Protected Overridable Sub DrawExtras(ByVal Canvas As Graphics, ByVal DrawnCells As ThemedListViewDrawnCellCollection)
@@ -712,7 +725,7 @@ Namespace UI.Windows.Forms
             Dim HorizontalWidth As Integer = Width - BORDER * 2 - 2
             Dim HorizontalHeight As Integer = Height - _HeaderHeight - BORDER - 2
 
-            If _FirstColumnSpecial Then
+            If _FirstColumnSpecial AndAlso _ListView.Columns.Count > 0 Then
                 HorizontalLeft += GetDisplayColumns()(0).Width
                 HorizontalWidth -= GetDisplayColumns()(0).Width
             End If
@@ -760,6 +773,10 @@ Namespace UI.Windows.Forms
             Next
 
             Canvas.ResetClip()
+            SepBitmap.Dispose()
+            For Each CachedSep As Bitmap In SepBitmaps.Values
+                CachedSep.Dispose()
+            Next
         End Sub
 
         Protected Function CreateHorizontalSep(ByVal SepWidth As Integer) As Bitmap
@@ -775,6 +792,8 @@ Namespace UI.Windows.Forms
             GridBrush.InterpolationColors = GridColors
 
             LCanvas.FillRectangle(GridBrush, New Rectangle(1, 0, SepWidth - 2, 1))
+            GridBrush.Dispose()
+            LCanvas.Dispose()
 
             Return LSepBitmap
         End Function
@@ -792,6 +811,8 @@ Namespace UI.Windows.Forms
             GridBrush.InterpolationColors = GridColors
 
             LCanvas.FillRectangle(GridBrush, New Rectangle(0, 1, 1, SepHeight - 2))
+            GridBrush.Dispose()
+            LCanvas.Dispose()
 
             Return LSepBitmap
         End Function
@@ -892,15 +913,18 @@ Namespace UI.Windows.Forms
                         ' above the bottom, where the bottom strip's own line starts.
                         Canvas.DrawLine(SystemPens.ActiveCaption, Bounds.Left, Bounds.Top, Bounds.Left, Bounds.Bottom - BorderWidth - 1)
                 End Select
+                SolidBack.Dispose()
             End If
+            BorderPath.Dispose()
         End Sub
 
 
         ''' <summary>
         ''' Runs inside OnPaint, so every scrollbar property is written only when its value differs.
         ''' Setting the bounds, Visible or Value of a child control can trigger more painting, and
-        ''' unconditional writes on every paint would keep it churning. Both needs are judged
-        ''' against the full client size.
+        ''' unconditional writes on every paint would keep it churning. The horizontal need is
+        ''' judged against the full width, the vertical need against the rows left above a needed
+        ''' horizontal bar.
         ''' </summary>
         Protected Sub SetScroll()
             'Resize scrollbars
@@ -934,7 +958,7 @@ Namespace UI.Windows.Forms
                 ' The vertical scrollbar counts rows, not pixels. A WinForms scrollbar's highest
                 ' reachable Value is Maximum - LargeChange + 1. With 20 rows and 6 visible that is
                 ' 19 - 5 + 1 = 15, so row 15 becomes the top row.
-                Dim VSBlargeChange As Integer = VisibleHeight - 1
+                Dim VSBlargeChange As Integer = Math.Max(0, VisibleHeight - 1)
                 If _VScrollbar.LargeChange <> VSBlargeChange Then _VScrollbar.LargeChange = VSBlargeChange
 
                 If Not _VScrollbar.Visible Then _VScrollbar.Visible = True
@@ -988,7 +1012,7 @@ Namespace UI.Windows.Forms
             ' columns of 100 and 80 and no scroll, the handles are x 102–106 and x 182–186.
             If e.Y <= _HeaderHeight Then
                 'Do special case if first column is special
-                If _FirstColumnSpecial Then
+                If _FirstColumnSpecial AndAlso Columns.Length > 0 Then
                     l = Columns(0).Width
                     If e.X <= l + BORDER + 2 AndAlso e.X >= l + BORDER - 2 Then
                         _MouseOverColumnHeader = True
@@ -1087,7 +1111,7 @@ Namespace UI.Windows.Forms
             Static LastY As Integer = -1
 
             If e.X <> LastX OrElse e.Y <> LastY Then
-                ParseMouseOverColumnHeader(e)
+                If Not Me._MouseDownOverColumnHeader Then ParseMouseOverColumnHeader(e)
                 ' Resizing happens only while a press that began on a column edge is held.
                 If Me._MouseDownOverColumnHeader Then ParseMouseMovingColumn(e)
                 LastX = e.X
