@@ -70,12 +70,12 @@ Namespace UI.Windows.Forms
                     End If
                 End If
 
+                ' This assignment comes before the event below, so handlers that read Selected
+                ' see the new value.
+                MyBase.Selected = Value
+
                 'since selection state has changed, notify parent list of this
                 Raise_SelectionChanged()
-
-                ' The event above is raised before this assignment, so handlers that read Selected
-                ' still see the previous value.
-                MyBase.Selected = Value
 
             End Set
         End Property
@@ -161,6 +161,9 @@ Namespace UI.Windows.Forms
         Public Sub AddRange(ByVal Items() As ThemedListViewItem)
 
             AddHandlers(Items)
+            For Each Item As ThemedListViewItem In Items
+                Item.ParentList = Me
+            Next
             _InnerList.AddRange(Items)
             Raise_CollectionChanged()
 
@@ -223,6 +226,9 @@ Namespace UI.Windows.Forms
 
             'add handlers for item
             AddHandlers(Item)
+
+            'set parent
+            Item.ParentList = Me
 
         End Sub
 
@@ -362,15 +368,18 @@ Namespace UI.Windows.Forms
         End Property
 
         ''' <summary>
-        ''' The setter replaces the slot without attaching handlers, setting ParentList or raising
-        ''' CollectionChanged.
+        ''' The setter detaches the old item's handlers, attaches the new item's handlers and sets
+        ''' its ParentList, without raising CollectionChanged.
         ''' </summary>
         Default Public Property Item(ByVal Index As Integer) As ThemedListViewItem Implements System.Collections.Generic.IList(Of ThemedListViewItem).Item
             Get
                 Return _InnerList(Index)
             End Get
             Set(ByVal Value As ThemedListViewItem)
+                RemoveHandlers(_InnerList(Index))
                 _InnerList(Index) = Value
+                AddHandlers(Value)
+                Value.ParentList = Me
             End Set
         End Property
 
@@ -429,7 +438,7 @@ Namespace UI.Windows.Forms
                     Else
 
                         'check to see if the item is already part of this collection
-                        If _InnerList.Contains(li) = True Then
+                        If _SelectedItems.Contains(li) = True Then
                             'the item already belongs to this list, so no further action is taken.
                             Exit Sub
                         End If
