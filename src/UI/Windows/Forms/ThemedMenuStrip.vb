@@ -86,7 +86,7 @@ Namespace UI.Windows.Forms
         Private Sub ResetThemeSupport()
 
             _ThemeSupport = ApplicationThemeSupport.LikeTheme
-            Me.Invalidate()
+            SetRenderer()
 
         End Sub
 
