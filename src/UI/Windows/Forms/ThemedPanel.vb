@@ -75,7 +75,10 @@ Namespace UI.Windows.Forms
                 ' stays within the context's limit. Larger requests get a temporary buffer instead
                 ' of the cached one.
                 _bufferManager.MaximumBuffer = New Size(Me.Width + 1, Me.Height + 1)
-                _buffer = _bufferManager.Allocate(Me.CreateGraphics, Me.ClientRectangle)
+                CleanUpBufferManager()
+                Using g As Graphics = Me.CreateGraphics
+                    _buffer = _bufferManager.Allocate(g, Me.ClientRectangle)
+                End Using
             End If
 
         End Sub
