@@ -211,6 +211,7 @@ Namespace UI.Windows.Forms
             ' The bar spans the full control height, starting SplitterDistance pixels from the
             ' left and SplitterWidth pixels wide.
             Dim RectangleObj As New Rectangle(SplitterDistance, 0, SplitterWidth, Height)
+            If RectangleObj.Width = 0 OrElse RectangleObj.Height = 0 Then Exit Sub
             Dim Lgb As New LinearGradientBrush(RectangleObj, _DrawGradientBegin, _DrawGradientEnd, _DrawVerticalGradientDirection)
             Dim Pen As New Pen(_DrawBorderColor, 1)
             Dim Solid As New SolidBrush(_DrawGradientBegin)
@@ -274,7 +275,11 @@ Namespace UI.Windows.Forms
 
             ' LinearGradientBrush throws on a rectangle with zero width or height, so the brush is
             ' created only after this check.
-            If bRectangleObj.Width = 0 OrElse bRectangleObj.Height = 0 Then Exit Sub
+            If bRectangleObj.Width = 0 OrElse bRectangleObj.Height = 0 Then
+                Solid.Dispose()
+                Pen.Dispose()
+                Exit Sub
+            End If
 
             Lgb = New LinearGradientBrush(bRectangleObj, _DrawGradientBegin, _DrawGradientEnd, _DrawHorizontalGradientDirection)
 
