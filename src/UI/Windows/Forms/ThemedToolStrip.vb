@@ -120,7 +120,7 @@ Namespace UI.Windows.Forms
 
         Private Sub ResetThemeSupport()
             _ThemeSupport = ApplicationThemeSupport.PropertyDefault
-            Invalidate()
+            SetRenderer()
         End Sub
 
 #Region " Interface Implementation "
