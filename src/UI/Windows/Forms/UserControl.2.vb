@@ -118,7 +118,9 @@ Namespace UI.Windows.Forms
 				AddPreInitObjectsToParent()
 				' Child pre-init objects are handed to the parent target first, then this control
 				' registers itself with the new ParentContainer.
-				_ParentContainer.AddObjectToPreInitOnLoad(Me)
+				If _ParentContainer IsNot Nothing Then
+					_ParentContainer.AddObjectToPreInitOnLoad(Me)
+				End If
 			End Set
 		End Property
 
