@@ -75,8 +75,8 @@ Public Class WebBrowser : Inherits System.Windows.Forms.WebBrowser : Implements 
             Return _BusinessObject
         End Get
         Set(ByVal Value As BusinessLayerBase)
-            ' The previous object is unregistered only when the new value is Nothing.
-            If Value Is Nothing And Not _BusinessObject Is Nothing Then
+            ' The previous object is unregistered whenever Nothing or another object is assigned.
+            If Not _BusinessObject Is Nothing AndAlso Value IsNot _BusinessObject Then
                 _BusinessObject.RemoveFromListOfBoundControls(Me)
             End If
             ' No registration happens in design mode, so designer assignments never hook into a
