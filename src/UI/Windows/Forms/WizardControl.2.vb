@@ -490,12 +490,13 @@ Namespace UI.Windows.Forms
         End Set
     End Property
     Private _Resources As New System.ComponentModel.ComponentResourceManager(GetType(WizardControl))
+    Private _ResourceHeaderImage As System.Drawing.Image = CType(_Resources.GetObject("grdHeader.HeaderImage"), System.Drawing.Image)
     ''' <summary>
-    ''' This loads from the same resource key as the designer's header image.
+    ''' This starts as the image loaded once from the same resource key as the designer's header image.
     ''' ShouldSerializeDefaultHeaderImage and ResetDefaultHeaderImage compare against and restore
     ''' this same source.
     ''' </summary>
-    Private _DefaultHeaderImage As System.Drawing.Image = CType(_Resources.GetObject("grdHeader.HeaderImage"), System.Drawing.Image)
+    Private _DefaultHeaderImage As System.Drawing.Image = _ResourceHeaderImage
     Private _FormAcceptButton As WizardPageAcceptButton = WizardPageAcceptButton.Default
     Private _ThemeSupport As ApplicationThemeSupport = ApplicationThemeSupport.Inherit
 #End Region
@@ -616,6 +617,7 @@ Namespace UI.Windows.Forms
 
     Private Sub ResetThemeSupport()
         _ThemeSupport = ApplicationThemeSupport.Inherit
+        grdHeader.ThemeSupport = ApplicationThemeSupport.Inherit
         Invalidate()
         Navigation.Invalidate()
     End Sub
@@ -650,10 +652,10 @@ Namespace UI.Windows.Forms
     End Sub
 
     Private Function ShouldSerializeSeparatorGradientEnd() As Boolean
-        Return WizardNavigation1.ShouldSerializeSeparatorGradientBegin()
+        Return WizardNavigation1.ShouldSerializeSeparatorGradientEnd()
     End Function
     Private Sub ResetSeparatorGradientEnd()
-        WizardNavigation1.ResetSeparatorGradientBegin()
+        WizardNavigation1.ResetSeparatorGradientEnd()
     End Sub
 
     Private Function ShouldSerializeSeparatorGradientBegin() As Boolean
@@ -743,7 +745,9 @@ Namespace UI.Windows.Forms
 
     Private Function ShouldSerializeHeaderTitleFont() As Boolean
         ' Font.Equals compares by value, so a freshly built font is enough for the default check.
-        Return Not grdHeader.TitleFont.Equals(New System.Drawing.Font("Arial", 10, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point))
+        Using defaultFont As New System.Drawing.Font("Arial", 10, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point)
+            Return Not grdHeader.TitleFont.Equals(defaultFont)
+        End Using
     End Function
     Private Sub ResetHeaderTitleFont()
         grdHeader.TitleFont = New System.Drawing.Font("Arial", 10, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point)
@@ -751,7 +755,9 @@ Namespace UI.Windows.Forms
     End Sub
 
     Private Function ShouldSerializeHeaderDetailFont() As Boolean
-        Return Not grdHeader.DetailFont.Equals(New System.Drawing.Font("Arial", 8, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point))
+        Using defaultFont As New System.Drawing.Font("Arial", 8, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
+            Return Not grdHeader.DetailFont.Equals(defaultFont)
+        End Using
     End Function
     Private Sub ResetHeaderDetailFont()
         grdHeader.DetailFont = New System.Drawing.Font("Arial", 8, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
@@ -771,7 +777,7 @@ Namespace UI.Windows.Forms
         Return Not grdHeader.HeaderImageLocation = HeaderImagePosition.AutomaticRight
     End Function
     Friend Sub ResetHeaderImageLocation()
-        grdHeader.HeaderImageLocation = HeaderImagePosition.None
+        grdHeader.HeaderImageLocation = HeaderImagePosition.AutomaticRight
     End Sub
 
     Friend Function ShouldSerializeShowCancelButton() As Boolean
@@ -840,10 +846,10 @@ Namespace UI.Windows.Forms
     Private Function ShouldSerializeDefaultHeaderImage() As Boolean
         ' A cleared (Nothing) image counts as a change, so removing the default image is kept when
         ' the form is reloaded.
-        Return _DefaultHeaderImage Is Nothing OrElse Not _DefaultHeaderImage.Equals(CType(_Resources.GetObject("grdHeader.HeaderImage"), System.Drawing.Image))
+        Return _DefaultHeaderImage Is Nothing OrElse Not _DefaultHeaderImage Is _ResourceHeaderImage
     End Function
     Private Sub ResetDefaultHeaderImage()
-        _DefaultHeaderImage = CType(_Resources.GetObject("grdHeader.HeaderImage"), System.Drawing.Image)
+        _DefaultHeaderImage = _ResourceHeaderImage
         SetHeaderImage()
     End Sub
 
@@ -871,11 +877,11 @@ Namespace UI.Windows.Forms
             Return _CurrentPageIndex
         End Get
         Set(ByVal Value As Integer)
-            ' The field is stored first and then stored again inside SetActivePage. Value must be
+            ' The field is stored inside SetActivePage and then stored again here. Value must be
             ' a valid page index.
-            _CurrentPageIndex = Value
             'Not good to set via the property...it should be set explicity with the setactivepage command.
             SetActivePage(Value)
+            _CurrentPageIndex = Value
         End Set
     End Property
 
