@@ -18,6 +18,7 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Private _Resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(WizardControl))
         Private _DefaultHeaderImage As Image = CType(_Resources.GetObject("grdHeader.HeaderImage"), System.Drawing.Image)
+        Private _ResourceHeaderImage As Image = _DefaultHeaderImage
         Private _FormAcceptButton As WizardPageAcceptButton = WizardPageAcceptButton.Continue_or_Finish
         Private _ThemeSupport As ApplicationThemeSupport = ApplicationThemeSupport.InheritFromParent
         ''' <summary>
@@ -686,6 +687,7 @@ Namespace UI.Windows.Forms
 
         Private Sub ResetThemeSupport()
             Me._ThemeSupport = ApplicationThemeSupport.InheritFromParent
+            Me.grdHeader.ThemeSupport = ApplicationThemeSupport.InheritFromParent
             Me.Invalidate()
             Me.Navigation.Invalidate()
         End Sub
@@ -723,11 +725,11 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Function ShouldSerializeSeparatorGradientEnd() As Boolean
-            Return Me.WizardNavigation1.ShouldSerializeSeparatorGradientBegin()
+            Return Me.WizardNavigation1.ShouldSerializeSeparatorGradientEnd()
         End Function
 
         Private Sub ResetSeparatorGradientEnd()
-            Me.WizardNavigation1.ResetSeparatorGradientBegin()
+            Me.WizardNavigation1.ResetSeparatorGradientEnd()
         End Sub
 
         Private Function ShouldSerializeSeparatorGradientBegin() As Boolean
@@ -862,7 +864,7 @@ Namespace UI.Windows.Forms
         End Function
 
         Friend Sub ResetHeaderImageLocation()
-            Me.grdHeader.HeaderImageLocation = HeaderImagePosition.Manual
+            Me.grdHeader.HeaderImageLocation = HeaderImagePosition.Right
         End Sub
 
         Friend Function ShouldSerializeShowCancelButton() As Boolean
@@ -938,11 +940,11 @@ Namespace UI.Windows.Forms
         End Sub
 
         Private Function ShouldSerializeDefaultHeaderImage() As Boolean
-            Return (Not (Me._DefaultHeaderImage.Equals(CType(_Resources.GetObject("grdHeader.HeaderImage"), System.Drawing.Image))))
+            Return (Me._DefaultHeaderImage IsNot Me._ResourceHeaderImage)
         End Function
 
         Private Sub ResetDefaultHeaderImage()
-            Me._DefaultHeaderImage = CType(_Resources.GetObject("grdHeader.HeaderImage"), System.Drawing.Image)
+            Me._DefaultHeaderImage = Me._ResourceHeaderImage
             Me.SetHeaderImage()
         End Sub
 
@@ -970,9 +972,8 @@ Namespace UI.Windows.Forms
                 Return _CurrentPageIndex
             End Get
             Set(ByVal Value As Integer)
-                ' The field is set here and then again inside SetActivePage. The value must be a
+                ' The field is set inside SetActivePage. The value must be a
                 ' valid page position.
-                _CurrentPageIndex = Value
                 Me.SetActivePage(Value)
             End Set
         End Property
