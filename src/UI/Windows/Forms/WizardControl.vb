@@ -131,7 +131,8 @@ Public Class WizardControl
     ''' The backing variable for the DefaultHeaderImage property.
     ''' </summary>
     ''' <remarks></remarks>
-    Private _DefaultHeaderImage As Image = CType(_Resources.GetObject("grdHeader.HeaderImage"), Image)
+    Private _ResourceHeaderImage As Image = CType(_Resources.GetObject("grdHeader.HeaderImage"), Image)
+    Private _DefaultHeaderImage As Image = _ResourceHeaderImage
 
     ''' <summary>
     ''' The backing varaible for the ShowHeaderImage property.
@@ -446,6 +447,7 @@ Public Class WizardControl
     ''' <remarks></remarks>
     Private Sub ResetThemeSupport()
         _ThemeSupport = ApplicationThemeSupport.FollowApplicationSettings
+        grdHeader.ThemeSupport = ApplicationThemeSupport.FollowApplicationSettings
         Invalidate()
         Navigation.Invalidate()
     End Sub
@@ -725,14 +727,14 @@ Public Class WizardControl
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function ShouldSerializeSeparatorGradientEnd() As Boolean
-        Return WizardNavigation1.ShouldSerializeSeparatorGradientBegin()
+        Return WizardNavigation1.ShouldSerializeSeparatorGradientEnd()
     End Function
     ''' <summary>
     ''' Resets the separator gradient end to the default value.
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ResetSeparatorGradientEnd()
-        WizardNavigation1.ResetSeparatorGradientBegin()
+        WizardNavigation1.ResetSeparatorGradientEnd()
     End Sub
     ''' <summary>
     ''' Determines if the separator gradient begin property will be serialized.
@@ -1158,7 +1160,9 @@ Public Class WizardControl
     Private Function ShouldSerializeHeaderDetailFont() As Boolean
         ' The font built here and the one in ResetHeaderDetailFont must stay identical; otherwise
         ' a reset font would still be serialized.
-        Return Not grdHeader.DetailFont.Equals(New Font("Arial", 8.0F, FontStyle.Regular, GraphicsUnit.Point))
+        Using defaultFont As New Font("Arial", 8.0F, FontStyle.Regular, GraphicsUnit.Point)
+            Return Not grdHeader.DetailFont.Equals(defaultFont)
+        End Using
     End Function
     ''' <summary>
     ''' Resets the header detail font to the default value.
@@ -1191,7 +1195,9 @@ Public Class WizardControl
     Private Function ShouldSerializeHeaderTitleFont() As Boolean
         ' The font built here and the one in ResetHeaderTitleFont must stay identical; otherwise a
         ' reset font would still be serialized.
-        Return Not grdHeader.TitleFont.Equals(New Font("Arial", 10.0F, FontStyle.Bold, GraphicsUnit.Point))
+        Using defaultFont As New Font("Arial", 10.0F, FontStyle.Bold, GraphicsUnit.Point)
+            Return Not grdHeader.TitleFont.Equals(defaultFont)
+        End Using
     End Function
     ''' <summary>
     ''' Resets the header title font to the default value.
@@ -1677,14 +1683,14 @@ Public Class WizardControl
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function ShouldSerializeDefaultHeaderImage() As Boolean
-        Return Not _DefaultHeaderImage.Equals(CType(_Resources.GetObject("grdHeader.HeaderImage"), Image))
+        Return Not _DefaultHeaderImage Is _ResourceHeaderImage
     End Function
     ''' <summary>
     ''' Resets the default header image property to the default value.
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ResetDefaultHeaderImage()
-        _DefaultHeaderImage = CType(_Resources.GetObject("grdHeader.HeaderImage"), Image)
+        _DefaultHeaderImage = _ResourceHeaderImage
         SetHeaderImage()
 
     End Sub
@@ -1783,10 +1789,9 @@ Public Class WizardControl
             Return _CurrentPageIndex
         End Get
         Set(value As Integer)
-            ' The field is written before SetActivePage runs, so inside that call CurrentPage
-            ' already returns the target page. The PageEventArgs it builds and the handler removal
-            ' it performs then refer to the target page, not to the page being left.
-            _CurrentPageIndex = value
+            ' SetActivePage writes the field itself, after it builds the PageEventArgs and removes
+            ' the handler, so both refer to the page being left. Writing it again here would undo a
+            ' page move made by a PageActivated handler.
             SetActivePage(value)
         End Set
     End Property
