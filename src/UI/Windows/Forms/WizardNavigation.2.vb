@@ -1092,8 +1092,8 @@ Namespace UI.Windows.Forms
 
             ' The wizard proposes the target page. The page actually loaded is whatever
             ' NextPageToLoad holds after the handlers return, unless one of them set
-            ' CancelNavigation. This requires _Wizard, which is set only when the parent's exact
-            ' type is WizardControl.
+            ' CancelNavigation. This requires _Wizard, which is set only when the parent is a
+            ' WizardControl or derives from it.
             Dim EArg As New NextBackEventArgs(_Wizard.GetNextPage)
 
             'Allow the consumer to modify if we really go to the next page
@@ -1143,11 +1143,11 @@ Namespace UI.Windows.Forms
 
             'Since we use the wizard control a bunch, setup a reference for ease of
             'future use.
-            If (MyBase.Parent IsNot Nothing AndAlso MyBase.Parent.GetType Is GetType(WizardControl)) Then
-                ' This is an exact type comparison, so a parent derived from WizardControl leaves
-                ' _Wizard as Nothing. With Nothing, the Next and Back click handlers,
-                ' DoesBackAllowEnabled and DoesNextAllowEnabled throw NullReferenceException, and
-                ' theme colours are skipped.
+            If (TypeOf MyBase.Parent Is WizardControl) Then
+                ' This is a type test, so a parent derived from WizardControl also sets _Wizard.
+                ' Any other parent leaves _Wizard as Nothing. With Nothing, the Next and Back
+                ' click handlers, DoesBackAllowEnabled and DoesNextAllowEnabled throw
+                ' NullReferenceException, and theme colours are skipped.
                 _Wizard = MyBase.Parent
             Else
                 _Wizard = Nothing
@@ -1250,13 +1250,15 @@ Namespace UI.Windows.Forms
                 SetThemeProperties()
 
                 'Double buffered paint to prevent flicker 
+                Dim BufferBmp As Bitmap = Nothing
+                Dim DrawObj As Graphics = Nothing
                 Try
 
                     'Create the buffer bitmap
-                    Dim BufferBmp As Bitmap = New Bitmap(MyBase.Width, MyBase.Height)
+                    BufferBmp = New Bitmap(MyBase.Width, MyBase.Height)
 
                     'Then create the Render Object from the buffer bitmap
-                    Dim DrawObj As Graphics = Graphics.FromImage(BufferBmp)
+                    DrawObj = Graphics.FromImage(BufferBmp)
 
                     'Now see if we should do gradient stuff
                     Select Case _BackgroundStyle
@@ -1322,6 +1324,8 @@ Namespace UI.Windows.Forms
 
                 Catch ex As Exception
 
+                    If DrawObj IsNot Nothing Then DrawObj.Dispose()
+                    If BufferBmp IsNot Nothing Then BufferBmp.Dispose()
 
                 End Try
 
@@ -1639,10 +1643,13 @@ Namespace UI.Windows.Forms
                 'based on whether we are showing it as part of the next button or as a separate
                 'finish button.
                 If Not (ShowFinishAsDistinctButton) Then
-                    ' In shared mode Finish always takes Next's current Location, whether or not
-                    ' Next was placed in this pass. That lets the two swap visibility later
-                    ' without a relayout.
-                    cmdFinish.Location = cmdNext.Location
+                    ' In shared mode the button placed in this pass hands its Location to the
+                    ' other one. That lets the two swap visibility later without a relayout.
+                    If _ShowNextButton AndAlso _OnFinishPage Then
+                        cmdNext.Location = cmdFinish.Location
+                    Else
+                        cmdFinish.Location = cmdNext.Location
+                    End If
                 End If
 
             Else
