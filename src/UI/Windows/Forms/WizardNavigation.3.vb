@@ -669,8 +669,8 @@ Partial Public Class WizardNavigation
         Try
             ' The frame is drawn to an off-screen bitmap and then copied. A zero width or height
             ' makes the Bitmap constructor throw, and the outer Catch skips the frame.
-            Dim BackImage As New Bitmap(Me.Width, Me.Height)
-            Dim HoldDrawingObject As Graphics = Graphics.FromImage(BackImage)
+            Using BackImage As New Bitmap(Me.Width, Me.Height)
+            Using HoldDrawingObject As Graphics = Graphics.FromImage(BackImage)
 
             Select Case _BackgroundStyle
                 Case WizardNavigationBackgroundStyle.UseWizardPageDetails
@@ -702,6 +702,8 @@ Partial Public Class WizardNavigation
             pe.Graphics.DrawImage(BackImage, 0, 0, BackImage.Width, BackImage.Height)
             BackImage.Dispose()
             HoldDrawingObject.Dispose()
+            End Using
+            End Using
         Catch ex As Exception
 
         End Try
@@ -735,7 +737,7 @@ Partial Public Class WizardNavigation
         Dim ColorBlend As New ColorBlend(3)
         ' InterpolationColors overrides the constructor colors. The blend is Begin at both edges
         ' and End at the centre, so at width 492 End peaks at x = 246.
-        Dim SeparatorBrush As New LinearGradientBrush(SeparatorRec, _DrawSeparatorGradientEnd, _DrawSeparatorGradientBegin, LinearGradientMode.Horizontal)
+        Dim SeparatorBrush As New LinearGradientBrush(New Rectangle(0, 0, Me.Width, Math.Max(1, Me._SeparatorHeight)), _DrawSeparatorGradientEnd, _DrawSeparatorGradientBegin, LinearGradientMode.Horizontal)
         ' Create a color for each position
         ColorBlend.Colors = New Color() {Me._DrawSeparatorGradientBegin, Me._DrawSeparatorGradientEnd, Me._DrawSeparatorGradientBegin}
         ' Create a position for each color
