@@ -79,8 +79,8 @@ Partial Public Class WizardNavigation
 
         ' These flags must be read before VerifyGradientColors runs. That call may replace the
         ' ProfessionalColors defaults with fixed colors, after which every ShouldSerialize check
-        ' would report the colors as user-set. The flags are set only here; the color setters
-        ' never change them.
+        ' would report the colors as user-set. The color setters clear the flags when a color is
+        ' set, and the Reset methods set them again.
         _GradientBeginIsDefault = Not ShouldSerializeGradientBegin()
         _GradientEndIsDefault = Not ShouldSerializeGradientEnd()
         _SeparatorGradientBeginIsDefault = Not ShouldSerializeSeparatorGradientBegin()
@@ -130,6 +130,7 @@ Partial Public Class WizardNavigation
         End Get
         Set(ByVal Value As Color)
             _SeparatorGradientEnd = Value
+            _SeparatorGradientEndIsDefault = False
             Invalidate()
         End Set
     End Property
@@ -140,6 +141,7 @@ Partial Public Class WizardNavigation
         End Get
         Set(ByVal Value As Color)
             _SeparatorGradientBegin = Value
+            _SeparatorGradientBeginIsDefault = False
             Invalidate()
         End Set
     End Property
@@ -151,6 +153,7 @@ Partial Public Class WizardNavigation
         Set(ByVal Value As WizardNavigationButtonSettings)
             _FinishButtonSettings = Value
             AttachButtonSettings()
+            PositionButtons()
         End Set
     End Property
     <Description("The detailed settings associated with the help button.")> _
@@ -161,6 +164,7 @@ Partial Public Class WizardNavigation
         Set(ByVal Value As WizardNavigationButtonSettings)
             _HelpButtonSettings = Value
             AttachButtonSettings()
+            PositionButtons()
         End Set
     End Property
     <Description("The detailed settings associated with the cancel button.")> _
@@ -171,6 +175,7 @@ Partial Public Class WizardNavigation
         Set(ByVal Value As WizardNavigationButtonSettings)
             _CancelButtonSettings = Value
             AttachButtonSettings()
+            PositionButtons()
         End Set
     End Property
     <Description("The detailed settings associated with the back button.")> _
@@ -181,6 +186,7 @@ Partial Public Class WizardNavigation
         Set(ByVal Value As WizardNavigationButtonSettings)
             _BackButtonSettings = Value
             AttachButtonSettings()
+            PositionButtons()
         End Set
     End Property
     <Description("The detailed settings associated with the next button.")> _
@@ -191,6 +197,7 @@ Partial Public Class WizardNavigation
         Set(ByVal Value As WizardNavigationButtonSettings)
             _NextButtonSettings = Value
             AttachButtonSettings()
+            PositionButtons()
         End Set
     End Property
 
@@ -265,6 +272,7 @@ Partial Public Class WizardNavigation
         End Get
         Set(ByVal value As Color)
             _GradientBegin = value
+            _GradientBeginIsDefault = False
             Invalidate()
         End Set
     End Property
@@ -275,6 +283,7 @@ Partial Public Class WizardNavigation
         End Get
         Set(ByVal value As Color)
             _GradientEnd = value
+            _GradientEndIsDefault = False
             Invalidate()
         End Set
     End Property
@@ -382,6 +391,7 @@ Partial Public Class WizardNavigation
     Friend Sub ResetSeparatorGradientEnd()
 
         _SeparatorGradientEnd = ProfessionalColors.MenuItemSelectedGradientEnd
+        _SeparatorGradientEndIsDefault = True
         Invalidate()
 
     End Sub
@@ -393,6 +403,7 @@ Partial Public Class WizardNavigation
     Friend Sub ResetSeparatorGradientBegin()
 
         _SeparatorGradientBegin = ProfessionalColors.MenuItemSelectedGradientBegin
+        _SeparatorGradientBeginIsDefault = True
         Invalidate()
 
     End Sub
@@ -574,6 +585,7 @@ Partial Public Class WizardNavigation
     Friend Sub ResetGradientBegin()
 
         _GradientBegin = ProfessionalColors.GripDark
+        _GradientBeginIsDefault = True
         Invalidate()
 
     End Sub
@@ -587,6 +599,7 @@ Partial Public Class WizardNavigation
     Friend Sub ResetGradientEnd()
 
         _GradientEnd = ProfessionalColors.GripDark
+        _GradientEndIsDefault = True
         Invalidate()
 
     End Sub
@@ -637,9 +650,10 @@ Partial Public Class WizardNavigation
 
     Private Sub cmdNext_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdNext.Click
 
-        ' Next and Back need _Wizard. ParentChanged sets it only when the parent's exact type is
-        ' WizardControl; any other parent leaves it Nothing. The page loaded is read back from the
-        ' args after the handlers run, and a handler can stop the move with CancelNavigation.
+        ' Next and Back need _Wizard. ParentChanged sets it only when the parent is a
+        ' WizardControl or derives from it; any other parent leaves it Nothing. The page loaded
+        ' is read back from the args after the handlers run, and a handler can stop the move with
+        ' CancelNavigation.
         Dim NBEvent As New NextBackEventArgs(_Wizard.GetNextPage)
         RaiseNextClicked(NBEvent)
 
@@ -665,9 +679,8 @@ Partial Public Class WizardNavigation
     End Sub
 
     Private Sub WizardNavigation_ParentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ParentChanged
-        ' GetType Is compares the exact type, so a class derived from WizardControl is not
-        ' accepted here.
-        If Parent IsNot Nothing AndAlso Parent.GetType Is GetType(WizardControl) Then
+        ' TypeOf Is also accepts a class derived from WizardControl.
+        If TypeOf Parent Is WizardControl Then
             _Wizard = Parent
         Else
             _Wizard = Nothing
@@ -736,10 +749,12 @@ Partial Public Class WizardNavigation
             ' Any exception is swallowed and nothing is drawn. This includes Bitmap throwing for a
             ' zero Width or Height. _InPaint is reset after the Try, so the guard is always
             ' released.
+            Dim bm As Bitmap = Nothing
+            Dim g As Graphics = Nothing
             Try
 
-                Dim bm As New Bitmap(Width, Height)
-                Dim g As Graphics = Graphics.FromImage(bm)
+                bm = New Bitmap(Width, Height)
+                g = Graphics.FromImage(bm)
 
                 Select Case _BackgroundStyle
 
@@ -775,10 +790,11 @@ Partial Public Class WizardNavigation
                 End Select
 
                 pe.Graphics.DrawImage(bm, 0, 0, bm.Width, bm.Height)
-                bm.Dispose()
-                g.Dispose()
 
             Catch ex As Exception
+            Finally
+                If g IsNot Nothing Then g.Dispose()
+                If bm IsNot Nothing Then bm.Dispose()
             End Try
             _InPaint = False
 
@@ -822,11 +838,10 @@ Partial Public Class WizardNavigation
         'The background style is gradient, draw the gradient based on the
         'background gradient setting provided by user.
         Dim cb As New ColorBlend(3)
-        ' LinearGradientBrush throws for a rectangle with zero width or height. A SeparatorHeight
-        ' of 0 therefore aborts the whole paint, even with the separator hidden, because this
-        ' brush is built before ShowSeparator is checked.
+        ' LinearGradientBrush throws for a rectangle with zero width or height, so the brush is
+        ' built at least one pixel high. A SeparatorHeight of 0 then fills nothing.
         Dim r As New Rectangle(0, 0, Width, _SeparatorHeight)
-        SeparatorBrush = New LinearGradientBrush(r, _DrawSeparatorGradientEnd, _DrawSeparatorGradientBegin, LinearGradientMode.Horizontal)
+        SeparatorBrush = New LinearGradientBrush(New Rectangle(0, 0, Width, Math.Max(1, _SeparatorHeight)), _DrawSeparatorGradientEnd, _DrawSeparatorGradientBegin, LinearGradientMode.Horizontal)
 
         ' The blend overrides the brush's two constructor colors. The line shows End at its centre
         ' and fades to Begin at both edges.
@@ -982,7 +997,7 @@ Partial Public Class WizardNavigation
 
             ' When Finish is not a distinct button it takes Next's slot, so swapping the two on
             ' the finish page keeps the button in one place.
-            If Not _ShowFinishAsDistinctButton Then
+            If Not _ShowFinishAsDistinctButton AndAlso cmdNext.Visible Then
                 cmdFinish.Location = cmdNext.Location
             End If
 
@@ -1002,7 +1017,7 @@ Partial Public Class WizardNavigation
 
         SetButtonEnableStatusByPagePosition()
 
-        If (Parent IsNot Nothing) AndAlso (Parent.GetType Is GetType(WizardControl)) Then
+        If TypeOf Parent Is WizardControl Then
             DirectCast(Parent, WizardControl).SetFormAcceptAndCancelButtons()
         End If
 
@@ -1044,7 +1059,7 @@ Partial Public Class WizardNavigation
 
         ' Repair tab order
         For i As Integer = VisibleButtons.Count - 1 To 0 Step -1
-            VisibleButtons(i).TabIndex = i
+            VisibleButtons(i).TabIndex = VisibleButtons.Count - 1 - i
         Next
 
         Return VisibleButtons
