@@ -43,6 +43,7 @@ Namespace UI.Windows.Forms
 			End Get
 			Set(value As Boolean)
 				_ButtonTabStop = value
+				RaiseEvent PropertyValueChanged()
 			End Set
 		End Property
 		<DefaultValue(75),
