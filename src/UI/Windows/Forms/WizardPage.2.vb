@@ -874,7 +874,7 @@ Public Class WizardPage
     Private Sub RedrawControl(ByVal ForcePageRedrawAtRunTime As Boolean)
         ' In the designer OnPaint renders the page each time, so invalidating is enough. At
         ' runtime the existing buffer is redrawn in place only after Load, at the size it already
-        ' has, and no Invalidate is issued, so the screen catches up on the next paint. Passing
+        ' has, and the page is then invalidated so the screen shows it. Passing
         ' False does nothing at runtime.
         If Me.DesignMode Then
             Me.Invalidate()     'We need the invalidate in the designer
@@ -882,7 +882,12 @@ Public Class WizardPage
         End If
 
         If _PageLoaded Then
-            If ForcePageRedrawAtRunTime AndAlso Not Me.Disposing AndAlso Not _BufferedImage Is Nothing Then DrawPage(Graphics.FromImage(_BufferedImage))
+            If ForcePageRedrawAtRunTime AndAlso Not Me.Disposing AndAlso Not _BufferedImage Is Nothing Then
+                Using bufferGraphics As Graphics = Graphics.FromImage(_BufferedImage)
+                    DrawPage(bufferGraphics)
+                End Using
+                Me.Invalidate()
+            End If
         End If
     End Sub
 
@@ -1303,8 +1308,12 @@ Public Class WizardPage
 
         If Not Me.DesignMode AndAlso RedrawActive AndAlso Not Me.Disposing Then
             'Create a new buffered image and draw the image to it
+            Dim oldImage As Bitmap = _BufferedImage
             _BufferedImage = New Bitmap(Me.Width, Me.Height)
-            DrawPage(Graphics.FromImage(_BufferedImage))
+            Using bufferGraphics As Graphics = Graphics.FromImage(_BufferedImage)
+                DrawPage(bufferGraphics)
+            End Using
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         End If
 
         'Set the repaint request
@@ -1383,8 +1392,12 @@ Public Class WizardPage
 
         If Not Me.DesignMode AndAlso _PageLoaded AndAlso Not Me.Disposing Then
             'Create a new buffered image and draw the image to it
+            Dim oldImage As Bitmap = _BufferedImage
             _BufferedImage = New Bitmap(Me.Width, Me.Height)
-            DrawPage(Graphics.FromImage(_BufferedImage))
+            Using bufferGraphics As Graphics = Graphics.FromImage(_BufferedImage)
+                DrawPage(bufferGraphics)
+            End Using
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         End If
 
         'Set the repaint request
