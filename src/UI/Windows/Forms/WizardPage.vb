@@ -435,7 +435,7 @@ Namespace UI.Windows.Forms
                 RedrawControl(True)
 
                 'Forces the Wizard parent (if this is really a child page) to refresh itself to process the SafeBackroung theme setting
-                If (Not (Me.Parent Is Nothing)) AndAlso (Me.Parent.GetType() Is GetType(WizardControl)) Then
+                If TypeOf Me.Parent Is WizardControl Then
                     Me.Parent.Refresh()
                 End If
 
@@ -764,7 +764,7 @@ Namespace UI.Windows.Forms
             Me.Invalidate()
 
             'Forces the Wizard parent (if this is really a child page) to refresh itself to process the SafeBackroung theme setting
-            If (Not (Me.Parent Is Nothing)) AndAlso (Me.Parent.GetType() Is GetType(WizardControl)) Then
+            If TypeOf Me.Parent Is WizardControl Then
                 Me.Parent.Refresh()
             End If
 
@@ -800,14 +800,14 @@ Namespace UI.Windows.Forms
 #Region " UI Helper Methods "
 
         ''' <summary>
-        ''' The match is by exact type, not by inheritance.
+        ''' The match is by inheritance, so a class derived from WizardControl also matches.
         ''' </summary>
         Private Function IsParentWiardControl() As Boolean
 
             Dim _Result As Boolean = False
 
             'Check whether the parent of this page is a wizard control
-            If (Not (Me.Parent Is Nothing)) AndAlso (Me.Parent.GetType() Is GetType(WizardControl)) Then
+            If TypeOf Me.Parent Is WizardControl Then
                 _Result = True
             End If
 
@@ -919,9 +919,12 @@ Namespace UI.Windows.Forms
                     'At run time, the images should be scaled at load time so the form does not flicker.  Therefore, if something changes at run
                     'time, the draw would potentially cause scaling from the original image again. So, only force redraw if desired.
                     If (ForcePageRedrawAtRunTime) AndAlso Not (Me.Disposing) AndAlso Not (_BufferedImage Is Nothing) Then
-                        ' This draws into the existing buffer without invalidating. The change
-                        ' shows on the next paint of the page.
-                        DrawPage(Graphics.FromImage(_BufferedImage))
+                        ' This draws into the existing buffer and then invalidates the page, so
+                        ' the change shows at once.
+                        Using _Gfx As Graphics = Graphics.FromImage(_BufferedImage)
+                            DrawPage(_Gfx)
+                        End Using
+                        Me.Invalidate()
                     End If
                 End If
             End If
@@ -1075,7 +1078,7 @@ Namespace UI.Windows.Forms
             ' The brush is created end to begin, but InterpolationColors overrides that. Begin
             ' sits at the top and bottom and End at the middle, for example at y = 175 on a 350 px
             ' page.
-            _SeparatorGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(_Bounds, _DrawSeparatorGradientEnd, _
+            _SeparatorGradientBrush = New System.Drawing.Drawing2D.LinearGradientBrush(New Rectangle(_LeftAreaWidth, 0, Math.Max(1, _DrawSeparatorWidth), Me.Height), _DrawSeparatorGradientEnd, _
              _DrawSeparatorGradientBegin, System.Drawing.Drawing2D.LinearGradientMode.Vertical)
 
             _SeparatorColorBlend.Colors = New Color() { _
@@ -1324,8 +1327,12 @@ Namespace UI.Windows.Forms
                     If (_LoadValid) AndAlso Not (Me.Disposing) Then
                         ' Each call replaces the buffer with a new bitmap of the current size, so
                         ' the buffer always matches Width and Height after a successful redraw.
+                        Dim _OldImage As System.Drawing.Image = _BufferedImage
                         _BufferedImage = New Bitmap(Me.Width, Me.Height)
-                        DrawPage(Graphics.FromImage(_BufferedImage))
+                        Using _Gfx As Graphics = Graphics.FromImage(_BufferedImage)
+                            DrawPage(_Gfx)
+                        End Using
+                        If Not (_OldImage Is Nothing) Then _OldImage.Dispose()
                     End If
                 End If
                 Me.Invalidate()
@@ -1378,7 +1385,7 @@ Namespace UI.Windows.Forms
         Private Sub WizardPage_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 
             If (Me.DesignMode = True) Then
-                If Not (Me.Parent Is Nothing) AndAlso (Me.Parent.GetType() Is GetType(WizardControl)) Then
+                If TypeOf Me.Parent Is WizardControl Then
                     ' The design-time size follows the wizard's page area. Setting Size raises
                     ' Resize again, but the sizes then match, so there is no loop.
                     If Not (Me.Size.Equals(CType(Me.Wizard.pnlPageArea, Control).Size)) Then
@@ -1414,8 +1421,12 @@ Namespace UI.Windows.Forms
             ' At run time the page paints only from _BufferedImage, so the buffer is rebuilt here.
             ' Before Load or during disposal only an invalidate is issued.
             If Not (Me.DesignMode) AndAlso (_PageLoaded) AndAlso Not (Me.Disposing) Then
+                Dim _OldImage As System.Drawing.Image = _BufferedImage
                 _BufferedImage = New Bitmap(Me.Width, Me.Height)
-                DrawPage(Graphics.FromImage(_BufferedImage))
+                Using _Gfx As Graphics = Graphics.FromImage(_BufferedImage)
+                    DrawPage(_Gfx)
+                End Using
+                If Not (_OldImage Is Nothing) Then _OldImage.Dispose()
             End If
             Me.Invalidate()
 
