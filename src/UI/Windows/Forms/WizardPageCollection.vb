@@ -59,7 +59,7 @@ Namespace UI.Windows.Forms
 			Dim state As Boolean = False
 			search = MyBase.InnerList.GetEnumerator()
 			While search.MoveNext
-				state = (CType(search.Current, WizardPage)).Name.Equals(PageName)
+				state = (CType(search.Current, WizardPage)).Name.Equals(PageName, StringComparison.OrdinalIgnoreCase)
 				If state = True Then Exit While
 			End While
 			Return (state)
@@ -123,7 +123,7 @@ Namespace UI.Windows.Forms
 		''' Copies the collection items into an array and returns it to the request
 		''' </summary>
 		Public Function GetValues() As WizardPage()
-			Dim state As WizardPage() = New WizardPage(MyBase.InnerList.Count) {}
+			Dim state As WizardPage() = New WizardPage(MyBase.InnerList.Count - 1) {}
 			MyBase.InnerList.CopyTo(0, state, 0, MyBase.InnerList.Count)
 			Return (state)
 		End Function
