@@ -153,9 +153,10 @@ Namespace UI.Windows.Forms
 					lineNumber += 1
 				Next
 
-				locationFormat.Dispose()
-				numbersBrush.Dispose()
 			End If
+
+			locationFormat.Dispose()
+			numbersBrush.Dispose()
 		End Sub
 
 		Private Sub RenderNoEditor(ByVal dc As Graphics)
@@ -300,12 +301,14 @@ Namespace UI.Windows.Forms
 			Return (_Editor IsNot Nothing)
 		End Function
 		Private Sub ResetEditor()
-			_Editor = Nothing
+			Editor = Nothing
 			Invalidate()
 		End Sub
 
 		Private Function ShouldSerializeNumbersFont() As Boolean
-			Return _NumbersFont IsNot New Font("Courier New", 9, FontStyle.Regular, GraphicsUnit.Point)
+			Using defaultFont As New Font("Courier New", 9, FontStyle.Regular, GraphicsUnit.Point)
+				Return Not defaultFont.Equals(_NumbersFont)
+			End Using
 		End Function
 		Private Sub ResetNumbersFont()
 			_NumbersFont = New Font("Courier New", 9, FontStyle.Regular, GraphicsUnit.Point)
