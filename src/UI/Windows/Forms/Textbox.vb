@@ -174,9 +174,9 @@ Namespace UI.Windows.Forms
                 Return _BusinessObject
             End Get
             Set(ByVal value As BusinessLayerBase)
-                ' The previous object is told to drop this control only when the new value is
-                ' Nothing.
-                If value Is Nothing AndAlso _BusinessObject IsNot Nothing Then _BusinessObject.RemoveFromListOfBoundControls(Me)
+                ' The previous object is told to drop this control when the new value is Nothing
+                ' or another object.
+                If _BusinessObject IsNot Nothing AndAlso value IsNot _BusinessObject Then _BusinessObject.RemoveFromListOfBoundControls(Me)
                 ' Registration with the business object happens only at run time.
                 If Not DesignMode AndAlso value IsNot Nothing Then value.AddToListOfBoundControls(Me)
                 _BusinessObject = CType(value, BusinessLayer)
