@@ -163,8 +163,8 @@ Public Class RichTextbox
             Return _BusinessObject
         End Get
         Set(ByVal Value As VelmeNex.StrataFrame.Business.BusinessLayerBase)
-            ' Clearing the object takes this control off the previous object's bound-control list.
-            If Value Is Nothing AndAlso Not _BusinessObject Is Nothing Then
+            ' Clearing or replacing the object takes this control off the previous object's bound-control list.
+            If _BusinessObject IsNot Nothing AndAlso Value IsNot _BusinessObject Then
                 _BusinessObject.RemoveFromListOfBoundControls(Me)
             End If
 
