@@ -78,8 +78,8 @@ Namespace UI.Windows.Forms
                 Return _BusinessObject
             End Get
             Set(ByVal value As Business.BusinessLayerBase)
-                ' Clearing the business object unregisters this control from the previous one.
-                If value Is Nothing And Not _BusinessObject Is Nothing Then
+                ' Clearing or replacing the business object unregisters this control from the previous one.
+                If _BusinessObject IsNot Nothing AndAlso value IsNot _BusinessObject Then
                     _BusinessObject.RemoveFromListOfBoundControls(Me)
                 End If
 
