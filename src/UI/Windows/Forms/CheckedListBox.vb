@@ -275,9 +275,9 @@ Namespace UI.Windows.Forms
             End Get
             Set(ByVal value As Business.BusinessLayerBase)
 
-                ' Unregisters from the current business object only when the property is cleared
-                ' to Nothing.
-                If value Is Nothing AndAlso _BusinessObject IsNot Nothing Then
+                ' Unregisters from the current business object when the property is cleared to
+                ' Nothing or set to another object.
+                If _BusinessObject IsNot Nothing AndAlso value IsNot _BusinessObject Then
                     _BusinessObject.RemoveFromListOfBoundControls(Me)
                 End If
 
@@ -364,11 +364,11 @@ Namespace UI.Windows.Forms
         ''' <summary>
         ''' Populate is the default, so only other options are serialized.
         ''' </summary>
-        Private Function ShouldSerializePopulateOnFormLoad() As Boolean
+        Private Function ShouldSerializePopulateOnLoad() As Boolean
             Return (_PopulateOnLoad <> PopulateOnLoadOptions.Populate)
         End Function
 
-        Private Sub ResetPopulateOnFormLoad()
+        Private Sub ResetPopulateOnLoad()
             _PopulateOnLoad = PopulateOnLoadOptions.Populate
         End Sub
 
