@@ -327,6 +327,9 @@ Namespace UI.Windows.Forms
         Return Me._BusinessObject
       End Get
       Set(ByVal Value As BusinessLayerBase)
+        If Me._BusinessObject IsNot Nothing AndAlso Value IsNot Me._BusinessObject Then
+          Me._BusinessObject.RemoveFromListOfBoundControls(Me)
+        End If
         ' The control registers with the business object only at run time, not in the designer.
         If (Not Me.DesignMode) AndAlso (Value IsNot Nothing) Then
           Value.AddToListOfBoundControls(Me)
