@@ -218,6 +218,11 @@ Public Class BusinessLayerTests
                 Assert.Equal("192.168.1.9", Bo("p_ip"))
                 Ip.IPText = "192.168.1.10"
                 Assert.Equal("192.168.1.10", Bo("p_ip"))
+                ' Delete with the caret after the last digit of the fourth octet changes nothing.
+                For Each Key As Keys In Enumerable.Repeat(Keys.Right, 12).Append(Keys.Delete)
+                    Ip.PreProcessMessage(Message.Create(Ip.Handle, &H100, New IntPtr(Key), IntPtr.Zero))
+                Next
+                Assert.Equal("192.168.1.10", Ip.IPText)
                 Assert.True(Bo.MoveNext())
                 Assert.Equal({"Bob", "Bob", "Bob", "Bob", "10.0.0.2"}, {Name.Text, Masked.Text, Caption.Text, Box.Text, Ip.IPText})
                 Assert.False(Active.Checked)
@@ -228,6 +233,24 @@ Public Class BusinessLayerTests
                 Assert.True(Bo.MovePrevious())
                 Assert.Equal("Ann", Name.Text)
                 Assert.True(Active.Checked)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ABoundControlGivenASecondBusinessObjectShowsThatObjectsValue()
+        Dim Second As PersonBO = PersonBO.Filled()
+        Second.MoveLast()
+        Dim Name As New Textbox With {.BindingField = "p_name"}
+        Dim Caption As New Label With {.BindingField = "p_name"}
+        Dim Form As New BaseForm
+        Form.Controls.AddRange({Name, Caption})
+        UiFoundationTests.WithShownForm(Form,
+            Sub()
+                For Each Ctl As IBusinessBindable In {Name, Caption}
+                    Ctl.BusinessObject = PersonBO.Filled()
+                    Ctl.BusinessObject = Second
+                Next
+                Assert.Equal({"Bob", "Bob"}, {Name.Text, Caption.Text})
             End Sub)
     End Sub
 
