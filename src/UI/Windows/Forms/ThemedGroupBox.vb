@@ -583,7 +583,9 @@ Namespace UI.Windows.Forms
         ''' matches an unchanged TitleFont.
         ''' </summary>
         Private Function ShouldSerializeTitleFont() As Boolean
-            Return Not _TitleFont.Equals(New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.Pixel))
+            Using DefaultFont As New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.Pixel)
+                Return Not _TitleFont.Equals(DefaultFont)
+            End Using
         End Function
         Private Sub ResetTitleFont()
             _TitleFont = New Font("Arial", 11, FontStyle.Bold, GraphicsUnit.Pixel)
@@ -673,8 +675,7 @@ Namespace UI.Windows.Forms
 
 #Region "   Init Theme Parameters   "
         ''' <summary>
-        ''' This copies the user-set properties into the paint fields. _DrawBaseBackgroundColor is
-        ''' not copied here; it only changes from the theme step.
+        ''' This copies the user-set properties into the paint fields.
         ''' </summary>
         Private Sub SetDrawingProperties()
             _DrawGradientBegin = _GradientBegin
@@ -698,6 +699,7 @@ Namespace UI.Windows.Forms
             _DrawTitleXOffset = _TitleXOffset
             _DrawTitleYOffset = _TitleYOffset
             _DrawBackgroundOpacity = _BackgroundOpacity
+            _DrawBaseBackgroundColor = _BaseBackgroundColor
         End Sub
 
         ''' <summary>
@@ -895,6 +897,7 @@ Namespace UI.Windows.Forms
 
             DrawObj.DrawString(_Title, _DrawTitleFont, TextBrush, TitleXPos, _DrawTitleYOffset)
             TextBrush.Dispose()
+            ShadowBrush.Dispose()
         End Sub
 
         ''' <summary>
@@ -950,6 +953,7 @@ Namespace UI.Windows.Forms
             HeadingGradBrush.Dispose()
             TextBrush.Dispose()
             ShadowBrush.Dispose()
+            BorderPen.Dispose()
         End Sub
 
         ''' <summary>
@@ -986,7 +990,7 @@ Namespace UI.Windows.Forms
             Dim rect As Rectangle = New Rectangle(0, 0, Width - 1, _DrawTitleHeight)
             Dim GlassImage As Image
 
-            If _CornerStyle = ThemedGroupBoxCornerType.Rounded Then
+            If _DrawCornerStyle = ThemedGroupBoxCornerType.Rounded Then
                 TitleOverlay.AddArc(New RectangleF(rect.Left, rect.Top, _CornerCurve, _CornerCurve), 180, 90)
                 TitleOverlay.AddArc(New RectangleF(rect.Width - _CornerCurve, rect.Top, _CornerCurve, _CornerCurve), 270, 90)
                 TitleOverlay.AddRectangle(New RectangleF(rect.Left, CSng(_CornerCurve / 2) + rect.Top, rect.Width, CSng(rect.Height / 2) - CSng(_CornerCurve / 2)))
@@ -1010,7 +1014,7 @@ Namespace UI.Windows.Forms
             Dim rect As Rectangle = New Rectangle(0, 0, Width - 1, _TitleHeight)
             Dim ReverseImage As Image
 
-            If _CornerStyle = ThemedGroupBoxCornerType.Rounded Then
+            If _DrawCornerStyle = ThemedGroupBoxCornerType.Rounded Then
                 RefractedPath.AddArc(New RectangleF(rect.Left, rect.Top, _CornerCurve, _CornerCurve), 180, 90)
                 RefractedPath.AddArc(New RectangleF(rect.Width - _CornerCurve, rect.Top, _CornerCurve, _CornerCurve), 270, 90)
                 RefractedPath.AddRectangle(New RectangleF(rect.Left, CSng(_CornerCurve / 2) + rect.Top, rect.Width, CSng(rect.Height / 2) - CSng(_CornerCurve / 2)))
@@ -1116,6 +1120,7 @@ Namespace UI.Windows.Forms
 
                 Select Case _DrawCornerStyle
                     Case ThemedGroupBoxCornerType.Rounded
+                        Path.Dispose()
                         If _DrawTitleStyle <> ThemedGroupBoxTitleType.Tabbed OrElse _Title.Length = 0 Then
                             Path = GetStandardBorderPath(rect)
                         Else
@@ -1139,7 +1144,7 @@ Namespace UI.Windows.Forms
                         End If
                 End Select
 
-                If _FillBody = True Then DrawObj.FillPath(GradBrush, Path)
+                If _DrawFillBody = True Then DrawObj.FillPath(GradBrush, Path)
 
                 If _DrawTitleStyle = ThemedGroupBoxTitleType.HeadingInGroupBox Then DrawHeadingTitle(DrawObj)
 
@@ -1195,7 +1200,9 @@ Namespace UI.Windows.Forms
             Pad = New Padding(_BorderWidth + 1)
 
             If _Title.Length > 0 Then
-                TextSize = CreateGraphics.MeasureString(_Title, _TitleFont)
+                Using MeasureGraphics As Graphics = CreateGraphics()
+                    TextSize = MeasureGraphics.MeasureString(_Title, _TitleFont)
+                End Using
                 Pad.Top += CInt(TextSize.Height)
             End If
 
