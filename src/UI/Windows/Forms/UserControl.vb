@@ -134,12 +134,13 @@ Partial Public Class UserControl : Inherits System.Windows.Forms.UserControl : I
             Return _ParentContainer
         End Get
         Set(ByVal value As IContainerControl)
-            ' The value must not be Nothing, because it is called two lines down. Objects already
-            ' collected are forwarded first, then this control registers itself with the
-            ' container.
+            ' Objects already collected are forwarded first, then this control registers itself
+            ' with the container.
             _ParentContainer = value
             AddPreInitObjectsToParent()
-            _ParentContainer.AddObjectToPreInitOnLoad(Me)
+            If _ParentContainer IsNot Nothing Then
+                _ParentContainer.AddObjectToPreInitOnLoad(Me)
+            End If
         End Set
     End Property
 
