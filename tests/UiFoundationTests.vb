@@ -64,6 +64,13 @@ Public Class UiFoundationTests
                                 ' The active item again changes nothing.
                                 Assert.False(Menu.SetActiveItem(Menu.ItemCollection(1)))
                             End Sub)
+        Dim Grouped As New ThemedLinkMenuItemCollection
+        Grouped.Add(New ThemedLinkMenuItem With {.Key = "c", .GroupKey = "g", .Enabled = False})
+        Grouped.SetByGroupKey("G", ThemedLinkMenuItemGroupAction.Enable)
+        Assert.True(Grouped(0).Enabled)
+        Grouped.SetByGroupKey("g", ThemedLinkMenuItemGroupAction.Disable)
+        Assert.False(Grouped(0).Enabled)
+        Assert.True(Grouped.Contains("C"))
     End Sub
 
     <Fact>
@@ -116,6 +123,8 @@ Public Class UiFoundationTests
         Dim Container As New ThemedContainer With {.ParentContainer = Form}
         Dim People As New PersonBO With {.ParentContainer = Container}
         AddHandler People.ParentFormLoading, Sub() People.CopyDataFrom(PersonBO.Filled(), Business.BusinessCloneDataType.ClearAndFillFromCompleteTable)
+        ' A user control may be left without a container.
+        Dim Plain As New UI.Windows.Forms.UserControl With {.ParentContainer = Nothing}
         Dim NameBox As New Textbox With {.BindingField = "p_name", .BusinessObject = People}
         Container.Controls.Add(NameBox)
         Form.Controls.Add(Container)
@@ -167,6 +176,13 @@ Public Class UiFoundationTests
                                     ApplicationTheme.Theme = OldTheme
                                 End Try
                             End Sub)
+        ' A list less than one row tall still paints.
+        Dim List As New ThemedListView With {.Height = 50}
+        List.Columns.Add("Name", 100)
+        List.Items.Add("a")
+        Using Image As New Bitmap(List.Width, 50)
+            List.DrawToBitmap(Image, New Rectangle(0, 0, List.Width, 50))
+        End Using
     End Sub
 
 End Class
