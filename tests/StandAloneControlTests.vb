@@ -144,6 +144,28 @@ Public Class StandAloneControlTests
             End Sub)
     End Sub
 
+    Private Class DerivedWizard
+        Inherits WizardControl
+    End Class
+
+    <Fact>
+    Public Sub ADerivedWizardStepsAndAnActivatedPageCanMoveOn()
+        Dim Wizard As New DerivedWizard With {.Dock = DockStyle.Fill}
+        For Each Title As String In {"One", "Two", "Three"}
+            Wizard.PageCollection.Add(New WizardPage With {.Name = Title})
+        Next
+        UiFoundationTests.WithShownForm(NewForm(Wizard),
+            Sub()
+                Wizard.Navigation.cmdNext.PerformClick()
+                Assert.Equal("Two", Wizard.CurrentPage.Name)
+                ' A PageActivated handler moving on leaves the index at the page shown.
+                AddHandler Wizard.PageCollection(1).PageActivated, Sub() Wizard.CurrentPageIndex += 1
+                Wizard.CurrentPageIndex = 1
+                Assert.Equal(2, Wizard.CurrentPageIndex)
+                Assert.True(Wizard.PageCollection(2).Visible)
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub ProgressIndicatorStepsOverHeadersAndTracksItemStatus()
         Dim Progress As New ProgressIndicator
@@ -162,9 +184,9 @@ Public Class StandAloneControlTests
         Progress.SetItemStatus("b", ProgressIndicatorItemStatus.Error)
         Assert.Equal(ProgressIndicatorItemStatus.Error, Progress.ItemCollection(2).Status)
         Assert.Null(Progress.CurrentItem)
-        ' Keys are matched with their case; an unknown key changes nothing.
+        ' Keys are matched ignoring case.
         Progress.SetItemStatus("B", ProgressIndicatorItemStatus.Completed)
-        Assert.Equal(ProgressIndicatorItemStatus.Error, Progress.ItemCollection(2).Status)
+        Assert.Equal(ProgressIndicatorItemStatus.Completed, Progress.ItemCollection(2).Status)
 
         Progress.ResetProgress()
         Assert.All(Progress.ItemCollection.ToArray(), Sub(Item) Assert.Equal(ProgressIndicatorItemStatus.Waiting, Item.Status))
@@ -198,6 +220,10 @@ Public Class StandAloneControlTests
                 Assert.Equal(New Date(Today.Year, Today.Month, 1), Box.Value)
                 Press(Box, Keys.F6)
                 Assert.Equal(Box.EmptyValue, Box.Value)
+                ' A day past the end of the month is clamped to its last day.
+                Type(Box, "04312025")
+                Assert.Equal(New Date(2025, 4, 30), Box.Value)
+                Press(Box, Keys.F6)
 
                 ' The drop-down button opens the calendar (on today, the box being empty).
                 Dim DropDowns As Integer = 0
@@ -323,6 +349,11 @@ Public Class StandAloneControlTests
                 Assert.Equal(New Date() {New Date(2026, 6, 1)}, Changed.ToArray())
                 ' Only day cells count as picks (the refused one too), not the arrows.
                 Assert.Equal(1, ByClick)
+                ' With other-month days hidden, the previous arrow turns July back to June.
+                Calendar.ShowDatesInOtherMonths = False
+                Click(Calendar, New Point(Calendar.Width - 12, 12))
+                Click(Calendar, New Point(8, 12))
+                Assert.Equal(New Date(2026, 6, 1), Calendar.CurrentDate)
             End Sub)
     End Sub
 
