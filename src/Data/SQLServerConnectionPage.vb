@@ -127,7 +127,7 @@ Public Class SQLServerConnectionPage
             If chkWindowsAuthentication.Checked = True Then
                 WasConnected = _SQLSchema.Connect(cboServers.Text, "", "", False)
             Else
-                WasConnected = _SQLSchema.Connect(cboServers.Text.Trim, txtUsername.Text.Trim, txtpword.Text.Trim, False)
+                WasConnected = _SQLSchema.Connect(cboServers.Text.Trim, txtUsername.Text.Trim, txtpword.Text, False)
             End If
         Catch ex As Exception
         End Try
@@ -331,6 +331,10 @@ Public Class SQLServerConnectionPage
             e.CancelNavigation = Not VerifyServerConnection()
         End If
 
+        If e.CancelNavigation = False AndAlso ConnectionData.cs_sharedsettings = True Then
+            e.CancelNavigation = Not LoadSharedSettings(True)
+        End If
+
         If e.CancelNavigation = False Then
             Call SetSharedSettingsInfo()
         End If
@@ -375,7 +379,7 @@ Public Class SQLServerConnectionPage
 
         'try to connect to the server
         If chkWindowsAuthentication.Checked = False Then
-            IsValid = _SQLSchema.IsValidConnection(cboServers.Text.Trim, txtUsername.Text.Trim, txtpword.Text.Trim)
+            IsValid = _SQLSchema.IsValidConnection(cboServers.Text.Trim, txtUsername.Text.Trim, txtpword.Text)
         Else
             IsValid = _SQLSchema.IsValidConnection(cboServers.Text.Trim, "", "")
         End If
