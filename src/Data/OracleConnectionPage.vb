@@ -158,6 +158,7 @@ Public Class OracleConnectionPage
 
         ' When a user changes their account, the connection must be re-verified
         If Not e.CancelNavigation Then e.CancelNavigation = Not Me.VerifyServerConnection
+        If Not e.CancelNavigation AndAlso Me.ConnectionData.cs_sharedsettings Then e.CancelNavigation = Not Me.LoadSharedSettings(True)
 
         If Not e.CancelNavigation Then
 
@@ -283,8 +284,10 @@ Public Class OracleConnectionPage
         ' never appear in the same string.
         If Not Me.ConnectionData.cs_windowsauthentication Then
 
-            ConnectionString &= "user id=" & Me.ConnectionData.cs_username & ";"
-            ConnectionString &= "password=" & Me.ConnectionData.cs_password & ";"
+            Dim Login As New System.Data.Common.DbConnectionStringBuilder()
+            Login("user id") = Me.ConnectionData.cs_username
+            Login("password") = Me.ConnectionData.cs_password
+            ConnectionString &= Login.ConnectionString
 
         End If
 
