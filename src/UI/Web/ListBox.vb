@@ -176,10 +176,10 @@ Namespace UI.Web
             ' The view is re-sorted only at run time and only when Sorted is already True. Setting
             ' Sorted afterwards does not re-sort, so set Sorted before SortDirection.
             If Not DesignMode AndAlso _Sorted Then
-                ' The sort can only be applied here when DataSource is Nothing or a DataView. A
-                ' Nothing source ends the setter quietly, but any other type fails the cast. The
-                ' new direction has already been stored by this point either way.
-                If CType(MyBase.DataSource, DataView) Is Nothing Then Exit Property
+                ' The sort can only be applied here when DataSource is a DataView. Any other
+                ' source, or Nothing, ends the setter quietly. The new direction has already been
+                ' stored by this point either way.
+                If TryCast(MyBase.DataSource, DataView) Is Nothing Then Exit Property
 
                 Select Case Value
                     Case SortOrder.Ascending
