@@ -251,6 +251,17 @@ Public Class ConnectionTests
         Assert.Equal("postgres", New SqlConnectionStringBuilder(DataSourceManager.GetDataSource(Key).ConnectionString).InitialCatalog)
     End Sub
 
+    <Fact>
+    Public Sub ADataSourceWithoutAConnectionPageIsLeftOutOfTheWizard()
+        ' No page is made for Excel: the wizard builds after a SQL Server source and alone.
+        Dim Book As New RequiredDataSource("Workbook", "A workbook.", "book", "", DataSourceTypeOptions.Excel)
+        ConnectionManager.RequiredDataSources.Add(Book)
+        Call New ConnectionWizard(ConnectionManager.RequiredDataSources, 0).Dispose()
+        ConnectionManager.RequiredDataSources.Clear()
+        ConnectionManager.RequiredDataSources.Add(Book)
+        Call New ConnectionWizard(ConnectionManager.RequiredDataSources, 0).Dispose()
+    End Sub
+
 #End Region
 
 #Region " D2 SharedSettingsWizard "

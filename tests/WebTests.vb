@@ -244,6 +244,17 @@ Public Class WebTests
         Browser.Get()
         Assert.Contains("*Silver=Silver", Options(Browser.Html, "ddlLevel"))
         Assert.Contains("*3=Grace Hopper", Options(Browser.Html, "ddlReferredBy"))
+
+        ' Filled from a business object, a list holds a DataTable: a sort direction set afterwards is only stored.
+        Dim Settings As New Web.WebListPopulationSettings With {.BusinessObjectType = GetType(ExampleWeb.CustomersBO).FullName, .MethodToExecute = "FillAll;", .DisplayFieldNames = New List(Of String) From {"name"}, .ValueMember = "id"}
+        For Each List As IWebListControl In {New Web.DropDownList, CType(New Web.ListBox, IWebListControl)}
+            List.PopulationType = ListPopulationType.BusinessObject
+            List.PopulationDataSourceSettings = Settings
+            Web.WebListControl.PopulateCombo(CType(List, System.Web.UI.WebControls.ListControl), New ExampleWeb.DefaultPage())
+            List.Sorted = True
+            List.SortDirection = SortOrder.Descending
+            Assert.Equal(SortOrder.Descending, List.SortDirection)
+        Next
     End Sub
 
     ''' <summary>B4: the ListView shows a row per record, sorted, shaped by RowPopulating.</summary>
