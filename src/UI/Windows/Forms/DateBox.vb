@@ -917,7 +917,7 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
         Dim iSizeAdjustment As Int32 = CType(Math.Floor(Font.Size / 5), Int32)
         ' The adjustment is Floor(size / 5), for example 2 for a 12-point font, but 0 at 9 points
         ' or less.
-        If Font.Size <= 9 Then iSizeAdjustment = 0 '& : V2-315 - Calender resize
+        If Font.Size <= 9 Then iSizeAdjustment = 0 'Calender resize
 
         ' Alignment is fixed to MiddleLeft above, so the left-aligned case decides.
         Select Case textAlign
@@ -1497,7 +1497,7 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
     Description("Determines how the date format will be shown.")> _
     Public Property DateFormat() As DateFormats
         Get
-            '& : V3-641 - Added check for override value
+            'Added check for override value
             DateFormat = _DateFormat  'Saved Value
 
             ' The shared override wins over this instance's setting. With both at Default the
