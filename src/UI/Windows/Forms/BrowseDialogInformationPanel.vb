@@ -45,12 +45,12 @@ Partial Public Class BrowseDialogInformationPanel
         For Each c In ParentControl.Controls
             ' Bindability is detected by interface name, compared without regard to case.
             If c.GetType.GetInterface("IBusinessBindable", True) IsNot Nothing Then
-                Dim mec1 As IBusinessBindable = DirectCast(c, IBusinessBindable)
+                Dim Bindable As IBusinessBindable = DirectCast(c, IBusinessBindable)
 
-                If mec1.BusinessObject Is Nothing AndAlso mec1.BindingField.Trim.Length > 0 Then
-                    mec1.BusinessObject = _BusinessObject
+                If Bindable.BusinessObject Is Nothing AndAlso Bindable.BindingField.Trim.Length > 0 Then
+                    Bindable.BusinessObject = _BusinessObject
                 End If
-                mec1 = Nothing
+                Bindable = Nothing
             End If
             ' Child controls are searched whether or not their parent was bindable, so bindable
             ' controls inside nested containers are still reached.
