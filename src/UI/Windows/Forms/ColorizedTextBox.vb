@@ -198,8 +198,8 @@ Namespace UI.Windows.Forms
       Dim strText As String = Me._Box.SelectedText
 
       ' Go through the keywords, retrieving the changes
-      For Each dblWord As ColorizedKeyWords In Me._Keywords
-        Dim mtcWords As System.Text.RegularExpressions.MatchCollection = dblWord.Regex.Matches(strText)
+      For Each keyWordSet As ColorizedKeyWords In Me._Keywords
+        Dim mtcWords As System.Text.RegularExpressions.MatchCollection = keyWordSet.Regex.Matches(strText)
 
         For Each rgxMatch As System.Text.RegularExpressions.Match In mtcWords
           ' A Match's Captures holds only the match itself, so each match gives one change. For
@@ -207,13 +207,13 @@ Namespace UI.Windows.Forms
           ' Length 6.
           For Each rgxValue As System.Text.RegularExpressions.Capture In rgxMatch.Captures
             Dim fncChange As New FormattingChange
-            fncChange.ForeColor = dblWord.ForeColor
-            fncChange.BackColor = dblWord.BackColor
-            fncChange.Font = dblWord.Font
+            fncChange.ForeColor = keyWordSet.ForeColor
+            fncChange.BackColor = keyWordSet.BackColor
+            fncChange.Font = keyWordSet.Font
 
-            fncChange.ChangeForeColor = dblWord.ChangeForeColor
-            fncChange.ChangeBackColor = dblWord.ChangeBackColor
-            fncChange.ChangeFont = dblWord.ChangeFont
+            fncChange.ChangeForeColor = keyWordSet.ChangeForeColor
+            fncChange.ChangeBackColor = keyWordSet.ChangeBackColor
+            fncChange.ChangeFont = keyWordSet.ChangeFont
 
             fncChange.StartIndex = rgxValue.Index
             fncChange.Length = rgxValue.Length
