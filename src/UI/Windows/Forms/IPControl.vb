@@ -602,36 +602,36 @@ Namespace UI.Windows.Forms
     ''' </summary>
     Private Function ParseIP(ByVal value As String) As String()
       Dim tmpPart As Integer
-      Dim error_Renamed As Boolean = False
+      Dim outOfRange As Boolean = False
       Dim parts() As String
 
       parts = value.Split("."c)
 
       tmpPart = Integer.Parse(parts(0))
       If tmpPart < 1 OrElse tmpPart > 255 Then
-        error_Renamed = True
+        outOfRange = True
 
       End If
 
       tmpPart = Integer.Parse(parts(1))
       If tmpPart < 0 OrElse tmpPart > 255 Then
-        error_Renamed = True
+        outOfRange = True
 
       End If
 
       tmpPart = Integer.Parse(parts(2))
       If tmpPart < 0 OrElse tmpPart > 255 Then
-        error_Renamed = True
+        outOfRange = True
 
       End If
 
       tmpPart = Integer.Parse(parts(3))
       If tmpPart < 0 OrElse tmpPart > 255 Then
-        error_Renamed = True
+        outOfRange = True
 
       End If
 
-      If error_Renamed Then
+      If outOfRange Then
         Throw New Exception
 
       End If
