@@ -977,12 +977,12 @@ Public Property NavigatePriorButtonTooltip() As String
 			Dim objBO As BusinessLayer
 
 			'Create temp vars for holding the data of each option on the toolbar
-			Dim addBOEditing As Boolean = False
+			Dim newEnabled As Boolean = False
 			Dim browseEnabled As Boolean = False
-			Dim deleteBOEditing As Boolean = False
-			Dim editBOEditing As Boolean = False
-			Dim saveBOEditing As Boolean = False
-			Dim undoBOEditing As Boolean = False
+			Dim deleteEnabled As Boolean = False
+			Dim editEnabled As Boolean = False
+			Dim saveEnabled As Boolean = False
+			Dim undoEnabled As Boolean = False
 
 			' Browse is enabled only when the state that triggered this call is None. The other
 			' buttons are judged from the BO lists instead.
@@ -1000,7 +1000,7 @@ Public Property NavigatePriorButtonTooltip() As String
 				OrElse AllowMultipleModifiedRecords = True Then
 					'If any add Bo is in the None (not adding) state and we allow multi-records to be in an edit state,
 					' or if no records anywhere are not in an edit state, we are allowed to add.
-					addBOEditing = True
+					newEnabled = True
 					Exit For
 				End If
 			Next
@@ -1014,7 +1014,7 @@ Public Property NavigatePriorButtonTooltip() As String
 					OrElse AllowMultipleModifiedRecords = True Then
 						'If any Delete Bo is in the None (not deleting) state and we allow multi-records to be in an edit state,
 						' or if no records anywhere are not in an edit state, we are allowed to Delete (this un-does an add, so it's basically a "Clear Change").
-						deleteBOEditing = True
+						deleteEnabled = True
 						Exit For
 					End If
 				End If
@@ -1027,7 +1027,7 @@ Public Property NavigatePriorButtonTooltip() As String
                     'To be able to edit, the BO must have at least one record
                     If objBO.EditingState = BusinessEditingState.None Then
                         'We can edit if any of the edit BOs is not in an editing state.
-                        editBOEditing = True
+                        editEnabled = True
                         Exit For
                     End If
                 End If
@@ -1038,7 +1038,7 @@ Public Property NavigatePriorButtonTooltip() As String
             For Each objBO In ParentForm.GetListOfSaveBOs
                 If objBO.IsDirty = True Then
                     'If any of the Maintained records BO's are dirty, enable the Saved button
-                    saveBOEditing = True
+                    saveEnabled = True
                     Exit For
                 End If
             Next
@@ -1046,7 +1046,7 @@ Public Property NavigatePriorButtonTooltip() As String
             For Each objBO In ParentForm.GetListOfUndoBOs
                 If objBO.IsDirty = True Then
                     'If any of the Maintained records BO's are dirty, enable the Undo button
-                    undoBOEditing = True
+                    undoEnabled = True
                     Exit For
                 End If
             Next
@@ -1055,20 +1055,20 @@ Public Property NavigatePriorButtonTooltip() As String
 			If cmdBrowse.Enabled <> browseEnabled Then
 				cmdBrowse.Enabled = browseEnabled
 			End If
-			If cmdNew.Enabled <> addBOEditing Then
-				cmdNew.Enabled = addBOEditing
+			If cmdNew.Enabled <> newEnabled Then
+				cmdNew.Enabled = newEnabled
 			End If
-			If cmdEdit.Enabled <> editBOEditing Then
-				cmdEdit.Enabled = editBOEditing
+			If cmdEdit.Enabled <> editEnabled Then
+				cmdEdit.Enabled = editEnabled
 			End If
-			If cmdDelete.Enabled <> deleteBOEditing Then
-				cmdDelete.Enabled = deleteBOEditing
+			If cmdDelete.Enabled <> deleteEnabled Then
+				cmdDelete.Enabled = deleteEnabled
 			End If
-            If cmdSave.Enabled <> saveBOEditing Then
-                cmdSave.Enabled = saveBOEditing
+            If cmdSave.Enabled <> saveEnabled Then
+                cmdSave.Enabled = saveEnabled
             End If
-            If cmdUndo.Enabled <> undoBOEditing Then
-                cmdUndo.Enabled = undoBOEditing
+            If cmdUndo.Enabled <> undoEnabled Then
+                cmdUndo.Enabled = undoEnabled
             End If
 
             'Call the navigate subs to handle the enabled/disabled state of navigation buttons
