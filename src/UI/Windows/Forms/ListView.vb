@@ -834,8 +834,8 @@ Namespace UI.Windows.Forms
     ''' </summary>
     Private Function GetFilledBusinessObject(ByVal ParamArray Parameters() As Object) As BusinessLayer
         Dim I As Integer
-        Dim RunMode As System.Reflection.MethodInfo
-        Dim PrimaryKey() As System.Type = New System.Type() {}
+        Dim FillMethod As System.Reflection.MethodInfo
+        Dim ParameterTypes() As System.Type = New System.Type() {}
         Dim CurrentBusinessObject As BusinessLayer
         Dim MethodToExecuteSplitValue() As String
         Dim StringParams() As String
@@ -853,31 +853,31 @@ Namespace UI.Windows.Forms
                 StringParams = MethodToExecuteSplitValue(1).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                 StringToMethod = MethodToExecuteSplitValue(0)
                 If StringParams.Length > 0 Then
-                    ReDim PrimaryKey(StringParams.Length - 1)
+                    ReDim ParameterTypes(StringParams.Length - 1)
                     ListArgs = New ListPopulatingEventArgs
                     For I = 0 To StringParams.Length - 1
                         ' Each type name must resolve, or a UIException names the missing type.
-                        PrimaryKey(I) = Common.GetTypeFromReferencedAssemblies(StringParams(I))
-                        ListArgs.Parameters.Add(New ListParameterItem(PrimaryKey(I)))
-                        If PrimaryKey(I) Is Nothing Then
+                        ParameterTypes(I) = Common.GetTypeFromReferencedAssemblies(StringParams(I))
+                        ListArgs.Parameters.Add(New ListParameterItem(ParameterTypes(I)))
+                        If ParameterTypes(I) Is Nothing Then
                             Throw New UIException("Dynamically populating the ListView failed.  Type '" & StringParams(I) & "' could not be found.")
                         End If
                     Next
                 End If
 
-                ' The overload must match these parameter types exactly. If none matches, RunMode
+                ' The overload must match these parameter types exactly. If none matches, FillMethod
                 ' is Nothing and Invoke fails inside the Try.
-                RunMode = CurrentBusinessObject.GetType.GetMethod(StringToMethod, PrimaryKey)
+                FillMethod = CurrentBusinessObject.GetType.GetMethod(StringToMethod, ParameterTypes)
                 If StringParams.Length > 0 Then
                     'Pass the parameters along
                     If Parameters Is Nothing OrElse StringParams.Length > Parameters.Length Then
                         RaiseEvent ListPopulating(ListArgs)
-                        RunMode.Invoke(CurrentBusinessObject, ListArgs.ToValueArray())
+                        FillMethod.Invoke(CurrentBusinessObject, ListArgs.ToValueArray())
                     Else
-                        RunMode.Invoke(CurrentBusinessObject, Parameters)
+                        FillMethod.Invoke(CurrentBusinessObject, Parameters)
                     End If
                 Else
-                    RunMode.Invoke(CurrentBusinessObject, New Object() {})
+                    FillMethod.Invoke(CurrentBusinessObject, New Object() {})
                 End If
             End With
         Catch ex As Exception
