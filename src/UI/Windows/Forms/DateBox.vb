@@ -1281,17 +1281,17 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
 
             ' New Date throws for impossible input, such as day 31 in a 30-day month or month 00.
             ' The catch leaves Value as it was, and the typed text stays.
-            Dim dtButt As Date = New Date(CurrentYear, CurrentMonth, CurrentDay)
+            Dim typedDate As Date = New Date(CurrentYear, CurrentMonth, CurrentDay)
             ' Blank segments parse to fallbacks (month and day 1, year 1800), so emptiness is
             ' judged on the raw text. With ignoreCurrentSegment set, the segment under the caret
             ' counts as empty.
             If IsDateSegmentEmpty(DateSegment.Month, ignoreCurrentSegment) = False AndAlso IsDateSegmentEmpty(DateSegment.Day, ignoreCurrentSegment) = False AndAlso IsDateSegmentEmpty(DateSegment.Year, ignoreCurrentSegment) = False Then
-                Value = dtButt
-            ElseIf IsDateSegmentEmpty(DateSegment.Month, ignoreCurrentSegment) = False AndAlso IsDateSegmentEmpty(DateSegment.Day, ignoreCurrentSegment) = False AndAlso dtButt.Year > 1800 Then
+                Value = typedDate
+            ElseIf IsDateSegmentEmpty(DateSegment.Month, ignoreCurrentSegment) = False AndAlso IsDateSegmentEmpty(DateSegment.Day, ignoreCurrentSegment) = False AndAlso typedDate.Year > 1800 Then
                 ' A blank or partly typed year parses to 1800 or less. This branch therefore
                 ' commits only when the year digits exist but are being ignored as the current
                 ' segment.
-                Value = dtButt
+                Value = typedDate
             End If
 
         Catch ex As Exception
