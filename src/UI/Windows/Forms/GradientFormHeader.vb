@@ -1019,19 +1019,19 @@ Namespace UI.Windows.Forms
         ''' value.
         ''' </summary>
         Private Sub SetThemeProperties()
-            Dim _TitleSupport As ApplicationThemeSupport
+            Dim effectiveSupport As ApplicationThemeSupport
 
             SetDrawingProperties()
 
             'First check if we need to override the control's properties
-            _TitleSupport = _ThemeSupport
+            effectiveSupport = _ThemeSupport
             ' High contrast always wins over ThemeSupport, so the header falls back to its own
             ' property colours, which default to system colours.
-            If ApplicationTheme.Theme = ApplicationThemeName.HighContrast Then _TitleSupport = ApplicationThemeSupport.None
+            If ApplicationTheme.Theme = ApplicationThemeName.HighContrast Then effectiveSupport = ApplicationThemeSupport.None
 
             ' With no theme support only the shadow adjustment runs, so every other _Draw value is
             ' the copied property value.
-            If _TitleSupport = ApplicationThemeSupport.None Then
+            If effectiveSupport = ApplicationThemeSupport.None Then
                 UpdateShadowForVista()
                 Return
             End If
@@ -1175,26 +1175,26 @@ Namespace UI.Windows.Forms
         ''' property.
         ''' </summary>
         Private Sub RenderEffects(ByVal DrawObj As Graphics)
-            Dim _DrawSpecialEffect As ApplicationThemeEffects
-            Dim _TitleSupport As ApplicationThemeSupport = _ThemeSupport
+            Dim drawSpecialEffect As ApplicationThemeEffects
+            Dim effectiveSupport As ApplicationThemeSupport = _ThemeSupport
 
             'Check for high contrast mode
-            If ApplicationTheme.Theme = ApplicationThemeName.HighContrast Then _TitleSupport = ApplicationThemeSupport.None
+            If ApplicationTheme.Theme = ApplicationThemeName.HighContrast Then effectiveSupport = ApplicationThemeSupport.None
 
             'Check for theme support
-            If _TitleSupport = ApplicationThemeSupport.Complete Then
+            If effectiveSupport = ApplicationThemeSupport.Complete Then
                 'Complete theme support
                 If _UseAlternateThemeColors Then
-                    _DrawSpecialEffect = ApplicationTheme.ThemeProperties.HeaderAlternateSpecialEffect
+                    drawSpecialEffect = ApplicationTheme.ThemeProperties.HeaderAlternateSpecialEffect
                 Else
-                    _DrawSpecialEffect = ApplicationTheme.ThemeProperties.HeaderSpecialEffect
+                    drawSpecialEffect = ApplicationTheme.ThemeProperties.HeaderSpecialEffect
                 End If
             Else
                 'Use the property value
-                _DrawSpecialEffect = _SpecialEffect
+                drawSpecialEffect = _SpecialEffect
             End If
 
-            Select Case _DrawSpecialEffect
+            Select Case drawSpecialEffect
                 ' None adds no overlay.
                 Case ApplicationThemeEffects.None
 
