@@ -1574,17 +1574,17 @@ Namespace UI.Windows.Forms
         Public ReadOnly Property AdditionalLocalizations As List(Of IPropertyLocalization) Implements IAdditionalLocalizations.AdditionalLocalizations
             Get
                 ' A new list is built on every read, so changes a caller makes to it are not kept.
-                Dim pl As New List(Of IPropertyLocalization)
-                Dim d As New ProperyLocalization
+                Dim localizations As New List(Of IPropertyLocalization)
+                Dim detailLocalization As New ProperyLocalization
 
                 If Not String.IsNullOrEmpty(_DetailTextLocalizationKey) Then
-                    d.LocalizationKey = _DetailTextLocalizationKey
-                    d.PropertyToLocalize = "DetailText"
+                    detailLocalization.LocalizationKey = _DetailTextLocalizationKey
+                    detailLocalization.PropertyToLocalize = "DetailText"
 
-                    pl.Add(d)
+                    localizations.Add(detailLocalization)
                 End If
 
-                Return pl
+                Return localizations
             End Get
         End Property
 
