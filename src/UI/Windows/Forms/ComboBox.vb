@@ -259,13 +259,13 @@ Partial Public Class ComboBox
             ' Now apply the sort type.  This new code also sets the direction of the currently assigned DataSource.  If the DataSource
             ' has not been assigned, the DataSource can handle the sort within the populate method
             If Not Me.DesignMode AndAlso _Sorted AndAlso TryCast(DataSource, DataView) IsNot Nothing Then
-                Select Case CType(value, SortOrder)
+                Select Case value
                     Case SortOrder.Ascending
-                        CType(CType(Me.DataSource, DataView), DataView).Sort = Me.DisplayMember
+                        CType(Me.DataSource, DataView).Sort = Me.DisplayMember
                     Case SortOrder.Descending
-                        CType(CType(Me.DataSource, DataView), DataView).Sort = Me.DisplayMember & " DESC"
+                        CType(Me.DataSource, DataView).Sort = Me.DisplayMember & " DESC"
                     Case SortOrder.None
-                        CType(CType(Me.DataSource, DataView), DataView).Sort = ""
+                        CType(Me.DataSource, DataView).Sort = ""
                 End Select
             End If
         End Set
@@ -350,12 +350,12 @@ Partial Public Class ComboBox
             ' The control is removed from the old object's bound-control list whenever the new
             ' value is a different object or Nothing.
             If Not _BusinessObject Is Nothing AndAlso Not _BusinessObject Is Value Then
-                _BusinessObject.RemoveFromListOfBoundControls(CType(Me, IBusinessBindable))
+                _BusinessObject.RemoveFromListOfBoundControls(Me)
             End If
             ' Registration with the business object happens only at runtime, so the designer does
             ' not add the control to it.
             If Not Me.DesignMode AndAlso Not Value Is Nothing Then
-                Value.AddToListOfBoundControls(CType(Me, IBusinessBindable))
+                Value.AddToListOfBoundControls(Me)
             End If
             ' The value must be a BusinessLayer or Nothing; any other BusinessLayerBase makes this
             ' cast throw.
@@ -613,7 +613,7 @@ Partial Public Class ComboBox
                     If Host IsNot Nothing Then
                         ' The design surface root must implement IContainerControl. A root that is
                         ' this control itself leaves the container as Nothing without a message.
-                        If Array.IndexOf(CType(Host.RootComponent.GetType().GetInterfaces(), Global.System.Type()), GetType(IContainerControl)) <= -1 AndAlso Host.RootComponent IsNot Me Then
+                        If Array.IndexOf(Host.RootComponent.GetType().GetInterfaces(), GetType(IContainerControl)) <= -1 AndAlso Host.RootComponent IsNot Me Then
                             MsgBox("The object that the business object has been dropped on must implement " _
                                  & vbNewLine & "VelmeNex.StrataFrame.UI.Windows.Forms.IContainerControl.", _
                                    MsgBoxStyle.Exclamation, "Invalid StrataFrame Container")
