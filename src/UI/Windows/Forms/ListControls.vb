@@ -707,8 +707,8 @@ Namespace UI.Windows.Forms
                         businessObject = CType(Activator.CreateInstance(Common.GetTypeFromReferencedAssemblies(.BusinessObjectType)), BusinessLayer)
 
                         'parse the method to call
-                        methodParameters = (CType(.MethodToExecute.Split(";"c), String())(1)).Split(CType(",", Char()), StringSplitOptions.RemoveEmptyEntries)
-                        methodToExecute = (CType(.MethodToExecute.Split(";"c), String())(0))
+                        methodParameters = (.MethodToExecute.Split(";"c)(1)).Split(CType(",", Char()), StringSplitOptions.RemoveEmptyEntries)
+                        methodToExecute = (.MethodToExecute.Split(";"c)(0))
 
                         'the method may be with or without any parameters.
                         ' If the method requires a parameter, we'll need to create a
@@ -751,7 +751,7 @@ Namespace UI.Windows.Forms
 
                                 'After the event has been handled by the host, we get the
                                 ' return array, and pass it to the businessMethod.
-                                businessMethod.Invoke(businessObject, CType(population.ToValueArray(), Object()))
+                                businessMethod.Invoke(businessObject, population.ToValueArray())
 
                             Else
 
