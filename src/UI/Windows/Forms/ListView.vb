@@ -307,7 +307,7 @@ Namespace UI.Windows.Forms
         End Set
     End Property
 
-    <Category("StrataFrame: Sorting"), Description("The default column that will be sorted when using the AutoColumn sorting."), DefaultValue(CType(0, Integer))> Public Property DefaultSortColumn() As Integer
+    <Category("StrataFrame: Sorting"), Description("The default column that will be sorted when using the AutoColumn sorting."), DefaultValue(0)> Public Property DefaultSortColumn() As Integer
         Get
             Return Me._DefaultSortColumn
         End Get
