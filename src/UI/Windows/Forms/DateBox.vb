@@ -148,7 +148,7 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
         If _CalendarControl IsNot Nothing Then _CalendarControl.Dispose()
         _CalendarControl = New CalendarControl
         _CalendarControl.AllowSelectedDateToBeReselected = True
-        _Popup = New Popup(CType(_CalendarControl, Control))
+        _Popup = New Popup(_CalendarControl)
 
     End Sub
 
@@ -251,7 +251,7 @@ Public Class DateBox : Inherits StrataUserControlBase : Implements IBusinessBind
                 ' The text is measured at click time with the current font and text, because
                 ' SetIndexFromMousePosition reads _TextMeasurements.
                 Using oGraphics As Graphics = CreateGraphics()
-                    _TextMeasurements = New TextSelectionCollection(CType(oGraphics, IDeviceContext), Font, _TextValue, New Size(TextArea.Width, TextArea.Height), _ActiveTextFormatFlags)
+                    _TextMeasurements = New TextSelectionCollection(oGraphics, Font, _TextValue, New Size(TextArea.Width, TextArea.Height), _ActiveTextFormatFlags)
                     SetIndexFromMousePosition(e)
                 End Using
 
@@ -1099,7 +1099,7 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
         If (Enabled = False) Then oColor = _DisabledForeColor
 
         ' The current segment's start and stop indexes mark the piece that is drawn highlighted.
-        oTextItems = New TextSelectionCollection(CType(dc, IDeviceContext), Font, _TextValue, New Size(TextArea.Width, TextArea.Height), _ActiveTextFormatFlags, Me.CurrentDateSegmentStartIndex, Me.CurrentDateSegmentStopIndex)
+        oTextItems = New TextSelectionCollection(dc, Font, _TextValue, New Size(TextArea.Width, TextArea.Height), _ActiveTextFormatFlags, Me.CurrentDateSegmentStartIndex, Me.CurrentDateSegmentStopIndex)
 
         If Me.Focused Then
             ' If the control has focus:
