@@ -673,9 +673,7 @@ Public Class CalendarControl
         ' Requires the Today button to be in the list. This method is only called when
         ' _ShowTodayButton is True, and in that case the rebuild always adds one.
         Dim todayDateButtonIndex As Integer = GetTodayButtonIndex()
-        Dim todayDateButton As DateButtonItem = DirectCast( _
-                                                            _DateButtons(todayDateButtonIndex), _
-                                                            DateButtonItem)
+        Dim todayDateButton As DateButtonItem = _DateButtons(todayDateButtonIndex)
         Dim todayBorderDraw As New Pen(_ap.HeaderAlternateGradientBegin)
 
         'Draw the elements.
