@@ -326,9 +326,7 @@ Public Class CalendarControl
     Friend ReadOnly Property ColumnWidth() As Single
         Get
             ' This is not rounded. Example: 176 / 7 = 25.14, so x positions are fractional.
-            Dim foundWidth As Single = _InternalBounds.Width / 7
-
-            Return foundWidth
+            Return _InternalBounds.Width / 7
         End Get
     End Property
     <System.ComponentModel.Browsable(False)> _
@@ -344,9 +342,7 @@ Public Class CalendarControl
 
             ' Floor leaves up to numRows - 1 spare pixels at the bottom. Example: 170 / 9 = 18.9
             ' becomes 18. Without the Today row, 170 / 8 = 21.25 becomes 21.
-            Dim foundHeight As Integer = System.Math.Floor(_InternalBounds.Height / numRows)
-
-            Return foundHeight
+            Return System.Math.Floor(_InternalBounds.Height / numRows)
 
         End Get
     End Property
