@@ -1037,7 +1037,6 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
     Private Sub RenderManualComboDropDown(ByVal dc As Graphics)
         Dim oPen As Pen = New Pen(Color.FromArgb(200, SystemColors.WindowFrame), 1)
         Dim oBackgroundBrushDrop As SolidBrush
-        Dim oBackgroundBrush As SolidBrush
         ' The button face is split into two halves of (height - 4) / 2 rounded down, 8 pixels each
         ' for a 20-pixel box, and each half gets its own gradient.
         Dim oRect As Rectangle = New Rectangle(DropDownArea.Left + 2, DropDownArea.Top + 2, DropDownArea.Width - 4, CType(Math.Floor((DropDownArea.Height - 4) / 2), Int32))
@@ -1051,8 +1050,7 @@ ByVal sender As Object, ByVal e As DateChangedEventArgs)
             oBackgroundBrushDrop = New SolidBrush(Color.FromArgb(252, 252, 252))
         End If
 
-        oBackgroundBrush = oBackgroundBrushDrop
-        dc.FillRectangle(oBackgroundBrush, New Rectangle(DropDownArea.Left + 1, DropDownArea.Top + 1, DropDownArea.Width - 2, DropDownArea.Height - 2))
+        dc.FillRectangle(oBackgroundBrushDrop, New Rectangle(DropDownArea.Left + 1, DropDownArea.Top + 1, DropDownArea.Width - 2, DropDownArea.Height - 2))
 
         Select Case DropDownState
             Case ComboBoxState.Disabled
