@@ -60,7 +60,7 @@ Namespace UI.Windows.Forms
 
                 'here we want to prevent selection of this item if the parent list container is set
                 'to allow for no selection.
-                'This is a fix for defect 857.  We DON'T check if the parent list is nothing here because
+                'We DON'T check if the parent list is nothing here because
                 'at design-time, this can be the case.  For a more complete coverage of the selection checking,
                 'look at this.HandleSelectionChanged method, which handles the last line of defense when selecting
                 'an item in the containing list.
