@@ -936,7 +936,7 @@ Namespace UI.Windows.Forms
             Dim NeedHScroll As Boolean = ScrollablewWidth > VisibleWidth
 
             If NeedVScroll Then
-                '12-8-2008 MCS-1456 The scrollbar was reported as not functioning properly,
+                'The scrollbar was reported as not functioning properly,
                 'further investigation revealed that the issue was caused by rounding issues related to setting up the
                 'scrollbar thumb
                 Dim VSBMaximum As Integer = ScrollableHeight - 1
