@@ -476,7 +476,7 @@ Namespace UI.Windows.Forms
                 ContentColors.Positions = {0.0F, 0.2F, 0.8F, 1.0F}
                 SContentsBrush.InterpolationColors = ContentColors
 
-                Dim SColumnLeft As Integer = 4
+                Dim SColumnLeft As Integer = BORDER
                 Dim SColumnTop As Integer = _HeaderHeight
                 Dim SColumnWidth As Integer = SColumn.Width
                 Dim SColumnHeight As Integer = Height - _HeaderHeight - BORDER
