@@ -141,7 +141,7 @@ Namespace UI.Windows.Forms
                 ' At run time, registering with the container queues this control for
                 ' initialization when the form loads. Design time skips registration.
                 If Not DesignMode AndAlso value IsNot Nothing Then
-                    value.AddObjectToInitOnLoad(CType(Me, IInitOnFormLoad))
+                    value.AddObjectToInitOnLoad(Me)
                 End If
                 _ParentContainer = value
             End Set
