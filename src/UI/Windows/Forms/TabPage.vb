@@ -56,7 +56,7 @@ Namespace UI.Windows.Forms
             Set(ByVal value As IContainerControl)
                 ' Registration happens only at run time and only for a non-Nothing container.
                 If Not DesignMode AndAlso value IsNot Nothing Then
-                    value.AddObjectToInitOnLoad(CType(Me, IInitOnFormLoad))
+                    value.AddObjectToInitOnLoad(Me)
                 End If
                 _ParentContainer = value
             End Set
@@ -96,7 +96,7 @@ Namespace UI.Windows.Forms
          System.ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Hidden)>
         Protected Sub InitializeObject() Implements IInitOnFormLoad.InitializeObject
             ' On form load, applies localization using LocalizationKey and PropertyToLocalize.
-            Localization.SetLocalizationOnControl(CType(Me, ILocalizable))
+            Localization.SetLocalizationOnControl(Me)
         End Sub
 
 #End Region
@@ -125,7 +125,7 @@ Namespace UI.Windows.Forms
                         'This will call the automatic localization 
                         '  if this control is being used inside of a form
                         '  which implements ILocalizableForm
-                        Localization.SetLocalizationOnControl(CType(Me, ILocalizable))
+                        Localization.SetLocalizationOnControl(Me)
                     End If
                 Catch ex As Exception
 
