@@ -2593,7 +2593,7 @@ Namespace UI.Windows.Forms
       Dim Handled As Boolean = False
       If PropertyName.Equals("Text") Then
         Handled = True
-        CType(Me, System.Windows.Forms.UserControl).Text = LocalizedText
+        Me.Text = LocalizedText
       ElseIf PropertyName.Equals("Title") Then
         Handled = True
         Title = LocalizedText
