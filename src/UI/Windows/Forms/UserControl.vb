@@ -113,7 +113,7 @@ Partial Public Class UserControl : Inherits System.Windows.Forms.UserControl : I
                     If Not host Is Nothing Then
                         ' GetInterfaces also returns inherited interfaces, so a root that derives
                         ' from a container type matches here too.
-                        If Array.IndexOf(CType(host.RootComponent.GetType.GetInterfaces(), System.Type()), GetType(IContainerControl)) > -1 Then
+                        If Array.IndexOf(host.RootComponent.GetType.GetInterfaces(), GetType(IContainerControl)) > -1 Then
                             ' the rootcomponent is a parent container control or a base class of a parent container control
                             If CObj(host.RootComponent) Is CObj(Me) Then
                                 ' we are a base class...
