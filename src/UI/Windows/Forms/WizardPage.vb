@@ -1388,8 +1388,8 @@ Namespace UI.Windows.Forms
                 If TypeOf Me.Parent Is WizardControl Then
                     ' The design-time size follows the wizard's page area. Setting Size raises
                     ' Resize again, but the sizes then match, so there is no loop.
-                    If Not (Me.Size.Equals(CType(Me.Wizard.pnlPageArea, Control).Size)) Then
-                        Me.Size = CType(Me.Wizard.pnlPageArea, Control).Size
+                    If Not (Me.Size.Equals(Me.Wizard.pnlPageArea.Size)) Then
+                        Me.Size = Me.Wizard.pnlPageArea.Size
                     End If
                 End If
             End If
