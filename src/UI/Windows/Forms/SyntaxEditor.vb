@@ -735,8 +735,7 @@ Namespace UI.Windows.Forms
         <Browsable(False)> _
         Public Shadows ReadOnly Property AcceptsTab() As Boolean
             Get
-                Dim returnValue As Boolean
-                Return returnValue
+                Return False
             End Get
         End Property
 
