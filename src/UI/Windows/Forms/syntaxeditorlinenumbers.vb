@@ -161,13 +161,13 @@ Namespace UI.Windows.Forms
 
 		Private Sub RenderNoEditor(ByVal dc As Graphics)
 			' Vertical text so the hint fits the narrow strip.
-			Dim czzText As New StringFormat(StringFormatFlags.DirectionVertical)
-			czzText.Alignment = StringAlignment.Center
-			czzText.LineAlignment = StringAlignment.Center
+			Dim hintFormat As New StringFormat(StringFormatFlags.DirectionVertical)
+			hintFormat.Alignment = StringAlignment.Center
+			hintFormat.LineAlignment = StringAlignment.Center
 
-			dc.DrawString("Attach to SyntaxEditor", Font, Brushes.DarkRed, ClientRectangle, czzText)
+			dc.DrawString("Attach to SyntaxEditor", Font, Brushes.DarkRed, ClientRectangle, hintFormat)
 
-			czzText.Dispose()
+			hintFormat.Dispose()
 		End Sub
 
 		''' <summary>
