@@ -272,13 +272,13 @@ Namespace UI.Windows.Forms
 		''' </summary>
 		Public Function Contains(Key As String) As Boolean
 			Dim search As IEnumerator
-			Dim state As Boolean = False
+			Dim found As Boolean = False
 			search = MyBase.InnerList.GetEnumerator()
 			While search.MoveNext
-				state = (CType(search.Current, ThemedLinkMenuItem)).Key.Equals(Key, StringComparison.OrdinalIgnoreCase)
-				If state = True Then Exit While
+				found = (CType(search.Current, ThemedLinkMenuItem)).Key.Equals(Key, StringComparison.OrdinalIgnoreCase)
+				If found = True Then Exit While
 			End While
-			Return (state)
+			Return (found)
 		End Function
 
 		Default Public Overloads Property Item(Index As Int32) As ThemedLinkMenuItem
@@ -296,44 +296,44 @@ Namespace UI.Windows.Forms
 		Default Public Overloads Property Item(ByVal Key As String) As ThemedLinkMenuItem
 			Get
 				Dim search As IEnumerator
-				Dim state As ThemedLinkMenuItem = Nothing
+				Dim match As ThemedLinkMenuItem = Nothing
 				search = MyBase.InnerList.GetEnumerator()
-				Dim field As ThemedLinkMenuItem
+				Dim current As ThemedLinkMenuItem
 				While search.MoveNext
-					field = CType(search.Current, ThemedLinkMenuItem)
-					If field.Key.Equals(Key, StringComparison.OrdinalIgnoreCase) = True Then
-						state = field
+					current = CType(search.Current, ThemedLinkMenuItem)
+					If current.Key.Equals(Key, StringComparison.OrdinalIgnoreCase) = True Then
+						match = current
 						Exit While
 					End If
 				End While
-				Return (state)
+				Return (match)
 			End Get
 			Set(value As ThemedLinkMenuItem)
 				' The setter replaces the first matching item in place. When no key matches,
 				' nothing is added or changed.
 				Dim search As IEnumerator
 				Dim position As Int32 = -1
-				Dim state As Boolean = False
+				Dim found As Boolean = False
 				search = MyBase.InnerList.GetEnumerator()
-				Dim field As ThemedLinkMenuItem
+				Dim current As ThemedLinkMenuItem
 				While search.MoveNext
-					field = CType(search.Current, ThemedLinkMenuItem)
+					current = CType(search.Current, ThemedLinkMenuItem)
 					position += 1
-					If field.Key.Equals(Key, StringComparison.OrdinalIgnoreCase) = True Then
-						state = True
+					If current.Key.Equals(Key, StringComparison.OrdinalIgnoreCase) = True Then
+						found = True
 						Exit While
 					End If
 				End While
-				If state = True Then MyBase.InnerList.Item(position) = value
+				If found = True Then MyBase.InnerList.Item(position) = value
 			End Set
 		End Property
 		Public Sub AddRange(ByVal Items As ThemedLinkMenuItem())
 			MyBase.InnerList.AddRange(Items)
 		End Sub
 		Public Function GetValues() As ThemedLinkMenuItem()
-			Dim state As ThemedLinkMenuItem() = New ThemedLinkMenuItem(MyBase.InnerList.Count - 1) {}
-			MyBase.InnerList.CopyTo(0, state, 0, MyBase.InnerList.Count)
-			Return (state)
+			Dim values As ThemedLinkMenuItem() = New ThemedLinkMenuItem(MyBase.InnerList.Count - 1) {}
+			MyBase.InnerList.CopyTo(0, values, 0, MyBase.InnerList.Count)
+			Return (values)
 		End Function
 		Protected Overrides Sub OnInsert(index As Integer, value As Object)
 			MyBase.OnInsert(index, value)
