@@ -56,13 +56,13 @@ Namespace UI.Windows.Forms
 		''' </summary>
 		Public Function Contains(PageName As String) As Boolean
 			Dim search As IEnumerator
-			Dim state As Boolean = False
+			Dim found As Boolean = False
 			search = MyBase.InnerList.GetEnumerator()
 			While search.MoveNext
-				state = (CType(search.Current, WizardPage)).Name.Equals(PageName, StringComparison.OrdinalIgnoreCase)
-				If state = True Then Exit While
+				found = (CType(search.Current, WizardPage)).Name.Equals(PageName, StringComparison.OrdinalIgnoreCase)
+				If found = True Then Exit While
 			End While
-			Return (state)
+			Return (found)
 		End Function
 
 		''' <summary>
@@ -82,35 +82,35 @@ Namespace UI.Windows.Forms
 		Default Public Overloads Property Item(ByVal PageName As String) As WizardPage
 			Get
 				Dim search As IEnumerator
-				Dim state As WizardPage = Nothing
+				Dim match As WizardPage = Nothing
 				search = MyBase.InnerList.GetEnumerator()
-				Dim field As WizardPage
+				Dim current As WizardPage
 				While search.MoveNext
-					field = CType(search.Current, WizardPage)
-					If field.Name.Equals(PageName, StringComparison.OrdinalIgnoreCase) = True Then
-						state = field
+					current = CType(search.Current, WizardPage)
+					If current.Name.Equals(PageName, StringComparison.OrdinalIgnoreCase) = True Then
+						match = current
 						Exit While
 					End If
 				End While
-				Return (state)
+				Return (match)
 			End Get
 			Set(value As WizardPage)
 				' The setter replaces the first page whose name matches. When no name matches,
 				' nothing is added or changed.
 				Dim search As IEnumerator
 				Dim position As Int32 = -1
-				Dim state As Boolean = False
+				Dim found As Boolean = False
 				search = MyBase.InnerList.GetEnumerator()
-				Dim field As WizardPage
+				Dim current As WizardPage
 				While search.MoveNext
-					field = CType(search.Current, WizardPage)
+					current = CType(search.Current, WizardPage)
 					position += 1
-					If field.Name.Equals(PageName, StringComparison.OrdinalIgnoreCase) = True Then
-						state = True
+					If current.Name.Equals(PageName, StringComparison.OrdinalIgnoreCase) = True Then
+						found = True
 						Exit While
 					End If
 				End While
-				If state = True Then MyBase.InnerList.Item(position) = value
+				If found = True Then MyBase.InnerList.Item(position) = value
 			End Set
 		End Property
 		''' <summary>
@@ -123,9 +123,9 @@ Namespace UI.Windows.Forms
 		''' Copies the collection items into an array and returns it to the request
 		''' </summary>
 		Public Function GetValues() As WizardPage()
-			Dim state As WizardPage() = New WizardPage(MyBase.InnerList.Count - 1) {}
-			MyBase.InnerList.CopyTo(0, state, 0, MyBase.InnerList.Count)
-			Return (state)
+			Dim values As WizardPage() = New WizardPage(MyBase.InnerList.Count - 1) {}
+			MyBase.InnerList.CopyTo(0, values, 0, MyBase.InnerList.Count)
+			Return (values)
 		End Function
 		Protected Overrides Sub OnInsert(index As Integer, value As Object)
 			MyBase.OnInsert(index, value)
