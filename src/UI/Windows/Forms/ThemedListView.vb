@@ -1068,7 +1068,7 @@ Namespace UI.Windows.Forms
 
             ' "\" is integer division. With Y 95, header 22, rows of 30 and Value 3, the row is 73
             ' \ 30 + 3 = 5.
-            NewSelected = CInt(((e.Y - _HeaderHeight) \ _RowHeight) + _VScrollbar.Value)
+            NewSelected = ((e.Y - _HeaderHeight) \ _RowHeight) + _VScrollbar.Value
 
             ' Clicks on the header or below the last row do nothing. Otherwise the row's selection
             ' is toggled.
