@@ -582,7 +582,7 @@ Partial Public Class ThemedDetailWindow
             If Not DetailWindowItemValue.ValueBold Then FontBold.Dispose() : FontBold = Font
 
             ' Fill in the back color for the value area...
-            DrawObj.FillRectangle(ValueBackBrush, _DescriptionColumnWidth + 1, LineYEnd + 1, Width - _DescriptionColumnWidth - 2, CInt(NextDrawYStart + CurrentItemHeight + 2) - (LineYEnd + 1))
+            DrawObj.FillRectangle(ValueBackBrush, _DescriptionColumnWidth + 1, LineYEnd + 1, Width - _DescriptionColumnWidth - 2, NextDrawYStart + CurrentItemHeight + 2 - (LineYEnd + 1))
 
             ' Setup heights...
             DrawSizeF = DrawObj.MeasureString(DetailWindowItemValue.Value, FontBold)
