@@ -115,30 +115,29 @@ Namespace UI.Windows.Forms
                                            ByVal renderArea As Drawing.Rectangle)
             Dim gp As New System.Drawing.Drawing2D.GraphicsPath
             Dim br As New Drawing.SolidBrush(glyphColor)
-            Dim triangleCenterW As Integer = 0
-            Dim triangleCenterH As Integer = 0
-            ' verticalInset is used as the triangle's width and horizontalInset as its height, so
-            ' the glyph is always 7 by 4 pixels, whatever the size of renderArea.
-            Dim verticalInset As Integer = 7
-            Dim horizontalInset As Integer = 4
+            Dim triangleLeft As Integer = 0
+            Dim triangleTop As Integer = 0
+            ' The glyph is always 7 by 4 pixels, whatever the size of renderArea.
+            Dim triangleWidth As Integer = 7
+            Dim triangleHeight As Integer = 4
 
             ' The / operator is floating-point division, so Floor rounds the offset down where
             ' CInt alone would round half to even. For a 17-pixel width, (17 - 7) / 2 = 5, so the
             ' triangle spans Left + 5 to Left + 12. An area narrower than 7 gives a negative
             ' offset and the triangle extends past Left.
-            triangleCenterW = renderArea.Left + _
-                CInt(Math.Floor((renderArea.Width - verticalInset) / 2))
+            triangleLeft = renderArea.Left + _
+                CInt(Math.Floor((renderArea.Width - triangleWidth) / 2))
             ' For a 20-pixel height, (20 - 4) / 2 = 8, so the flat edge sits at Top + 8 and the
             ' tip at Top + 12.
-            triangleCenterH = renderArea.Top + _
-                CInt(Math.Floor((renderArea.Height - horizontalInset) / 2))
+            triangleTop = renderArea.Top + _
+                CInt(Math.Floor((renderArea.Height - triangleHeight) / 2))
 
-            gp.AddLine(triangleCenterW, triangleCenterH, _
-                               triangleCenterW + verticalInset, triangleCenterH)
+            gp.AddLine(triangleLeft, triangleTop, _
+                               triangleLeft + triangleWidth, triangleTop)
             ' The tip is 3 pixels in from the first corner of the 7-pixel edge.
-            gp.AddLine(triangleCenterW + verticalInset, triangleCenterH, _
-                                 triangleCenterW + 3, triangleCenterH + horizontalInset)
-            gp.AddLine(triangleCenterW, triangleCenterH, triangleCenterW, triangleCenterH)
+            gp.AddLine(triangleLeft + triangleWidth, triangleTop, _
+                                 triangleLeft + 3, triangleTop + triangleHeight)
+            gp.AddLine(triangleLeft, triangleTop, triangleLeft, triangleTop)
 
             ' CloseAllFigures adds the edge from the tip back to the first corner, which completes
             ' the triangle.
