@@ -109,11 +109,11 @@ Namespace UI.Windows.Forms
             If Not _buffer Is Nothing Then
 
                 'Compose new event args with the buffer's graphics
-                Dim [CType] As PaintEventArgs = _
+                Dim paintArgs As PaintEventArgs = _
                      New PaintEventArgs(_buffer.Graphics, e.ClipRectangle)
 
                 'Tell base class to paint to the buffer
-                OnStrataPaint([CType])
+                OnStrataPaint(paintArgs)
 
                 'Copy the cached image to the form
                 _buffer.Render(e.Graphics)
