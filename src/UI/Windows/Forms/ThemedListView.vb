@@ -269,7 +269,7 @@ Namespace UI.Windows.Forms
             Dim Columns(_ListView.Columns.Count - 1) As ColumnHeader
             Dim Showing() As Boolean
             Dim EndPos(), ShowingWidth() As Integer
-            Dim HeaderShadowBrush As SolidBrush
+            Dim HeaderTextBrush As SolidBrush
             Dim ColumnOffset As Integer = 0
             Dim CurrentColumn As ColumnHeader
             Dim DrawRegion, HeaderRectangle As Rectangle
@@ -353,10 +353,10 @@ Namespace UI.Windows.Forms
                 ' text and a darker shadow.
                 _ShadowBrush.Dispose()
                 If VisualStyles.VisualStyleInformation.ColorScheme.Equals("Metallic") Then
-                    HeaderShadowBrush = New SolidBrush(Color.Black)
+                    HeaderTextBrush = New SolidBrush(Color.Black)
                     _ShadowBrush = New SolidBrush(Color.FromArgb(50, 0, 0, 0))
                 Else
-                    HeaderShadowBrush = New SolidBrush(Color.White)
+                    HeaderTextBrush = New SolidBrush(Color.White)
                     _ShadowBrush = New SolidBrush(Color.FromArgb(130, 0, 0, 0))
                 End If
 
@@ -404,13 +404,13 @@ Namespace UI.Windows.Forms
                         ' The text is drawn twice: a shadow offset by one pixel, then the
                         ' foreground on top.
                         Canvas.DrawString(CurrentColumn.Text, HeaderFont, _ShadowBrush, TextX + 1, TextY + 1)
-                        Canvas.DrawString(CurrentColumn.Text, HeaderFont, HeaderShadowBrush, TextX, TextY)
+                        Canvas.DrawString(CurrentColumn.Text, HeaderFont, HeaderTextBrush, TextX, TextY)
                         Canvas.ResetClip()
                     End If
                 Next
 
                 HeaderFont.Dispose()
-                HeaderShadowBrush.Dispose()
+                HeaderTextBrush.Dispose()
                 Return
             End If
 
