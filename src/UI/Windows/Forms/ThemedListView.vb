@@ -931,9 +931,9 @@ Namespace UI.Windows.Forms
             Dim ScrollableHeight As Integer = GetScrollableHeight()
             Dim VisibleHeight As Integer = GetVisibleHeight()
             Dim NeedVScroll As Boolean = ScrollableHeight > VisibleHeight
-            Dim ScrollablewWidth As Integer = GetScrollableWidth()
+            Dim ScrollableWidth As Integer = GetScrollableWidth()
             Dim VisibleWidth As Integer = GetVisibleWidth()
-            Dim NeedHScroll As Boolean = ScrollablewWidth > VisibleWidth
+            Dim NeedHScroll As Boolean = ScrollableWidth > VisibleWidth
 
             If NeedVScroll Then
                 'The scrollbar was reported as not functioning properly,
@@ -975,7 +975,7 @@ Namespace UI.Windows.Forms
                 ' The horizontal scrollbar counts pixels. With columns totalling 600 and Width
                 ' 400, Maximum is 600 - 4 - 1 + 15 = 610 and LargeChange is 392, so Value can
                 ' reach 219.
-                Dim HSBMaximum As Integer = ScrollablewWidth - BORDER - 1 + SCROLL_BAR_WIDTH
+                Dim HSBMaximum As Integer = ScrollableWidth - BORDER - 1 + SCROLL_BAR_WIDTH
                 If _HScrollbar.Maximum <> HSBMaximum Then _HScrollbar.Maximum = HSBMaximum
 
                 Dim HSBLeft As Integer = BORDER
