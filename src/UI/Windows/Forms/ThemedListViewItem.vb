@@ -430,7 +430,7 @@ Namespace UI.Windows.Forms
                     ' Deselect all items EXCEPT the calling sender (item)
                     ' if an item shouldn't be selected if it hasn't been already at this point.
                     '
-                    If CType(sender, ThemedListViewItem).Selected = False Then
+                    If li.Selected = False Then
 
                         'item has become unselected, let's remove him from our list of selected items
                         UnselectItem(li)
@@ -461,7 +461,7 @@ Namespace UI.Windows.Forms
                     ' Deselect all items INCLUDING the calling sender (item)
                     ' if the calling item is enabled.
                     '
-                    If CType(sender, ThemedListViewItem).Selected = True Then
+                    If li.Selected = True Then
 
                         ' DisabledItemsOnly tracks at most one item. The first one to select is
                         ' recorded; a different sender clears all selections and is recorded
