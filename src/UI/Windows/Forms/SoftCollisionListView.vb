@@ -70,7 +70,7 @@ Namespace UI.Windows.Forms
 
             'Now iterate through each cell, because we're overriding the drawing of the radio checks
             Dim CurrentCell As ThemedListViewDrawnCell
-            Dim PropertyIsScalar As Boolean
+            Dim IsChosenValue As Boolean
             For Each CurrentCell In DrawnCells
 
                 'See if we have draw for this cell
@@ -79,19 +79,19 @@ Namespace UI.Windows.Forms
                 '-If we're looking at the value for this local value and it isn't being accepted, then draw
                 If CurrentCell.SubItemIndex = 1 AndAlso _
                         Not CType(CurrentCell.Item.Tag, FieldCollision).AcceptServerData Then
-                    PropertyIsScalar = True
+                    IsChosenValue = True
                 ElseIf CurrentCell.SubItemIndex = 2 AndAlso _
                         CType(CurrentCell.Item.Tag, FieldCollision).AcceptServerData Then
-                    PropertyIsScalar = True
+                    IsChosenValue = True
                 Else
-                    PropertyIsScalar = False
+                    IsChosenValue = False
                 End If
 
                 'Clip so we don't erase 1 pixel borders we've already drawn
                 Canvas.SetClip(CurrentCell.Bounds)
 
                 'Fill in the back
-                If PropertyIsScalar Then
+                If IsChosenValue Then
                     ' The fill is inset by one pixel at the top and bottom so the grid lines stay
                     ' visible.
                     Canvas.FillRectangle(Brushes.White, New Rectangle( _
@@ -104,7 +104,7 @@ Namespace UI.Windows.Forms
                 Dim DrawY As Integer = CurrentCell.Location.Y + CheckY
 
                 'Draw the radio check
-                If PropertyIsScalar Then
+                If IsChosenValue Then
                     RadioButtonRenderer.DrawRadioButton(Canvas, _
                         New Point(DrawX, DrawY), CheckSelectedState)
                 Else
@@ -113,7 +113,7 @@ Namespace UI.Windows.Forms
                 End If
 
                 'Draw the text
-                If PropertyIsScalar Then
+                If IsChosenValue Then
                     DrawX = CurrentCell.Location.X + LeftCellPadding
                     DrawY = CurrentCell.Location.Y + TextY - 1
                     Canvas.DrawString(CurrentCell.Item.SubItems(CurrentCell.SubItemIndex).Text, _
