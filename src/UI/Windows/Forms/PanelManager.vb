@@ -241,12 +241,12 @@ Namespace UI.Windows.Forms
         End If
 
         ' turn on the new page
-        Dim OldPage As PanelManagerPage = Me._PageCollection(Index)
+        Dim NewPage As PanelManagerPage = Me._PageCollection(Index)
 
         ' only if the page has been loaded
-        If Not OldPage.IsDisposed Then
+        If Not NewPage.IsDisposed Then
           ' If the page is disposed, the index stays unchanged and no event is raised.
-          OldPage.Visible = True
+          NewPage.Visible = True
 
           ' set the current active page indicator variables
           Me._CurrentPageIndex = Index
