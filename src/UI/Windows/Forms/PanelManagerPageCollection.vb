@@ -110,7 +110,7 @@ Namespace UI.Windows.Forms
       Dim targetCollection As New PanelManagerPageCollection
       For Each Item As PanelManagerPage In Me.InnerList
         ' Each page is duplicated by its own Clone, so the copy holds new page objects.
-        targetCollection.Add(CType(Item.Clone(), PanelManagerPage))
+        targetCollection.Add(Item.Clone())
       Next
       Clone = targetCollection
     End Function
