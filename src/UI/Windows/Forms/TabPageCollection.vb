@@ -147,7 +147,7 @@ Namespace UI.Windows.Forms
 
       ' Iterates the TabControl's collection, not the base list.
       For Each Page As TabPage In Me._InnerList
-        targetCollection.Add(CType(Page.Clone, TabPage))
+        targetCollection.Add(Page.Clone)
       Next
 
       Clone = targetCollection
