@@ -61,13 +61,13 @@ Namespace UI.Windows.Forms
         Return ItemFound
       End Get
       Set(ByVal Value As PanelManagerPage)
-        Dim ItemFound As Integer
-        ItemFound = -1
+        Dim ItemIndex As Integer
+        ItemIndex = -1
         Dim ItemWasFound As Boolean = False
         For Each TmpItem As PanelManagerPage In Me.InnerList
           ' The counter starts at -1 and is incremented before the test, so on a match it holds
           ' the zero-based index.
-          ItemFound = ItemFound + 1
+          ItemIndex = ItemIndex + 1
           If (TmpItem.Name.Equals(PageName, StringComparison.OrdinalIgnoreCase)) Then
             ItemWasFound = True
             Exit For
@@ -75,7 +75,7 @@ Namespace UI.Windows.Forms
         Next
         ' An unknown name is ignored without error.
         If ItemWasFound Then
-          Me.InnerList.Item(ItemFound) = Value
+          Me.InnerList.Item(ItemIndex) = Value
         End If
       End Set
     End Property
