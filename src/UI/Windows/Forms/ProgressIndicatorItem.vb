@@ -142,13 +142,13 @@ Namespace UI.Windows.Forms
         Return ItemFound
       End Get
       Set(ByVal Value As ProgressIndicatorItem)
-        Dim ItemFound As Integer
-        ItemFound = -1
+        Dim ItemIndex As Integer
+        ItemIndex = -1
         Dim ItemWasFound As Boolean = False
         For Each TmpItem As ProgressIndicatorItem In Me.InnerList
           ' The counter starts at -1 and is incremented before the test, giving the zero-based
           ' index of the match.
-          ItemFound = ItemFound + 1
+          ItemIndex = ItemIndex + 1
           If (TmpItem.Key.Equals(Key, StringComparison.OrdinalIgnoreCase)) Then
             ItemWasFound = True
             Exit For
@@ -156,7 +156,7 @@ Namespace UI.Windows.Forms
         Next
         ' An unknown key is ignored without error.
         If ItemWasFound Then
-          Me.InnerList.Item(ItemFound) = Value
+          Me.InnerList.Item(ItemIndex) = Value
         End If
       End Set
     End Property
