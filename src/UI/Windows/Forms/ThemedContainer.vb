@@ -2434,7 +2434,7 @@ Namespace UI.Windows.Forms
       Dim ChangeAmount, ChangeTo As Integer
       ' The number of steps is the speed divided by 100, and each step pauses 10 ms. For example,
       ' 1500 gives 15 steps and 5000 gives 50.
-      Dim DisplayTime As Integer = _MinimizeScrollSpeed / 100
+      Dim StepCount As Integer = _MinimizeScrollSpeed / 100
       Dim Looper As Integer
       ' While this flag is set, DrawControl paints the cached body image instead of the gradient
       ' and watermark. The flag is cleared only at the end of this method.
@@ -2442,11 +2442,11 @@ Namespace UI.Windows.Forms
       If _BodyVisible Then
         ' This is the pixel change per step. For example, with an original height of 325, a title
         ' of 25 and 15 steps, the change is (325 - 25) / 15 = 20 pixels per step.
-        ChangeAmount = (_OrgHeight - _TitleHeight) / DisplayTime
+        ChangeAmount = (_OrgHeight - _TitleHeight) / StepCount
         ChangeTo = _OrgHeight
       Else
         ' The sign is negated so the For loop counts down toward the title height when collapsing.
-        ChangeAmount = (_OrgHeight - _TitleHeight) / DisplayTime * -1
+        ChangeAmount = (_OrgHeight - _TitleHeight) / StepCount * -1
         ChangeTo = _TitleHeight
       End If
       ' Assigning Looper inside the loop changes the loop counter itself. Clamping it to ChangeTo
