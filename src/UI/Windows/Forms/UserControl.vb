@@ -115,7 +115,7 @@ Partial Public Class UserControl : Inherits System.Windows.Forms.UserControl : I
                         ' from a container type matches here too.
                         If Array.IndexOf(host.RootComponent.GetType.GetInterfaces(), GetType(IContainerControl)) > -1 Then
                             ' the rootcomponent is a parent container control or a base class of a parent container control
-                            If CObj(host.RootComponent) Is CObj(Me) Then
+                            If host.RootComponent Is Me Then
                                 ' we are a base class...
                                 _ParentContainer = Nothing
                             Else
@@ -215,8 +215,8 @@ Partial Public Class UserControl : Inherits System.Windows.Forms.UserControl : I
             ' Pre-init objects run before ordinary ones. Each must also implement IInitOnFormLoad,
             ' or the cast throws. Each one gets ParentFormLoading before InitializeObject.
             For Each c In _PreInitObjects
-                CType(c, IInitOnFormLoad).RaiseParentFormLoadingEvent()
-                CType(c, IInitOnFormLoad).InitializeObject()
+                c.RaiseParentFormLoadingEvent()
+                c.InitializeObject()
             Next
 
             _ObjectsToInit.Sort(l)
