@@ -261,7 +261,7 @@ Namespace UI.Windows.Forms
         ''' </summary>
         Private Sub ProcessPaste()
             '' make sure we have text on the clipboard
-            Dim selLength As Integer = Me.SelectionStart
+            Dim selStart As Integer = Me.SelectionStart
 
             ' now format the text based on the current clipboard text
             If (Clipboard.ContainsText) Then
@@ -289,7 +289,7 @@ Namespace UI.Windows.Forms
                 ' The whole pasted range is recoloured next.
                 LockScreen.Lock(Me.Handle)
                 ' reset the selection data
-                Me.SelectionStart = selLength
+                Me.SelectionStart = selStart
                 ' The selection is set to exactly the pasted range for HighlightArea.SelectedText.
                 ' For example, 12 characters inserted at 40 select 40 to 52, and the caret ends at
                 ' 52.
@@ -299,7 +299,7 @@ Namespace UI.Windows.Forms
                 Me.ColorizeText(HighlightArea.SelectedText)
 
                 ' set the cursor to the end of the selected line
-                Me.SelectionStart = selLength + sPastingText.Length
+                Me.SelectionStart = selStart + sPastingText.Length
                 Me.SelectionLength = 0
 
                 LockScreen.Unlock()
