@@ -847,11 +847,11 @@ Namespace UI.Windows.Forms
         ''' <summary>
         ''' Sets the per-button enabled status.
         ''' </summary>
-        ''' <param name="ForceFontRelatedButtonsToDisabled"></param>
+        ''' <param name="EnableFontRelatedButtons"></param>
         ''' <remarks>This method should be called by the object that is hosting the toolstrip whenever
         ''' the contents of the RTF control changes (e.g. when a user moves the cursor within the RTF
         ''' control).</remarks>
-        Private Sub SetToolbarAvailability(Optional ByVal ForceFontRelatedButtonsToDisabled As Boolean = False)
+        Private Sub SetToolbarAvailability(Optional ByVal EnableFontRelatedButtons As Boolean = False)
 
             ' With no active box, every item except separators is disabled and nothing below runs,
             ' so the tooltips keep their last text.
@@ -891,7 +891,7 @@ Namespace UI.Windows.Forms
             End If
             ' True enables the four style buttons according to the faces of the selection's family
             ' and needs SelectionFont to be non-null. False, the default, disables them.
-            If ForceFontRelatedButtonsToDisabled = True Then
+            If EnableFontRelatedButtons = True Then
                 Me.SetToolbarStyleButtons(_ActiveRichTextControl.SelectionFont.Name)
             Else
                 Me.cmdBold.Enabled = False
