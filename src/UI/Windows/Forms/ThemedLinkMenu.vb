@@ -1231,7 +1231,7 @@ Public Class ThemedLinkMenu
         Dim ImageDrawingArea As Rectangle
         Dim marginX As Integer
         Dim DefaultFont As Font
-        Dim DefaultFonStyle As FontStyle
+        Dim DefaultFontStyle As FontStyle
         Dim DrawImageScalingSize As Size
         ' Created up front so the same arguments carry Handled back from the owner-draw event to
         ' the background decision below.
@@ -1274,17 +1274,17 @@ Public Class ThemedLinkMenu
         ' Draw text
         If Item.IsSubItem Then
             ItemHeight = _SubItemHeight
-            DefaultFonStyle = Nothing
-            DefaultFonStyle = FontStyle.Regular
-            If RenderFont.Bold Then DefaultFonStyle = DefaultFonStyle Or FontStyle.Bold
-            If RenderFont.Italic Then DefaultFonStyle = DefaultFonStyle Or FontStyle.Italic
-            If RenderFont.Strikeout Then DefaultFonStyle = DefaultFonStyle Or FontStyle.Strikeout
-            If RenderFont.Underline Then DefaultFonStyle = DefaultFonStyle Or FontStyle.Underline
+            DefaultFontStyle = Nothing
+            DefaultFontStyle = FontStyle.Regular
+            If RenderFont.Bold Then DefaultFontStyle = DefaultFontStyle Or FontStyle.Bold
+            If RenderFont.Italic Then DefaultFontStyle = DefaultFontStyle Or FontStyle.Italic
+            If RenderFont.Strikeout Then DefaultFontStyle = DefaultFontStyle Or FontStyle.Strikeout
+            If RenderFont.Underline Then DefaultFontStyle = DefaultFontStyle Or FontStyle.Underline
             ' Sub-links use the state font one point smaller, with the same family and style, so
             ' the default 9-point fonts give 8-point sub-link text. A state font of 1 point or
             ' less makes this size zero or negative, which the Font constructor rejects,
             ' abandoning the paint.
-            DefaultFont = New Font(RenderFont.FontFamily, RenderFont.SizeInPoints - 1, DefaultFonStyle, GraphicsUnit.Point)
+            DefaultFont = New Font(RenderFont.FontFamily, RenderFont.SizeInPoints - 1, DefaultFontStyle, GraphicsUnit.Point)
         Else
             ItemHeight = _ItemHeight
             ' Cloned so the Dispose at the end releases a private copy, never the font held by the
