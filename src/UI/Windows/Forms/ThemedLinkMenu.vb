@@ -1673,10 +1673,10 @@ Public Class ThemedLinkMenu
         Dim ActivatedItem As ThemedLinkMenuItem = Me.ActiveItem
         If ActivatedItem Is Nothing = False Then
             ActivatedItem.State = LinkMenuItemState.Normal
-            Dim Buffer As Rectangle = ActivatedItem.Bounds
+            Dim ItemBounds As Rectangle = ActivatedItem.Bounds
             ' Repaints the row band from 2 pixels above to 2 pixels below the item: bounds at y 31
             ' and 25 high invalidate y 29 for 29 pixels.
-            Me.Invalidate(New Rectangle(0, Buffer.Top - PIXEL_BUFFER, Me.Width, Buffer.Height + PIXEL_BUFFER + PIXEL_BUFFER))
+            Me.Invalidate(New Rectangle(0, ItemBounds.Top - PIXEL_BUFFER, Me.Width, ItemBounds.Height + PIXEL_BUFFER + PIXEL_BUFFER))
         End If
 
     End Sub
