@@ -1728,12 +1728,12 @@ Public Class ThemedLinkMenu
     ''' <remarks></remarks>
     Public Function SetActiveItem(ByVal Item As ThemedLinkMenuItem) As Boolean
         ' Variables
-        Dim ActivatedItem As ThemedLinkMenuClickingEventArgs = New ThemedLinkMenuClickingEventArgs(Item)
+        Dim ChangingArgs As ThemedLinkMenuClickingEventArgs = New ThemedLinkMenuClickingEventArgs(Item)
         ' Returns True when the activation went ahead. Under ClickAndStick a root item becomes
         ' Selected and replaces the previous root selection. A sub-link ends Normal and leaves its
         ' Selected parent, and so the open sub-list, in place. Under any other behavior a root
         ' item clears the selection and also ends Normal.
-        Dim ActivatedEvent As ThemedLinkMenuClickEventArgs = New ThemedLinkMenuClickEventArgs(Item)
+        Dim ChangedArgs As ThemedLinkMenuClickEventArgs = New ThemedLinkMenuClickEventArgs(Item)
         Dim ReturnValue As Boolean = False
 
         ' Nothing to do if the item is already the active item
@@ -1744,11 +1744,11 @@ Public Class ThemedLinkMenu
         End If
 
         ' Raise ActivatedChanging Event
-        OnActiveItemChanging(Me, ActivatedItem)
+        OnActiveItemChanging(Me, ChangingArgs)
 
         ' A veto from ActiveItemChanging returns the item to Normal, clearing the Down state left
         ' by the press. The current selection is untouched.
-        If ActivatedItem.Cancel Then
+        If ChangingArgs.Cancel Then
             ' Set the item's state
             Item.State = LinkMenuItemState.Normal
         Else
@@ -1786,7 +1786,7 @@ Public Class ThemedLinkMenu
             End If
 
             ' Raise the ActiveItemChanged event
-            OnActiveItemChanged(Me, ActivatedEvent)
+            OnActiveItemChanged(Me, ChangedArgs)
 
         End If
 
