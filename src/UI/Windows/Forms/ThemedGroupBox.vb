@@ -168,16 +168,16 @@ Namespace UI.Windows.Forms
             Get
                 Try
                     If (_ParentContainer Is Nothing AndAlso DesignMode) Then
-                        Dim RootInfo As IDesignerHost = CType(GetService(GetType(IDesignerHost)), IDesignerHost)
+                        Dim DesignerHost As IDesignerHost = CType(GetService(GetType(IDesignerHost)), IDesignerHost)
 
-                        If Not RootInfo Is Nothing Then
-                            If Array.IndexOf(RootInfo.RootComponent.GetType().GetInterfaces(), GetType(IContainerControl)) <= -1 AndAlso RootInfo.RootComponent IsNot Me Then
+                        If Not DesignerHost Is Nothing Then
+                            If Array.IndexOf(DesignerHost.RootComponent.GetType().GetInterfaces(), GetType(IContainerControl)) <= -1 AndAlso DesignerHost.RootComponent IsNot Me Then
                                 _ParentContainer = Nothing
                             Else
-                                If (RootInfo.RootComponent Is Me) Then
+                                If (DesignerHost.RootComponent Is Me) Then
                                     _ParentContainer = Nothing
                                 Else
-                                    _ParentContainer = CType(RootInfo.RootComponent, IContainerControl)
+                                    _ParentContainer = CType(DesignerHost.RootComponent, IContainerControl)
                                 End If
                             End If
                         End If
