@@ -522,12 +522,12 @@ Namespace UI.Windows.Forms
                     ' back to clearing with the base colour.
                     _Background = New Bitmap(Width, Height)
 
-                    Dim txtGraphics As Graphics = Graphics.FromImage(_Background)
-                    Dim ea As New PaintEventArgs(txtGraphics, e.ClipRectangle)
+                    Dim backgroundGraphics As Graphics = Graphics.FromImage(_Background)
+                    Dim ea As New PaintEventArgs(backgroundGraphics, e.ClipRectangle)
 
                     MyBase.OnPaintBackground(ea)
 
-                    txtGraphics.Dispose()
+                    backgroundGraphics.Dispose()
                     ea.Dispose()
                 Catch ex As Exception
 
