@@ -1083,7 +1083,7 @@ Namespace UI.Windows.Forms
             Dim TitleSize As SizeF = DrawObj.MeasureString(_Title, _DrawTitleFont)
             Dim rect As Rectangle
             Dim Pad As Integer = CInt(_CornerCurve / 2)
-            Dim block As Boolean = False
+            Dim TitleOnBorder As Boolean = False
             Dim BorderPen As Pen = Nothing
 
             Try
@@ -1107,12 +1107,12 @@ Namespace UI.Windows.Forms
                     End If
                 Else
                     rect = New Rectangle(0, CInt(TitleSize.Height / 2), Width - 1, Height - CInt(TitleSize.Height / 2) - 1)
-                    block = True
+                    TitleOnBorder = True
                 End If
 
                 ' For Tabbed, the gradient spans the whole control so the raised tab is filled
                 ' with the same gradient as the body.
-                If block = True AndAlso _DrawTitleStyle = ThemedGroupBoxTitleType.Tabbed Then
+                If TitleOnBorder = True AndAlso _DrawTitleStyle = ThemedGroupBoxTitleType.Tabbed Then
                     GradBrush = New LinearGradientBrush(New Rectangle(0, 0, Width - 1, Height - 1), Color.FromArgb(_DrawBackgroundOpacity, _DrawGradientBegin), Color.FromArgb(_DrawBackgroundOpacity, _DrawGradientEnd), _DrawGradientDirection)
                 Else
                     GradBrush = New LinearGradientBrush(rect, Color.FromArgb(_DrawBackgroundOpacity, _DrawGradientBegin), Color.FromArgb(_DrawBackgroundOpacity, _DrawGradientEnd), _DrawGradientDirection)
