@@ -714,9 +714,9 @@ Partial Public Class WizardNavigation
         Dim BackgroundBrush As SolidBrush
         ' The Standard style also needs a WizardControl parent. Otherwise the error reaches
         ' OnPaint's Catch and nothing is drawn.
-        Dim theWizardPage As WizardControl = CType(Me.Parent, WizardControl)
-        If Not theWizardPage.CurrentPage Is Nothing Then
-            BackgroundBrush = New SolidBrush(theWizardPage.CurrentPage.BackColor)
+        Dim theWiz As WizardControl = CType(Me.Parent, WizardControl)
+        If Not theWiz.CurrentPage Is Nothing Then
+            BackgroundBrush = New SolidBrush(theWiz.CurrentPage.BackColor)
         Else
             BackgroundBrush = New SolidBrush(System.Drawing.SystemColors.Control)
         End If
