@@ -825,8 +825,7 @@ Namespace UI.Windows.Forms
 		End Sub
 
 		Private Function AdjustPadding() As Padding
-			Dim Result As New Padding()
-			Return Result
+			Return New Padding()
 		End Function
 
 #End Region
