@@ -705,9 +705,7 @@ Namespace UI.Windows.Forms
     End Sub
 
     Private Function AdjustPadding() As Padding
-        Dim pad As New Padding
-
-        Return pad
+        Return New Padding
     End Function
 
     ''' <summary>
