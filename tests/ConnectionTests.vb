@@ -7,7 +7,7 @@ Imports VelmeNex.StrataFrame.Messaging
 Imports VelmeNex.StrataFrame.UI.Windows.Forms
 
 ''' <summary>
-''' The connection wizards, the connection files and the SQL Server schema (D1-D6), against the
+''' The connection wizards, the connection files and the SQL Server schema, against the
 ''' PostgreSQL server behind the SqlClient stand-in. Every test keeps its connection files in a
 ''' folder of its own.
 ''' </summary>
@@ -139,7 +139,7 @@ Public Class ConnectionTests
 
 #End Region
 
-#Region " D1 ConnectionWizard, ConnectionManager "
+#Region " ConnectionWizard, ConnectionManager "
 
     <Fact>
     Public Sub TheConnectionWizardSavesTheConnectionThatBecomesTheDataSource()
@@ -264,7 +264,7 @@ Public Class ConnectionTests
 
 #End Region
 
-#Region " D2 SharedSettingsWizard "
+#Region " SharedSettingsWizard "
 
     <Fact>
     Public Sub TheSharedSettingsWizardWritesAFileThatTheSqlServerPageImports()
@@ -307,7 +307,7 @@ Public Class ConnectionTests
 
 #End Region
 
-#Region " D3 DBEShowApplicationConnectionStrings "
+#Region " DBEShowApplicationConnectionStrings "
 
     <Fact>
     Public Sub TheConnectionListCopiesDeletesAllButTheLastAndSelectsASet()
@@ -356,7 +356,7 @@ Public Class ConnectionTests
 
 #End Region
 
-#Region " D4 SQLServerSchema, D5 SQLStructure "
+#Region " SQLServerSchema, SQLStructure "
 
     <Fact>
     Public Sub TheSchemaListsThisMachinesServerItsDatabasesAndChecksALogin()
@@ -392,7 +392,7 @@ Public Class ConnectionTests
 
 #End Region
 
-#Region " D6 connection business objects "
+#Region " Connection business objects "
 
     <Fact>
     Public Sub TheApplicationFileKeepsOneActiveSetPerApplicationKey()

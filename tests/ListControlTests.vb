@@ -107,7 +107,7 @@ Public Class ListControlTests
     End Function
 
     ''' <summary>
-    ''' W3: a combo box on a form fills itself from a business object method when the form loads,
+    ''' A combo box on a form fills itself from a business object method when the form loads,
     ''' and its SelectedValue follows the bound field and writes it back.
     ''' </summary>
     <Fact>
@@ -219,7 +219,7 @@ Public Class ListControlTests
     End Class
 
     ''' <summary>
-    ''' W4: the ListView fills from a business object method, shapes rows through RowPopulating,
+    ''' The ListView fills from a business object method, shapes rows through RowPopulating,
     ''' and its add and edit buttons open the child form through ChildFormDialog, requery and
     ''' reselect; delete asks and removes.
     ''' </summary>

@@ -67,7 +67,7 @@ Public Class StandAloneControlTests
 
 #End Region
 
-#Region " W9 wizard, W10 progress indicator "
+#Region " Wizard, progress indicator "
 
     Private Shared Function NewWizard(ByVal progress As ProgressIndicator, ByVal ParamArray titles() As String) As WizardControl
         Dim Wizard As New WizardControl With {.Dock = DockStyle.Fill, .ProgressIndicatorInstance = progress}
@@ -197,7 +197,7 @@ Public Class StandAloneControlTests
 
 #End Region
 
-#Region " W2 date box "
+#Region " Date box "
 
     <Fact>
     Public Sub DateBoxTakesTypedDatesShortcutKeysAndAPickFromItsCalendar()
@@ -299,7 +299,7 @@ Public Class StandAloneControlTests
 
 #End Region
 
-#Region " W16 calendars "
+#Region " Calendars "
 
     <Fact>
     Public Sub CalendarManagerLaysOutMonthsAndSharesTheClickedDate()
@@ -359,7 +359,7 @@ Public Class StandAloneControlTests
 
 #End Region
 
-#Region " W14 rich text, syntax editor "
+#Region " Rich text, syntax editor "
 
     <Fact>
     Public Sub ToolStripBoldsTheSelectionAndTheSyntaxEditorColoursKeywordsBesideItsLineNumbers()
@@ -438,7 +438,7 @@ Public Class StandAloneControlTests
 
 #End Region
 
-#Region " W18 tab order "
+#Region " Tab order "
 
     <Fact>
     Public Sub EnterAdvancesThroughTheTabOrderAndWrapsAtTheEnd()
@@ -492,7 +492,7 @@ Public Class StandAloneControlTests
 
 #End Region
 
-#Region " W19 checked tree view "
+#Region " Checked tree view "
 
     <Fact>
     Public Sub CheckingANodeCascadesDownAndMarksItsParentsPartlyChecked()
@@ -532,7 +532,7 @@ Public Class StandAloneControlTests
 
 #End Region
 
-#Region " W20 popup "
+#Region " Popup "
 
     <Fact>
     Public Sub PopupDropsBelowItsOwnerAndStaysOnTheScreen()

@@ -200,7 +200,7 @@ Public Class WebTests
         _Site = site
     End Sub
 
-    ''' <summary>B1: the page shows its session's business object; a posted text reaches it.</summary>
+    ''' <summary>The page shows its session's business object; a posted text reaches it.</summary>
     <Fact>
     Public Sub ThePageShowsTheSessionsBusinessObjectAndAPostedTextReachesIt()
         Dim Browser As New WebBrowserSession(_Site.Host)
@@ -217,7 +217,7 @@ Public Class WebTests
         Assert.Contains("value=""Ada Lovelace"" name=""txtName""", New WebBrowserSession(_Site.Host).Get())
     End Sub
 
-    ''' <summary>B2: a broken rule renders right after the control bound to its field.</summary>
+    ''' <summary>A broken rule renders right after the control bound to its field.</summary>
     <Fact>
     Public Sub ABrokenRuleRendersBesideItsControl()
         Dim Browser As New WebBrowserSession(_Site.Host)
@@ -233,7 +233,7 @@ Public Class WebTests
         Return Regex.Matches(List, "<option( selected=""selected"")? value=""([^""]*)"">([^<]*)<").Cast(Of Match).Select(Function(m) If(m.Groups(1).Success, "*", "") & m.Groups(2).Value & "=" & m.Groups(3).Value).ToArray()
     End Function
 
-    ''' <summary>B3: lists fill from an enumeration and from a business object method, and bind.</summary>
+    ''' <summary>Lists fill from an enumeration and from a business object method, and bind.</summary>
     <Fact>
     Public Sub ListsFillFromAnEnumAndFromABusinessObjectMethodAndBindTheirSelection()
         Dim Browser As New WebBrowserSession(_Site.Host)
@@ -257,7 +257,7 @@ Public Class WebTests
         Next
     End Sub
 
-    ''' <summary>B4: the ListView shows a row per record, sorted, shaped by RowPopulating.</summary>
+    ''' <summary>The ListView shows a row per record, sorted, shaped by RowPopulating.</summary>
     <Fact>
     Public Sub TheListViewShowsARowPerRecordSortedAndShapedByRowPopulating()
         Dim Browser As New WebBrowserSession(_Site.Host)
@@ -269,7 +269,7 @@ Public Class WebTests
         Assert.Matches("<tr class=""inactive"">\s*<td>Alan Turing</td>", Browser.Html)
     End Sub
 
-    ''' <summary>B5: the grid pages, sorts, updates and deletes through WebBusinessBindingSource.</summary>
+    ''' <summary>The grid pages, sorts, updates and deletes through WebBusinessBindingSource.</summary>
     <Fact>
     Public Sub TheGridPagesSortsUpdatesAndDeletesThroughTheBindingSource()
         Dim Browser As New WebBrowserSession(_Site.Host)
@@ -288,7 +288,7 @@ Public Class WebTests
         Assert.DoesNotContain("Page$3", Browser.Html)
     End Sub
 
-    ''' <summary>B6: the thumbnail viewer renders its items; its larger-image window shows one.</summary>
+    ''' <summary>The thumbnail viewer renders its items; its larger-image window shows one.</summary>
     <Fact>
     Public Sub TheThumbnailViewerRendersItsItemsAndItsWindowShowsTheLargerImage()
         Dim Browser As New WebBrowserSession(_Site.Host)
