@@ -235,7 +235,7 @@ Namespace Application
                                 Catch ex As System.Exception
                                     Throw New System.ApplicationException("An error occurred while creating the main form", ex)
                                 End Try
-                                CType(FormToShow, Control).Show()
+                                FormToShow.Show()
                                 FormToShow.Activate()
 
                                 ' Blocks until this form closes. Only then does the loop test

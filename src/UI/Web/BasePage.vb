@@ -219,7 +219,7 @@ Namespace UI.Web
 							If (oCurControl.BindingDirection And BindingDirections.UiToBo) > 0 Then
 								' The control itself must implement IWebBinding to supply its own
 								' binding.
-								_BusinessObjects.Item(oCurControl.BusinessObjectName).BindDataFromWebControl(oCurControl, CType(oCurControl, IWebBinding))
+								_BusinessObjects.Item(oCurControl.BusinessObjectName).BindDataFromWebControl(oCurControl, oCurControl)
 							End If
 						End If
 

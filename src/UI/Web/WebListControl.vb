@@ -80,8 +80,8 @@ Public Class WebListControl
                         ' signature has. With fewer or none, ListPopulating is raised, and the
                         ' values its handlers put into e.Parameters are passed instead.
                         If Parameters Is Nothing OrElse CSV_Types.Length > Parameters.Length Then
-                            lstControl.RaiseListPopulatingEvent(DirectCast(e, ListPopulatingEventArgs))
-                            methodInTemplate.Invoke(blObject, CType(e.ToValueArray(), Object()))
+                            lstControl.RaiseListPopulatingEvent(e)
+                            methodInTemplate.Invoke(blObject, e.ToValueArray())
                         Else
                             methodInTemplate.Invoke(blObject, Parameters)
                         End If
