@@ -88,8 +88,7 @@ Namespace UI.Web
 		Protected Overrides Function GetViewNames() As System.Collections.ICollection
 			' The control exposes exactly one view; if BusinessObjectName is unset, the array
 			' holds a single Nothing entry.
-			Dim views() As String = {_BusinessObjectName}
-			Return views
+			Return New String() {_BusinessObjectName}
 		End Function
 
 		Public Function GetBusinessObject() As VelmeNex.StrataFrame.Business.BusinessLayer
