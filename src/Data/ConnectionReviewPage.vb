@@ -39,17 +39,17 @@ Public Class ConnectionReviewPage
         If File.Exists(_TempPage) Then File.Delete(_TempPage)
     End Sub
     Private Sub LoadConnectionReview()
-        Dim p As New StringBuilder(4096)
-        Dim bp As List(Of Integer) = New List(Of Integer)
+        Dim Builder As New StringBuilder(4096)
+        Dim IDsToDelete As List(Of Integer) = New List(Of Integer)
         ' A new GUID name is made on every load. DeleteTempPage only removes the file named by the
         ' latest load.
         _TempPage = AddBS(Path.GetTempPath) & Guid.NewGuid.ToString & ".html"
 
-        p.AppendLine("<html><body leftmargin=0 rightmargin=0 topmargin=0 bgcolor='#ffffff' style='font-family: Arial, Verdana; font-size: 9pt; color: #000000; background-color: #ffffff;'>")
-        p.AppendLine("<table width='100%' cellspacing='0' cellpadding='2' style='font-family: Verdana, Arial; font-size: 8pt; color: #000000; background-color: #ffffff;'>")
+        Builder.AppendLine("<html><body leftmargin=0 rightmargin=0 topmargin=0 bgcolor='#ffffff' style='font-family: Arial, Verdana; font-size: 9pt; color: #000000; background-color: #ffffff;'>")
+        Builder.AppendLine("<table width='100%' cellspacing='0' cellpadding='2' style='font-family: Verdana, Arial; font-size: 8pt; color: #000000; background-color: #ffffff;'>")
         ' When shown, application settings come first, above the connections. They are never shown
         ' in shared-settings mode.
-        If Not _SharedSettings AndAlso _ShowAppSettings Then AddApplicationInfo(p)
+        If Not _SharedSettings AndAlso _ShowAppSettings Then AddApplicationInfo(Builder)
 
         If ConnectionData.MoveFirst Then
             Do
@@ -57,32 +57,32 @@ Public Class ConnectionReviewPage
                 ' are shown and kept. In shared-settings mode every row is kept.
                 If Not _SharedSettings AndAlso Not DirectCast(Me.Wizard.ParentForm, ConnectionWizard).RequiredItems.ContainsKey(ConnectionData.cs_datasourcekey) Then
                     'This will eliminate any wizard connection items that were not specified by the host application.
-                    bp.Add(ConnectionData.cs_pk)
+                    IDsToDelete.Add(ConnectionData.cs_pk)
                     ' Continue Do jumps to the Loop While condition, so MoveNext still runs and
                     ' the walk goes on to the next row.
                     Continue Do
                 End If
                 If Not _SharedSettings Then
-                    CreateTitleLine(p, DirectCast(Me.Wizard.ParentForm, ConnectionWizard).RequiredItems(ConnectionData.cs_datasourcekey).Title, True)
+                    CreateTitleLine(Builder, DirectCast(Me.Wizard.ParentForm, ConnectionWizard).RequiredItems(ConnectionData.cs_datasourcekey).Title, True)
                 Else
-                    CreateTitleLine(p, "Shared Settings Details", False)
+                    CreateTitleLine(Builder, "Shared Settings Details", False)
                 End If
                 ' A data source type not listed here gets its title line but no detail rows.
                 Select Case ConnectionData.cs_datasourcetype
                     Case DataSourceTypeOptions.SQLServer
-                        CreateSQLServerDetail(p)
+                        CreateSQLServerDetail(Builder)
                     Case DataSourceTypeOptions.MSAccess, DataSourceTypeOptions.VisualFoxPro
-                        CreateOLEDBDetail(p)
+                        CreateOLEDBDetail(Builder)
                     Case DataSourceTypeOptions.Oracle
-                        CreateOracleDetail(p)
+                        CreateOracleDetail(Builder)
                 End Select
             Loop While ConnectionData.MoveNext
         End If
         'Whatever blacklisted items we find we can just remove from the collection before anything gets saved.        
-        If Not _SharedSettings AndAlso bp.Count > 0 Then
+        If Not _SharedSettings AndAlso IDsToDelete.Count > 0 Then
             ' Deletion waits until the loop ends so that removing rows does not disturb the
             ' MoveFirst/MoveNext walk. Primary keys that can no longer be found are skipped.
-            For Each r As Integer In bp.ToArray
+            For Each r As Integer In IDsToDelete.ToArray
                 If ConnectionData.SeekToPrimaryKey(New Object() {r}) Then
                     ConnectionData.DeleteCurrentRow(True)
                 End If
@@ -93,8 +93,8 @@ Public Class ConnectionReviewPage
             ConnectionData.CurrentDataTable.AcceptChanges()
         End If
 
-        p.Append("</table></body></html>")
-        File.WriteAllText(_TempPage, p.ToString)
+        Builder.Append("</table></body></html>")
+        File.WriteAllText(_TempPage, Builder.ToString)
         webReview.Navigate(_TempPage)
     End Sub
     Private Sub CreateOLEDBDetail(ByVal Builder As StringBuilder)
