@@ -112,7 +112,7 @@ Public Class SQLServerConnectionPage
     ''' </summary>
     Private Sub LoadDatabaseCombo()
 
-        Dim databases As String
+        Dim DatabaseName As String
         Dim WasConnected As Boolean = False
 
         ' Starts disconnected, whatever the last connect or check left open.
@@ -139,8 +139,8 @@ Public Class SQLServerConnectionPage
         If WasConnected = True Then
 
             'now lets grab the list of databases and add them to our list
-            For Each databases In _SQLSchema.Databases
-                cboDatabase.Items.Add(databases)
+            For Each DatabaseName In _SQLSchema.Databases
+                cboDatabase.Items.Add(DatabaseName)
             Next
 
         End If
@@ -220,15 +220,15 @@ Public Class SQLServerConnectionPage
 
     Private Sub LoadSQLServers()
 
-        Dim servers As String
+        Dim ServerName As String
 
         'clears the items within the combobox
         cboServers.Items.Clear()
 
         'if our server array has members, lets display them
         If _Servers.Count > 0 Then
-            For Each servers In _Servers
-                cboServers.Items.Add(servers)
+            For Each ServerName In _Servers
+                cboServers.Items.Add(ServerName)
             Next
         Else
             ' Keeps the list non-empty, because setting SelectedIndex to 0 on an empty list
