@@ -464,12 +464,12 @@ Namespace Data.BusinessObjects
 
         Protected Overrides ReadOnly Property AreCustomDescriptorsEvaluated() As Boolean
             Get
-                Dim freturnedValue As Boolean = _AreCustomDescriptorsEvaluated
+                Dim WasAlreadyEvaluated As Boolean = _AreCustomDescriptorsEvaluated
                 ' The first read returns False and then sets the shared flag, so every later read
                 ' from any instance returns True. Reading this property has a side effect and
                 ' should happen only where the base class evaluates descriptors.
                 _AreCustomDescriptorsEvaluated = True
-                Return freturnedValue
+                Return WasAlreadyEvaluated
             End Get
         End Property
 
