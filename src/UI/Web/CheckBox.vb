@@ -332,7 +332,7 @@ Namespace UI.Web
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub Label_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CheckBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
       ' Both the key and the target property must be non-empty, and setting either one to Nothing
       ' makes .Length throw. This handler runs on every Load, postbacks included, so the localized
       ' Text replaces whatever Text view state restored.

@@ -420,7 +420,7 @@ Namespace UI.Web
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub ListBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub CheckBoxList_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
       ' On the first request the list is always populated. On postback, Items come back from view
       ' state, so the list is refilled only on opt-in. Refilling then replaces those items, along
       ' with the selection that post data loaded into them before Load.

@@ -628,7 +628,7 @@ Namespace UI.Web
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub ListBox_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DropDownList_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
       ' The first request always populates the list. On postback, Items are restored from view
       ' state, and repopulating is opt-in because it replaces those items along with the selection
       ' posted back into them.

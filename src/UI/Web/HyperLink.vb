@@ -219,7 +219,7 @@ Namespace UI.Web
         ''' postbacks included. A localized value therefore replaces Text from markup or Text set
         ''' earlier in the lifecycle.
         ''' </summary>
-        Private Sub Label_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Private Sub HyperLink_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
             ' Both the key and the target property must be non-empty. Otherwise the markup Text is
             ' left as is.
             If _LocalizationKey.Length > 0 AndAlso _PropertyToLocalize.Length > 0 Then

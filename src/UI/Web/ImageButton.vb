@@ -191,7 +191,7 @@ Namespace UI.Web
         ''' Despite the name, this is wired to this control's own Load through Handles MyBase.Load.
         ''' It runs on every request, postbacks included.
         ''' </summary>
-        Private Sub Label_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Private Sub ImageButton_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
             ' Both the key and the target property must be non-empty, or the localization call is
             ' skipped entirely.
             If _LocalizationKey.Length > 0 AndAlso _PropertyToLocalize.Length > 0 Then

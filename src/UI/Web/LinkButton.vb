@@ -212,7 +212,7 @@ Public Class LinkButton
 
     End Sub
 
-    Private Sub Label_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+    Private Sub LinkButton_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
         ' Localization is applied on every Load, and only when both a key and a target property
         ' have been set. An empty LocalizationKey leaves the Text from markup as it is.

@@ -246,7 +246,7 @@ Namespace UI.Web
         ''' Localization runs on every Load, but only when both the key and the target property are
         ''' set. It overwrites any Text given in markup.
         ''' </summary>
-        Private Sub Label_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Private Sub RadioButton_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
             If Me._LocalizationKey.Length > 0 AndAlso Me._PropertyToLocalize.Length > 0 Then
                 Localization.SetLocalizationOnControl(Me)
             End If

@@ -350,7 +350,7 @@ Namespace UI.Web
         ''' holds, unless PopulateOnPostBack is set; then it is rebuilt from the enum or business
         ''' object on every request.
         ''' </summary>
-        Private Sub ListBox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Private Sub RadioButtonList_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
             If Not Page.IsPostBack Then
                 PopulateList()
             Else
