@@ -776,7 +776,7 @@ Public Class DTEApplicationData
         Next
     End Sub
 
-    Private Sub DTEConnectionData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles MyBase.CheckRulesOnCurrentRow
+    Private Sub DTEApplicationData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles MyBase.CheckRulesOnCurrentRow
         ' Titles shorter than two characters after trimming are rejected. For example " a " fails
         ' and "ab" passes.
         If app_title.Trim.Length < 2 Then
@@ -787,7 +787,7 @@ Public Class DTEApplicationData
         End If
     End Sub
 
-    Private Sub DTEConnectionData_SetDefaultValues() Handles MyBase.SetDefaultValues
+    Private Sub DTEApplicationData_SetDefaultValues() Handles MyBase.SetDefaultValues
         ' The primary key is not auto-incremented, so new rows take the next free key here. Every
         ' new row starts as active; other active rows for the key are only switched off by
         ' SetActiveConnection or SaveToXML.

@@ -1151,7 +1151,7 @@ Namespace Data.BusinessObjects
 		End Sub
 
 
-		Private Sub DTEConnectionData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles Me.CheckRulesOnCurrentRow
+		Private Sub DTESharedSettingsData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles Me.CheckRulesOnCurrentRow
 
 		End Sub
 
@@ -1161,7 +1161,7 @@ Namespace Data.BusinessObjects
 		''' Every new row gets a distinct GUID string as its version, for example "3f2b...-..." in
 		''' the 36-character form, and a local (not UTC) creation time.
 		''' </summary>
-		Private Sub DTEConnectionData_SetDefaultValues() Handles Me.SetDefaultValues
+		Private Sub DTESharedSettingsData_SetDefaultValues() Handles Me.SetDefaultValues
 			With Me
 				.ss_version = System.Guid.NewGuid.ToString()
 				.ss_created = DateTime.Now

@@ -608,7 +608,7 @@ Namespace Data.BusinessObjects
 
         End Sub
 
-        Private Sub DTEConnectionData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles Me.CheckRulesOnCurrentRow
+        Private Sub DbeApplicationData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles Me.CheckRulesOnCurrentRow
 
             ' The title is trimmed before its length is checked. A two-character title passes,
             ' while a blank or one-character title fails.
@@ -624,7 +624,7 @@ Namespace Data.BusinessObjects
 
         End Sub
 
-        Private Sub DTEConnectionData_SetDefaultValues() Handles Me.SetDefaultValues
+        Private Sub DbeApplicationData_SetDefaultValues() Handles Me.SetDefaultValues
 
             ' The key comes from the rows already loaded, so FillAll should run before a new row
             ' is added. Otherwise the count restarts at 1.

@@ -306,10 +306,10 @@ Namespace Data.BusinessObjects
       Me.CurrentDataTable.AcceptChanges()
     End Sub
 
-    Private Sub DTEConnectionData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles Me.CheckRulesOnCurrentRow
+    Private Sub DbeSharedSettingsData_CheckRulesOnCurrentRow(ByVal e As VelmeNex.StrataFrame.Business.CheckRulesEventArgs) Handles Me.CheckRulesOnCurrentRow
     End Sub
 
-    Private Sub DTEConnectionData_SetDefaultValues() Handles Me.SetDefaultValues
+    Private Sub DbeSharedSettingsData_SetDefaultValues() Handles Me.SetDefaultValues
       ' ss_version holds a new GUID string that serves as the record's id. Guid.ToString() gives
       ' 36 characters, well inside the 256 length.
       ss_version = Guid.NewGuid.ToString()
