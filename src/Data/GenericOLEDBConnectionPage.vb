@@ -51,7 +51,7 @@ Public Class GenericOLEDBConnectionPage
       pnlSharedSettings.Enabled = chkSharedSettings.Checked
    End Sub
 
-   Private Sub ApplicationConnectionSettingsPage_BackClicked(ByVal e As NextBackEventArgs) Handles Me.BackClicked
+   Private Sub GenericOLEDBConnectionPage_BackClicked(ByVal e As NextBackEventArgs) Handles Me.BackClicked
    End Sub
 
    Private Sub GenericOLEDBConnectionPage_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -73,7 +73,7 @@ Public Class GenericOLEDBConnectionPage
       End If
    End Sub
 
-   Private Sub ApplicationConnectionSettingsPage_NextClicked(ByVal e As NextBackEventArgs) Handles Me.NextClicked
+   Private Sub GenericOLEDBConnectionPage_NextClicked(ByVal e As NextBackEventArgs) Handles Me.NextClicked
       ' Rules are checked first. The shared-settings fields are only written when navigation goes
       ' ahead.
       Me.CheckRulesBeforeNavigate(e)

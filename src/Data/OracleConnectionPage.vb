@@ -114,7 +114,7 @@ Public Class OracleConnectionPage
     End Sub
 
 
-    Private Sub SQLServerConnectionPage_BackClicked(ByVal e As VelmeNex.StrataFrame.UI.Windows.Forms.NextBackEventArgs) Handles Me.BackClicked
+    Private Sub OracleConnectionPage_BackClicked(ByVal e As VelmeNex.StrataFrame.UI.Windows.Forms.NextBackEventArgs) Handles Me.BackClicked
 
         ' All processing occurs on the next clicked event
 
@@ -149,7 +149,7 @@ Public Class OracleConnectionPage
 
     End Sub
 
-    Private Sub SQLServerConnectionPage_NextClicked(ByVal e As VelmeNex.StrataFrame.UI.Windows.Forms.NextBackEventArgs) Handles Me.NextClicked
+    Private Sub OracleConnectionPage_NextClicked(ByVal e As VelmeNex.StrataFrame.UI.Windows.Forms.NextBackEventArgs) Handles Me.NextClicked
 
 
         ' Rules run first, and the server is contacted only if they pass. Shared-settings info is
