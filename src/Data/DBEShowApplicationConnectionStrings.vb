@@ -68,7 +68,7 @@ Friend Class DBEShowApplicationConnectionStrings
         CopySelectedItem()
     End Sub
 
-    Private Sub lvApps_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvConnections.SelectedIndexChanged
+    Private Sub lvConnections_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvConnections.SelectedIndexChanged
 
         If lvConnections.SelectedIndices.Count > 0 Then
             SetButtonEnableStatus(True)

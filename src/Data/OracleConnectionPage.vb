@@ -200,7 +200,7 @@ Public Class OracleConnectionPage
 
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioTNS.CheckedChanged
+    Private Sub RadioTNS_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioTNS.CheckedChanged
 
 
         Me.SetActivePanels(RadioTNS.Checked)
