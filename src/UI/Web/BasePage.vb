@@ -283,11 +283,11 @@ Namespace UI.Web
 		''' </summary>
 		Public Function GetBusinessObjectNames() As String() Implements IBasePage.GetBusinessObjectNames
 			' Get list of this page's business object names.
-			Dim ss As New List(Of String)
+			Dim Names As New List(Of String)
 			For Each pi As PropertyInfo In GetBusinessObjectInfos()
-				ss.Add(pi.Name)
+				Names.Add(pi.Name)
 			Next
-			Return ss.ToArray
+			Return Names.ToArray
 		End Function
 
 	End Class

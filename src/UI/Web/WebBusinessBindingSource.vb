@@ -260,13 +260,13 @@ Namespace UI.Web
 			' No sort is active while the new row is created and filled. The previous expression,
 			' even an empty one, is put back afterwards, but if an assignment throws, the sort
 			' stays cleared. Each key in values must name a field of the business object.
-			Dim s As String = _BusinessObject.Sort
+			Dim SavedSort As String = _BusinessObject.Sort
 			_BusinessObject.Sort = String.Empty
 			_BusinessObject.NewRow()
 			For Each k As String In values.Keys
 				_BusinessObject.Item(k) = values.Item(k)
 			Next
-			_BusinessObject.Sort = s
+			_BusinessObject.Sort = SavedSort
 			OnDataSourceViewChanged(EventArgs.Empty)
 		End Function
 
