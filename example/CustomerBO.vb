@@ -190,8 +190,7 @@ Public Class CustomerBO
 #End Region
 
     ''' <summary>
-    ''' Fills the business object with a few customers made in code, all unchanged, and shows the
-    ''' first.
+    ''' Fills the business object with every customer of the customers table, in key order.
     ''' </summary>
     Public Sub FillAll()
         FillDataTable("SELECT * FROM [customers] ORDER BY [cust_pk]")
