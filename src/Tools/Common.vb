@@ -6,7 +6,7 @@ Namespace Tools
 
     ''' <summary>
     ''' Helpers shared by the controls: finding types by name, filling list controls from an
-    ''' enumeration, and telling whether visual styles are in use.
+    ''' enumeration, making unique item names, and telling whether visual styles are in use.
     ''' </summary>
     Public NotInheritable Class Common
 
@@ -247,6 +247,21 @@ Namespace Tools
                 Result.Append(Current)
             Next
             Return Result.ToString().Trim()
+        End Function
+
+#End Region
+
+#Region " Names "
+
+        ''' <summary>
+        ''' The prefix followed by the first suffix, from the given one upwards, that makes a name
+        ''' none of the existing names already uses (compared without regard to case).
+        ''' </summary>
+        Friend Shared Function GetUniqueName(ByVal prefix As String, ByVal suffix As Integer, ByVal existingNames As IEnumerable(Of String)) As String
+            Do While existingNames.Contains(prefix & suffix.ToString, StringComparer.OrdinalIgnoreCase)
+                suffix += 1
+            Loop
+            Return prefix & suffix.ToString
         End Function
 
 #End Region

@@ -100,21 +100,7 @@ Namespace UI.Windows.Forms
     Private Function GetUniqueName() As String
       ' The suffix is the count before the item is stored. With 2 items, the next blank-named item
       ' becomes "DetailWindowItem2". If that name is taken, the suffix is raised until it is free.
-      Dim Suffix As Integer = Me.InnerList.Count
-      Dim Candidate As String
-      Dim Taken As Boolean
-      Do
-        Candidate = "DetailWindowItem" & Suffix.ToString
-        Taken = False
-        For Each TmpItem As DetailWindowItem In Me.InnerList
-          If String.Equals(TmpItem.Name, Candidate, StringComparison.OrdinalIgnoreCase) Then
-            Taken = True
-            Exit For
-          End If
-        Next
-        Suffix += 1
-      Loop While Taken
-      Return Candidate
+      Return Tools.Common.GetUniqueName("DetailWindowItem", Me.InnerList.Count, Me.InnerList.Cast(Of DetailWindowItem).Select(Function(Item) Item.Name))
     End Function
     ''' -----------------------------------------------------------------------------
     ''' <summary>

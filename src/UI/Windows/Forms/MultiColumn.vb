@@ -132,21 +132,7 @@ Namespace UI.Windows.Forms
     Private Function GetUniqueName() As String
       ' The suffix starts at the count before adding. With 3 columns, the next blank-named column
       ' becomes "Column3", or the next higher suffix whose name no existing column already uses.
-      Dim Suffix As Integer = Me.InnerList.Count
-      Dim Candidate As String
-      Dim NameTaken As Boolean
-      Do
-        Candidate = "Column" & Suffix.ToString
-        NameTaken = False
-        For Each TmpItem As MultiColumnItem In Me.InnerList
-          If String.Equals(TmpItem.Name, Candidate, StringComparison.OrdinalIgnoreCase) Then
-            NameTaken = True
-            Exit For
-          End If
-        Next
-        Suffix += 1
-      Loop While NameTaken
-      Return Candidate
+      Return Tools.Common.GetUniqueName("Column", Me.InnerList.Count, Me.InnerList.Cast(Of MultiColumnItem).Select(Function(Item) Item.Name))
     End Function
 
     ' ***********************************************************************
