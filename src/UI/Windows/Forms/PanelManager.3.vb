@@ -121,9 +121,15 @@ Namespace UI.Windows.Forms
 				Return _CurrentPageIndex
 			End Get
 			Set(ByVal Value As Integer)
-				' The index is stored before SetActivePage runs, so inside it CurrentPage and the
-				' event arguments already refer to the requested page.
-				_CurrentPageIndex = Value
+				' SetActivePage stores a valid index itself, after building the event arguments from
+				' the page being left. A negative value is stored here, with the page's handlers
+				' removed first as HideAllPages does, and SetActivePage changes no pages for it.
+				If Value < 0 Then
+					If Not CurrentPage Is Nothing Then
+						RemovePageHandlers(CurrentPage)
+					End If
+					_CurrentPageIndex = Value
+				End If
 				SetActivePage(Value)
 			End Set
 		End Property

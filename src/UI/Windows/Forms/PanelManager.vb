@@ -65,13 +65,15 @@ Namespace UI.Windows.Forms
         Return _CurrentPageIndex
       End Get
       Set(ByVal value As Integer)
-        ' The index is stored before SetActivePage runs, so the event args built there already
-        ' refer to the new page. A negative value is stored, but SetActivePage changes no pages
-        ' for it.
-        If Not Me.CurrentPage Is Nothing Then
-          Me.RemovePageHandlers(Me.CurrentPage)
+        ' SetActivePage stores a valid index itself, after building the event args from the page
+        ' being left. A negative value is stored here, with the page's handlers removed first as
+        ' HideAllPages does, and SetActivePage changes no pages for it.
+        If value < 0 Then
+          If Not Me.CurrentPage Is Nothing Then
+            Me.RemovePageHandlers(Me.CurrentPage)
+          End If
+          _CurrentPageIndex = value
         End If
-        _CurrentPageIndex = value
         Me.SetActivePage(value)
       End Set
     End Property
@@ -222,8 +224,7 @@ Namespace UI.Windows.Forms
     Public Sub SetActivePage(ByVal Index As Integer)
 
       ' These args are captured before the index changes, so they carry the previously active page
-      ' (Nothing if there was none). The exception is a call made through the CurrentPageIndex
-      ' setter.
+      ' (Nothing if there was none).
       Dim ThisPageEventArgs As New PanelPageEventArgs(Me.CurrentPage)
 
       ' Only negative values are filtered here. Callers must keep Index below the page count.
