@@ -627,6 +627,7 @@ Namespace UI.Windows.Forms
          _DrawTitleXOffset = _TitleXOffset
          _DrawTitleYOffset = _TitleYOffset
          _DrawBackgroundOpacity = _BackgroundOpacity
+         _DrawBaseBackgroundColor = _BaseBackgroundColor
       End Sub
 
       ''' <summary>
@@ -967,7 +968,7 @@ Namespace UI.Windows.Forms
          backArea = New Rectangle(0, 0, Me.Width - 1, _DrawTitleHeight)
 
          'Define the heading title area header region
-         If _CornerStyle = ThemedGroupBoxCornerType.Rounded Then
+         If _DrawCornerStyle = ThemedGroupBoxCornerType.Rounded Then
             outerPath.AddArc(New RectangleF(backArea.Left, backArea.Top, _CornerCurve, _CornerCurve), 180, 90)
             outerPath.AddArc(New RectangleF(backArea.Width - _CornerCurve, backArea.Top, _CornerCurve, _CornerCurve), 270, 90)
             outerPath.AddRectangle(New RectangleF(backArea.Left, (_CornerCurve / 2) + backArea.Top, backArea.Width, (backArea.Height / 2) - (_CornerCurve / 2)))
@@ -995,9 +996,9 @@ Namespace UI.Windows.Forms
          Dim backArea As Rectangle
          Dim effectPath As New GraphicsPath
 
-         backArea = New Rectangle(0, 0, Me.Width - 1, _TitleHeight)
+         backArea = New Rectangle(0, 0, Me.Width - 1, _DrawTitleHeight)
          'Define the heading title area header region
-         If _CornerStyle = ThemedGroupBoxCornerType.Rounded Then
+         If _DrawCornerStyle = ThemedGroupBoxCornerType.Rounded Then
             effectPath.AddArc(New RectangleF(backArea.Left, backArea.Top, _CornerCurve, _CornerCurve), 180, 90)
             effectPath.AddArc(New RectangleF(backArea.Width - _CornerCurve, backArea.Top, _CornerCurve, _CornerCurve), 270, 90)
 
@@ -1173,7 +1174,7 @@ Namespace UI.Windows.Forms
 
             End Select
 
-            If _FillBody Then DrawObj.FillPath(backgroundGradientBrush, graphPath)
+            If _DrawFillBody Then DrawObj.FillPath(backgroundGradientBrush, graphPath)
 
             ' The heading is drawn after the body fill and before the border, so border lines
             ' overlay the heading's edges.
@@ -1271,10 +1272,10 @@ Namespace UI.Windows.Forms
          DrawObj.DrawLine(BorderPen, BackArea.Left + rounded2, BackArea.Top, BackArea.Left + rounded2 + _DrawTitleXOffset, BackArea.Top)
          DrawObj.DrawLine(BorderPen, BackArea.Left + rounded2 + _DrawTitleXOffset, BackArea.Top, BackArea.Left + rounded2 + _DrawTitleXOffset, CInt(titleBackSpacing / 2) - 1)
          ' Top Left
-         DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + rounded2 + _TitleXOffset, 0, titleBackSpacing, titleBackSpacing), 180, 90)
+         DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + rounded2 + _DrawTitleXOffset, 0, titleBackSpacing, titleBackSpacing), 180, 90)
          DrawObj.DrawLine(BorderPen, CSng(BackArea.Left + (rounded2 - 1) + _DrawTitleXOffset + CInt(titleBackSpacing / 2)), 0, BackArea.Left + _DrawTitleXOffset + (titleBackSpacing * 2) + 2 + TitleSize.Width, 0)
          ' Top Right
-         DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + rounded2 + _TitleXOffset + titleBackSpacing + TitleSize.Width, 0, titleBackSpacing, titleBackSpacing), 270, 90)
+         DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + rounded2 + _DrawTitleXOffset + titleBackSpacing + TitleSize.Width, 0, titleBackSpacing, titleBackSpacing), 270, 90)
          DrawObj.DrawLine(BorderPen, BackArea.Left + rounded2 + _DrawTitleXOffset + (titleBackSpacing * 2) + TitleSize.Width, CInt(titleBackSpacing / 2) - 1, BackArea.Left + rounded2 + _DrawTitleXOffset + (titleBackSpacing * 2) + TitleSize.Width, BackArea.Top)
          ' Now connect the top line across the top
          DrawObj.DrawLine(BorderPen, BackArea.Left + rounded2 + _DrawTitleXOffset + (titleBackSpacing * 2) + TitleSize.Width, BackArea.Top, BackArea.Width - rounded, BackArea.Top)

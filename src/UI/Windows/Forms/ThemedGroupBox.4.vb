@@ -932,7 +932,7 @@ Namespace UI.Windows.Forms
         Dim TitleBackdrop As New Rectangle(0, 0, Width - 1, _DrawTitleHeight)
         Dim GlassImage As Image
 
-        If _CornerStyle = ThemedGroupBoxCornerType.Soft Then
+        If _DrawCornerStyle = ThemedGroupBoxCornerType.Soft Then
             dPath.AddArc(New RectangleF(TitleBackdrop.Left, TitleBackdrop.Top, _CornerCurve, _CornerCurve), 180, 90)
             dPath.AddArc(New RectangleF(TitleBackdrop.Width - _CornerCurve, TitleBackdrop.Top, _CornerCurve, _CornerCurve), 270, 90)
             dPath.AddRectangle(New RectangleF(TitleBackdrop.Left, (_CornerCurve / 2) + TitleBackdrop.Top, TitleBackdrop.Width, (TitleBackdrop.Height / 2) - (_CornerCurve / 2)))
@@ -953,12 +953,10 @@ Namespace UI.Windows.Forms
 
     Private Sub RenderRefractedLight(ByVal DrawObj As Graphics)
         Dim dPath As New GraphicsPath
-        ' The rectangle uses the TitleHeight property as set, while the path halves below use the
-        ' theme-resolved height.
-        Dim TitleBackdrop As New Rectangle(0, 0, Width - 1, _TitleHeight)
+        Dim TitleBackdrop As New Rectangle(0, 0, Width - 1, _DrawTitleHeight)
         Dim RefractedLightImage As Image
 
-        If _CornerStyle = ThemedGroupBoxCornerType.Soft Then
+        If _DrawCornerStyle = ThemedGroupBoxCornerType.Soft Then
             dPath.AddArc(New RectangleF(TitleBackdrop.Left, TitleBackdrop.Top, _CornerCurve, _CornerCurve), 180, 90)
             dPath.AddArc(New RectangleF(TitleBackdrop.Width - _CornerCurve, TitleBackdrop.Top, _CornerCurve, _CornerCurve), 270, 90)
             dPath.AddRectangle(New RectangleF(TitleBackdrop.Left, (_CornerCurve / 2) + TitleBackdrop.Top, TitleBackdrop.Width, (TitleBackdrop.Height / 2) - (_CornerCurve / 2)))
@@ -1102,7 +1100,7 @@ Namespace UI.Windows.Forms
                 End If
         End Select
 
-        If _FillBody Then DrawObj.FillPath(TitleBackgroundBrush, BorderPath)
+        If _DrawFillBody Then DrawObj.FillPath(TitleBackgroundBrush, BorderPath)
 
         ' The heading bar is drawn after the body fill and before the border, so the border lines
         ' stay on top of it.
@@ -1193,9 +1191,9 @@ Namespace UI.Windows.Forms
         DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left, BackArea.Top, _CornerCurve, _CornerCurve), 180, 90)
         DrawObj.DrawLine(BorderPen, BackArea.Left + XOffset, BackArea.Top, BackArea.Left + XOffset + _DrawTitleXOffset, BackArea.Top)
         DrawObj.DrawLine(BorderPen, BackArea.Left + XOffset + _DrawTitleXOffset, BackArea.Top, BackArea.Left + XOffset + _DrawTitleXOffset, CInt(YOffset / 2) - 1)
-        DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + XOffset + _TitleXOffset, 0, YOffset, YOffset), 180, 90)
+        DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + XOffset + _DrawTitleXOffset, 0, YOffset, YOffset), 180, 90)
         DrawObj.DrawLine(BorderPen, BackArea.Left + (XOffset - 1) + _DrawTitleXOffset + CInt(YOffset / 2), 0, BackArea.Left + _DrawTitleXOffset + (YOffset * 2) + 2 + TitleSize.Width, 0)
-        DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + XOffset + _TitleXOffset + YOffset + TitleSize.Width, 0, YOffset, YOffset), 270, 90)
+        DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + XOffset + _DrawTitleXOffset + YOffset + TitleSize.Width, 0, YOffset, YOffset), 270, 90)
         DrawObj.DrawLine(BorderPen, BackArea.Left + XOffset + _DrawTitleXOffset + (YOffset * 2) + TitleSize.Width, CInt(YOffset / 2) - 1, BackArea.Left + XOffset + _DrawTitleXOffset + (YOffset * 2) + TitleSize.Width, BackArea.Top)
         DrawObj.DrawLine(BorderPen, BackArea.Left + XOffset + _DrawTitleXOffset + (YOffset * 2) + TitleSize.Width, BackArea.Top, BackArea.Width - CornerInset, BackArea.Top)
         DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Width - _CornerCurve, BackArea.Top, _CornerCurve, _CornerCurve), 270, 90)

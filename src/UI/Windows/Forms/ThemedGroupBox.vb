@@ -1011,7 +1011,7 @@ Namespace UI.Windows.Forms
 
         Private Sub RenderRefractedLight(ByVal DrawObj As Graphics)
             Dim RefractedPath As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath
-            Dim rect As Rectangle = New Rectangle(0, 0, Width - 1, _TitleHeight)
+            Dim rect As Rectangle = New Rectangle(0, 0, Width - 1, _DrawTitleHeight)
             Dim ReverseImage As Image
 
             If _DrawCornerStyle = ThemedGroupBoxCornerType.Rounded Then
@@ -1238,9 +1238,9 @@ Namespace UI.Windows.Forms
             DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left, BackArea.Top, _CornerCurve, _CornerCurve), 180, 90)
             DrawObj.DrawLine(BorderPen, BackArea.Left + CornerHalf, BackArea.Top, BackArea.Left + CornerHalf + _DrawTitleXOffset, BackArea.Top) '//middle of top line
             DrawObj.DrawLine(BorderPen, BackArea.Left + CornerHalf + _DrawTitleXOffset, BackArea.Top, BackArea.Left + CornerHalf + _DrawTitleXOffset, CInt(TitleHeight / 2) - 1)
-            DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + CornerHalf + _TitleXOffset, 0, TitleHeight, TitleHeight), 180, 90)
+            DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + CornerHalf + _DrawTitleXOffset, 0, TitleHeight, TitleHeight), 180, 90)
             DrawObj.DrawLine(BorderPen, BackArea.Left + (CornerHalf - 1) + _DrawTitleXOffset + CInt(TitleHeight / 2), 0, BackArea.Left + _DrawTitleXOffset + TitleHeight * 2 + 2 + TitleSize.Width, 0) '//middle of top line
-            DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + CornerHalf + _TitleXOffset + TitleHeight + TitleSize.Width, 0, TitleHeight, TitleHeight), 270, 90) '//right
+            DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Left + CornerHalf + _DrawTitleXOffset + TitleHeight + TitleSize.Width, 0, TitleHeight, TitleHeight), 270, 90) '//right
             DrawObj.DrawLine(BorderPen, BackArea.Left + CornerHalf + _DrawTitleXOffset + (TitleHeight * 2) + TitleSize.Width, CInt(TitleHeight / 2) - 1, BackArea.Left + CornerHalf + _DrawTitleXOffset + (TitleHeight * 2) + TitleSize.Width, BackArea.Top)
             DrawObj.DrawLine(BorderPen, BackArea.Left + CornerHalf + _DrawTitleXOffset + (TitleHeight * 2) + TitleSize.Width, BackArea.Top, BackArea.Width - Pad, BackArea.Top)
             DrawObj.DrawArc(BorderPen, New RectangleF(BackArea.Width - _CornerCurve, BackArea.Top, _CornerCurve, _CornerCurve), 270, 90) '//right
