@@ -356,8 +356,7 @@ Namespace UI.Windows.Forms
                 For i = i To SortedColumns.Length - 1
                     showField(i) = False
 
-                    If (StartX < Me.Width AndAlso StartX > 0) OrElse _
-                       ((StartX + SortedColumns(i).Width) < Me.Width AndAlso (StartX + SortedColumns(i).Width) > 0) Then
+                    If StartX < Me.Width AndAlso (StartX + SortedColumns(i).Width) > 0 Then
 
                         showField(i) = True
 
@@ -696,8 +695,7 @@ Namespace UI.Windows.Forms
                 If i = 0 AndAlso _FirstColumnSpecial Then
                     XPosition += drawColumns(i).Width
                 Else
-                    If (XPosition < ClippingBounds.Right AndAlso XPosition > ClippingBounds.Left) OrElse _
-                    ((XPosition + drawColumns(i).Width) < ClippingBounds.Right AndAlso (XPosition + drawColumns(i).Width) > ClippingBounds.Left) Then
+                    If XPosition < ClippingBounds.Right AndAlso (XPosition + drawColumns(i).Width) > ClippingBounds.Left Then
                         showField(i) = True
                         ' Text is inset by _CellPadding on both sides. For example, a column at
                         ' 104 with width 80 and padding 3 gives text at 107, 74 px wide.
@@ -781,9 +779,10 @@ Namespace UI.Windows.Forms
 
                             ' Shave off the last few pixels of the last column if..
                             ' ..scrollbar is visible AND..
-                            ' ..this column is the last column
+                            ' ..this column is the last column, keeping the line above the 2
+                            ' pixels that CreateHorizontalSep needs
                             If (_VScrollbar.Visible AndAlso drawColumns(i).DisplayIndex = drawColumns.Length - 1) Then
-                                _GridWidths(_GridWidths.Count - 1) -= SCROLL_BAR_WIDTH
+                                _GridWidths(_GridWidths.Count - 1) = Math.Max(3, _GridWidths(_GridWidths.Count - 1) - SCROLL_BAR_WIDTH)
                             End If
 
                             ' Cells are placed in display order, but the text comes from SubItems

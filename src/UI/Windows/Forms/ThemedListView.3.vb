@@ -342,7 +342,7 @@ Namespace UI.Windows.Forms
                 For i = rendered To DisplayColumns.Length - 1
                     RenderColumns(i) = False
 
-                    If (x < Me.Width AndAlso x > 0) OrElse (x + DisplayColumns(i).Width < Me.Width AndAlso x + DisplayColumns(i).Width > 0) Then
+                    If x < Me.Width AndAlso x + DisplayColumns(i).Width > 0 Then
                         RenderColumns(i) = True
 
                         If x + DisplayColumns(i).Width > Me.Width Then
@@ -659,7 +659,7 @@ Namespace UI.Windows.Forms
                     Continue For
                 End If
 
-                If (XCoord < CellClippingBounds.Right AndAlso XCoord > CellClippingBounds.Left) OrElse (XCoord + DisplayColumns(i).Width < CellClippingBounds.Right AndAlso XCoord + DisplayColumns(i).Width > CellClippingBounds.Left) Then
+                If XCoord < CellClippingBounds.Right AndAlso XCoord + DisplayColumns(i).Width > CellClippingBounds.Left Then
 
                     DrawThisColumn(i) = True
 
@@ -740,10 +740,11 @@ Namespace UI.Windows.Forms
                                     _GridWidths.Add(w + (2 * _CellPadding))
 
                                     ' The last displayed column's grid line is shortened by the
-                                    ' scroll bar width.
+                                    ' scroll bar width, but kept above the 2 pixels that
+                                    ' CreateHorizontalSep needs.
                                     If _VScrollbar.Visible AndAlso DisplayColumns(i).DisplayIndex = DisplayColumns.Length - 1 Then
-                                        _GridWidths(_GridWidths.Count - 1) -= _
-                                         ThemedListView.SCROLL_BAR_WIDTH
+                                        _GridWidths(_GridWidths.Count - 1) = Math.Max(3, _GridWidths(_GridWidths.Count - 1) - _
+                                         ThemedListView.SCROLL_BAR_WIDTH)
                                     End If
 
                                     ' Subitems are chosen by the column's Index, not its display

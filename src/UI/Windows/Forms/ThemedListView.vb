@@ -314,7 +314,7 @@ Namespace UI.Windows.Forms
                 For CurrentColumnIndex = CurrentHeaderIndex To Columns.Length - 1
                     Showing(CurrentColumnIndex) = False
 
-                    If ColumnOffset < Width AndAlso ColumnOffset > 0 OrElse (ColumnOffset + Columns(CurrentColumnIndex).Width < Width AndAlso ColumnOffset + Columns(CurrentColumnIndex).Width > 0) Then
+                    If ColumnOffset < Width AndAlso ColumnOffset + Columns(CurrentColumnIndex).Width > 0 Then
                         Showing(CurrentColumnIndex) = True
 
                         If ColumnOffset + Columns(CurrentColumnIndex).Width > Width Then
@@ -602,7 +602,7 @@ Namespace UI.Windows.Forms
                 If CurrentColumnIndex = 0 AndAlso _FirstColumnSpecial Then
                     LeftPosition += Columns(CurrentColumnIndex).Width
                 Else
-                    If LeftPosition < CellRectangle.Right AndAlso LeftPosition > CellRectangle.Left OrElse (LeftPosition + Columns(CurrentColumnIndex).Width < CellRectangle.Right AndAlso LeftPosition + Columns(CurrentColumnIndex).Width > CellRectangle.Left) Then
+                    If LeftPosition < CellRectangle.Right AndAlso LeftPosition + Columns(CurrentColumnIndex).Width > CellRectangle.Left Then
                         Showing(CurrentColumnIndex) = True
 
                         CellLeft(CurrentColumnIndex) = LeftPosition + _CellPadding
@@ -680,8 +680,9 @@ Namespace UI.Windows.Forms
                             _GridWidths.Add(SelectionWidth + (2 * _CellPadding))
 
                             ' The last on-screen column's line is shortened by the scrollbar width
-                            ' so it stops before the vertical scrollbar.
-                            If _VScrollbar.Visible AndAlso Columns(CurrentColumnIndex).DisplayIndex = Columns.Length - 1 Then _GridWidths(_GridWidths.Count - 1) -= SCROLL_BAR_WIDTH
+                            ' so it stops before the vertical scrollbar, but is kept above the 2
+                            ' pixels that CreateHorizontalSep needs.
+                            If _VScrollbar.Visible AndAlso Columns(CurrentColumnIndex).DisplayIndex = Columns.Length - 1 Then _GridWidths(_GridWidths.Count - 1) = Math.Max(3, _GridWidths(_GridWidths.Count - 1) - SCROLL_BAR_WIDTH)
 
                             ' SubItems is indexed by the column's collection Index, not its
                             ' DisplayIndex. Reordering columns on screen does not change which
