@@ -707,8 +707,8 @@ Public Class CalendarControl
                                             8, _
                                             _HeaderBounds.Height - 6)
 
-            ' Each arrow holds the first day of the adjacent month, so clicking it selects that
-            ' day and, with sync on, moves the display there.
+            ' Each arrow holds the first day of the adjacent month. With sync on, clicking it
+            ' selects that day and moves the display there; with sync off it only moves the display.
             Dim currentMonth As New Date(RenderDate.Year, RenderDate.Month, 1)
             _DateButtons.Add(New DateButtonItem(DateButtonType.PreviousMonthArrow, _
                                                 previousArrow, _
@@ -1016,17 +1016,23 @@ Public Class CalendarControl
                             _DateButtons(index) = buttonItem
                             changedButtons.Add(buttonItem.Bounds)
 
-                            'Change the date/CurrentDate from the rendered item.
-                            Me.CurrentDate = buttonItem.ButtonDate
+                            'Change the date/CurrentDate from the rendered item. With sync off, an
+                            'arrow only turns the month shown and leaves CurrentDate as it was.
+                            If Not _SyncCurrentAndRenderDate AndAlso (buttonItem.ButtonType = DateButtonType.NextMonthArrow OrElse
+                            buttonItem.ButtonType = DateButtonType.PreviousMonthArrow) Then
+                                Me.RenderDate = buttonItem.ButtonDate
+                            Else
+                                Me.CurrentDate = buttonItem.ButtonDate
+                            End If
 
                             'Only invoke the DateChangedByClick event if user clicks a Current,
                             '  Previous, or Next month day.
                             If buttonItem.ButtonType <> DateButtonType.NextMonthArrow AndAlso
                             buttonItem.ButtonType <> DateButtonType.PreviousMonthArrow Then
 
-                                ' Arrow buttons also set CurrentDate, to the first day of the
-                                ' adjacent month, but they do not raise DateChangedByClick. Day
-                                ' cells and the Today button do.
+                                ' With sync on, arrow buttons also set CurrentDate, to the first
+                                ' day of the adjacent month, but they do not raise
+                                ' DateChangedByClick. Day cells and the Today button do.
                                 Me.OnDateChangedByClick(New DateChangedEventArgs(Me.CurrentDate))
                             End If
 
