@@ -354,6 +354,11 @@ Public Class StandAloneControlTests
                 Click(Calendar, New Point(Calendar.Width - 12, 12))
                 Click(Calendar, New Point(8, 12))
                 Assert.Equal(New Date(2026, 6, 1), Calendar.CurrentDate)
+                ' Unsynced, an arrow turns the month shown and keeps the date.
+                Calendar.SyncCurrentAndRenderDate = False
+                Click(Calendar, New Point(Calendar.Width - 12, 12))
+                Assert.Equal(7, Calendar.RenderDate.Month)
+                Assert.Equal(New Date(2026, 6, 1), Calendar.CurrentDate)
             End Sub)
     End Sub
 

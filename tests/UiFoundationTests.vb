@@ -63,6 +63,12 @@ Public Class UiFoundationTests
                                 Assert.Equal(New String() {"a", "b"}, Changed.ToArray())
                                 ' The active item again changes nothing.
                                 Assert.False(Menu.SetActiveItem(Menu.ItemCollection(1)))
+                                ' Each move raises PageActivated once, with the page left behind.
+                                Dim Left As New List(Of PanelManagerPage)
+                                AddHandler Pages.PageActivated, Sub(e) Left.Add(e.PreviousPage)
+                                Pages.CurrentPageIndex = 0
+                                Pages.MoveToNextPage()
+                                Assert.Equal(New PanelManagerPage() {Second, First}, Left.ToArray())
                             End Sub)
         Dim Grouped As New ThemedLinkMenuItemCollection
         Grouped.Add(New ThemedLinkMenuItem With {.Key = "c", .GroupKey = "g", .Enabled = False})
@@ -172,6 +178,12 @@ Public Class UiFoundationTests
                                     Assert.Equal(New CoolBreezeTheme().SolidBackground.ToArgb(), Painted())
                                     ApplicationTheme.ThemeProperties = New CoolBreezeTheme With {.SolidBackground = Color.Red}
                                     Assert.Equal(Color.Red.ToArgb(), Painted())
+                                    ' Under full support a group box's own title offset and height
+                                    ' give way to the theme's, in the tab and in the heading effect.
+                                    ApplicationTheme.ThemeProperties = New CoolBreezeTheme With {.GroupTitleStyle = ThemedGroupBoxTitleType.Tabbed, .GroupTitleXOffset = 40}
+                                    Assert.Equal(PaintedGroupBox(New ThemedGroupBox With {.TitleXOffset = 40}), PaintedGroupBox(New ThemedGroupBox With {.TitleXOffset = 10}))
+                                    ApplicationTheme.ThemeProperties = New CoolBreezeTheme With {.GroupSpecialEffect = ApplicationThemeEffects.RefractedLight, .GroupTitleHeight = 40}
+                                    Assert.Equal(PaintedGroupBox(New ThemedGroupBox With {.TitleHeight = 40}), PaintedGroupBox(New ThemedGroupBox))
                                 Finally
                                     ApplicationTheme.Theme = OldTheme
                                 End Try
@@ -183,6 +195,34 @@ Public Class UiFoundationTests
         Using Image As New Bitmap(List.Width, 50)
             List.DrawToBitmap(Image, New Rectangle(0, 0, List.Width, 50))
         End Using
+        ' A column wider than the list shows its rows' text.
+        Dim Wide As New ThemedListView With {.Width = 200, .Height = 100}
+        Wide.Columns.Add("Name", 300)
+        Wide.Items.Add("Text")
+        Using Image As New Bitmap(200, 100)
+            Wide.DrawToBitmap(Image, New Rectangle(0, 0, 200, 100))
+            Assert.Contains(Enumerable.Range(0, 150 * 40), Function(i) Image.GetPixel(5 + i Mod 150, 30 + i \ 150).GetBrightness() < 0.3)
+        End Using
+        ' With grid lines and a vertical scrollbar, a last column narrower than the scrollbar paints.
+        Dim Narrow As New ThemedListView With {.Width = 200, .Height = 80, .GridLines = True}
+        Narrow.Columns.Add("Name", 175)
+        Narrow.Columns.Add("Tiny", 10)
+        For Row As Integer = 1 To 20
+            Narrow.Items.Add("a")
+        Next
+        Using Image As New Bitmap(200, 80)
+            Narrow.DrawToBitmap(Image, New Rectangle(0, 0, 200, 80))
+        End Using
     End Sub
+
+    Private Shared Function PaintedGroupBox(ByVal Box As ThemedGroupBox) As Integer()
+        Box.SetBounds(0, 0, 200, 100)
+        Box.Title = "Title"
+        Box.CreateControl()
+        Using Image As New Bitmap(200, 100)
+            Box.DrawToBitmap(Image, New Rectangle(0, 0, 200, 100))
+            Return Enumerable.Range(0, 200 * 100).Select(Function(i) Image.GetPixel(i Mod 200, i \ 200).ToArgb()).ToArray()
+        End Using
+    End Function
 
 End Class
