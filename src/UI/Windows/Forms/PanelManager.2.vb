@@ -45,10 +45,16 @@ Partial Public Class PanelManager
             Return _CurrentPageIndex
         End Get
         Set(ByVal Value As Integer)
-            ' The field is set after SetActivePage runs, so the previous-page arguments built
-            ' there still see the old index.
+            ' SetActivePage stores a valid index itself, after building the previous-page
+            ' arguments from the page being left. A negative value is stored here, with the page's
+            ' handlers removed first as HideAllPages does, and SetActivePage changes no pages for it.
+            If Value < 0 Then
+                If Not Me.CurrentPage Is Nothing Then
+                    RemovePageHandlers(Me.CurrentPage)
+                End If
+                _CurrentPageIndex = Value
+            End If
             SetActivePage(Value)
-            _CurrentPageIndex = Value
         End Set
     End Property
 
