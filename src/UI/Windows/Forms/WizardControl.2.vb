@@ -877,11 +877,10 @@ Namespace UI.Windows.Forms
             Return _CurrentPageIndex
         End Get
         Set(ByVal Value As Integer)
-            ' The field is stored inside SetActivePage and then stored again here. Value must be
-            ' a valid page index.
+            ' The field is stored inside SetActivePage. Storing it again here would undo a page
+            ' move made by a PageActivated handler. Value must be a valid page index.
             'Not good to set via the property...it should be set explicity with the setactivepage command.
             SetActivePage(Value)
-            _CurrentPageIndex = Value
         End Set
     End Property
 
