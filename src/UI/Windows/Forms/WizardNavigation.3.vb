@@ -700,8 +700,6 @@ Partial Public Class WizardNavigation
             End Select
 
             pe.Graphics.DrawImage(BackImage, 0, 0, BackImage.Width, BackImage.Height)
-            BackImage.Dispose()
-            HoldDrawingObject.Dispose()
             End Using
             End Using
         Catch ex As Exception
